@@ -1,0 +1,60 @@
+Imports System.Windows.Forms
+
+''' <summary>Custom LinkLabel.</summary>
+Public Class GraphiteLinkLabel
+	Inherits LinkLabel
+
+#Region "System Controls Overrides"
+	''' <summary>Custom LinkLabel</summary>
+	Public Overrides Property ForeColor() As Color
+		Get
+			Return MyBase.ForeColor
+		End Get
+		Set(ByVal value As Color)
+			MyBase.ForeColor = value
+		End Set
+	End Property
+
+	''' <summary>
+	''' The base paint is never called, so this method draws the whole control.
+	''' </summary>
+	Protected Overrides Sub OnPaint(ByVal e As PaintEventArgs)
+		e.Graphics.Clear(BackColor)
+
+		' Output title
+		Dim format As StringFormat = New StringFormat()
+		Dim ralign As Rectangle
+
+		' In the first Select, TextAlign's row (Top, Middle or Bottom) sets the vertical
+		' alignment. In the second, its column (Left, Center or Right) sets the horizontal
+		' alignment.
+		If AutoEllipsis Then format.Trimming = StringTrimming.EllipsisCharacter
+
+		Select Case TextAlign
+			Case ContentAlignment.BottomCenter, ContentAlignment.BottomLeft, ContentAlignment.BottomRight
+				format.LineAlignment = StringAlignment.Far
+			Case ContentAlignment.MiddleCenter, ContentAlignment.MiddleLeft, ContentAlignment.MiddleRight
+				format.LineAlignment = StringAlignment.Center
+			Case ContentAlignment.TopCenter, ContentAlignment.TopLeft, ContentAlignment.TopRight
+				format.LineAlignment = StringAlignment.Near
+		End Select
+
+		Select Case TextAlign
+			Case ContentAlignment.BottomCenter, ContentAlignment.MiddleCenter, ContentAlignment.TopCenter
+				format.Alignment = StringAlignment.Center
+
+			Case ContentAlignment.BottomLeft, ContentAlignment.MiddleLeft, ContentAlignment.TopLeft
+				format.Alignment = StringAlignment.Near
+
+			Case ContentAlignment.BottomRight, ContentAlignment.MiddleRight, ContentAlignment.TopRight
+				format.Alignment = StringAlignment.Far
+		End Select
+
+		' The text box is the control minus its Padding. With Width 100 and Padding 3 on every
+		' side, it is x = 3 to 97.
+		ralign = New Rectangle(Padding.Left, Padding.Top, Width - Padding.Horizontal, Height - Padding.Vertical)
+		' The text is always drawn underlined, whatever the link state.
+		DrawText(e.Graphics, Text, New Font(Font, FontStyle.Underline), ralign, format, Enabled, UseCompatibleTextRendering)
+	End Sub
+#End Region
+End Class

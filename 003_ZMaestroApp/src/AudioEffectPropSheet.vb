@@ -1,0 +1,62 @@
+Imports ZMaestro.AudioEffects
+
+<Serializable()> _
+Public Class AudioEffectPropSheet
+
+    Private _effect As AudioEffect
+    Private _desc As String
+
+    Public Property Description As String
+        Get
+            Return _desc
+        End Get
+        Set(value As String)
+            _desc = value
+            lblDescription.Text = value
+        End Set
+    End Property
+
+    Public ReadOnly Property Effect As AudioEffect
+        Get
+            Return _effect
+        End Get
+    End Property
+
+    ''' <summary>
+    ''' Copies an edited control's value onto the effect property named by its PropName. Only
+    ''' controls hosted in Panel1 are applied, and only Boolean or Double properties are written.
+    ''' </summary>
+    Private Sub PropControlEdit(ByVal sender As Object)
+        If Panel1.Controls.Contains(sender) Then
+            If TypeOf sender Is AudioEffectProperty Then
+                Dim pr As AudioEffectProperty = sender
+                Dim val As Double = pr.Value
+                Dim pro As Reflection.PropertyInfo = _effect.GetType().GetProperty(pr.PropName)
+                If pro.PropertyType Is GetType(Boolean) Then
+                    ' Any value above zero sets True, so 0.5 gives True while 0 or -1 gives False.
+                    pro.SetValue(_effect, val > 0, Nothing)
+                ElseIf pro.PropertyType Is GetType(Double) Then
+                    pro.SetValue(_effect, CType(val, Double), Nothing)
+                End If
+            End If
+        End If
+    End Sub
+
+    ''' <summary>
+    ''' Pushes a changed effect property into its editor control. Only the first control whose
+    ''' PropName matches is updated.
+    ''' </summary>
+    Private Sub EffectPropChanged(sender As Object, e As ComponentModel.PropertyChangedEventArgs)
+        If _effect IsNot Nothing Then
+            For Each ct As Control In Panel1.Controls
+                If TypeOf ct Is AudioEffectProperty Then
+                    If e.PropertyName = DirectCast(ct, AudioEffectProperty).PropName Then
+                        DirectCast(ct, AudioEffectProperty).Value = _effect.GetType().GetProperty(e.PropertyName).GetValue(_effect, Nothing)
+                        Exit Sub
+                    End If
+                End If
+            Next
+        End If
+    End Sub
+
+End Class

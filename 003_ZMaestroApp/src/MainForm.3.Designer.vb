@@ -1,0 +1,49 @@
+Partial Class MainForm
+    Inherits ZMaestro.GraphiteStyle.GraphiteForm
+
+    Friend WithEvents ofdOpen As System.Windows.Forms.OpenFileDialog
+    Friend WithEvents sfdSave As System.Windows.Forms.SaveFileDialog
+    Friend WithEvents playControls As PlayControlStrip
+    Friend WithEvents InstrumentTrackToolStripMenuItem As System.Windows.Forms.ToolStripMenuItem
+    Friend WithEvents AudioTrackToolStripMenuItem As System.Windows.Forms.ToolStripMenuItem
+    Friend WithEvents NewTrackToolStripButton As System.Windows.Forms.ToolStripDropDownButton
+    Friend WithEvents NewSoftwareInstrumentTrackToolStripMenuItem As System.Windows.Forms.ToolStripMenuItem
+    Friend WithEvents NewAudioTrackToolStripMenuItem As System.Windows.Forms.ToolStripMenuItem
+    Friend WithEvents DrumTrackToolStripMenuItem As System.Windows.Forms.ToolStripMenuItem
+    Friend WithEvents NewDrumTrackToolStripMenuItem As System.Windows.Forms.ToolStripMenuItem
+    Friend WithEvents pBrowser As ZMaestroApp.PartBrowser
+    Friend WithEvents DrumSetToolStripMenuItem As System.Windows.Forms.ToolStripMenuItem
+    Friend WithEvents MainToolTipProvider As System.Windows.Forms.ToolTip
+    Friend WithEvents RevertToLastSavedToolStripMenuItem As System.Windows.Forms.ToolStripMenuItem
+    Friend WithEvents RecentDocumentsToolStripMenuItem As System.Windows.Forms.ToolStripMenuItem
+    Friend WithEvents ToolStripSeparator11 As System.Windows.Forms.ToolStripSeparator
+    Friend WithEvents MoveUpTrackToolStripButton As System.Windows.Forms.ToolStripButton
+    Friend WithEvents MoveDownTrackToolStripButton As System.Windows.Forms.ToolStripButton
+    Friend WithEvents MoveTracksUpToolStripMenuItem As System.Windows.Forms.ToolStripMenuItem
+    Friend WithEvents MoveTracksDownToolStripMenuItem As System.Windows.Forms.ToolStripMenuItem
+    Friend WithEvents sfdMIDIExport As System.Windows.Forms.SaveFileDialog
+    Friend WithEvents HelpProvider1 As System.Windows.Forms.HelpProvider
+    Friend WithEvents TopSplitContainer As System.Windows.Forms.SplitContainer
+    Friend WithEvents ViewPanel As ZMaestroApp.SupressScrollPanel
+    Friend WithEvents timSlider As ZMaestroApp.TimeSlider
+    Friend WithEvents trkView As TrackView
+    Friend WithEvents trkHeading As ZMaestroApp.TrackHeadingView
+    Friend WithEvents zomBar As ZMaestroApp.ZoomTrackBar
+    Friend WithEvents ToolStripSeparator10 As System.Windows.Forms.ToolStripSeparator
+    Friend WithEvents audEditor As AudioEditorContainer
+    Friend WithEvents ExportToToolStripMenuItem As System.Windows.Forms.ToolStripMenuItem
+    Friend WithEvents ExportToMIDIToolStripMenuItem As System.Windows.Forms.ToolStripMenuItem
+    Friend WithEvents ExportToAudioToolStripMenuItem As System.Windows.Forms.ToolStripMenuItem
+    Friend WithEvents sfdAudioExport As System.Windows.Forms.SaveFileDialog
+    Friend WithEvents ImportToolStripMenuItem As System.Windows.Forms.ToolStripMenuItem
+    Friend WithEvents ImportFromMIDIToolStripMenuItem As System.Windows.Forms.ToolStripMenuItem
+    Friend WithEvents ImportFromAudioToolStripMenuItem As System.Windows.Forms.ToolStripMenuItem
+    Friend WithEvents ofdMIDIImport As System.Windows.Forms.OpenFileDialog
+    Friend WithEvents ofdAudioImport As System.Windows.Forms.OpenFileDialog
+    Friend WithEvents tlsPart As System.Windows.Forms.ToolStrip
+    Friend WithEvents MergePartsToolStripButton As System.Windows.Forms.ToolStripButton
+    Friend WithEvents SplitPartsToolStripButton As System.Windows.Forms.ToolStripButton
+    Friend WithEvents BuyNowToolStripMenuItem As System.Windows.Forms.ToolStripMenuItem
+    Friend WithEvents ToolStripSeparator12 As System.Windows.Forms.ToolStripSeparator
+    Friend WithEvents ImportFromAudioCDToolStripMenuItem As System.Windows.Forms.ToolStripMenuItem
+End Class

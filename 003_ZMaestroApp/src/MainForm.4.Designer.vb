@@ -1,0 +1,55 @@
+Partial Class MainForm
+    Inherits ZMaestro.GraphiteStyle.GraphiteForm
+
+    Friend WithEvents CheckForUpdatesToolStripMenuItem As System.Windows.Forms.ToolStripMenuItem
+    Friend WithEvents SampleProjectsToolStripMenuItem As System.Windows.Forms.ToolStripMenuItem
+    Friend WithEvents ToolStripSeparator13 As System.Windows.Forms.ToolStripSeparator
+    Friend WithEvents PlayPartToolStripButton As System.Windows.Forms.ToolStripButton
+    Friend WithEvents ProjectInstrumentsToolStripMenuItem As System.Windows.Forms.ToolStripMenuItem
+    Friend WithEvents MergePartsToolStripMenuItem As System.Windows.Forms.ToolStripMenuItem
+    Friend WithEvents SplitPartsToolStripMenuItem As System.Windows.Forms.ToolStripMenuItem
+    Friend WithEvents ToolStripSeparator14 As System.Windows.Forms.ToolStripSeparator
+    Friend WithEvents PlayPartsToolStripMenuItem As System.Windows.Forms.ToolStripMenuItem
+    Friend WithEvents LibraryToolStripMenuItem As System.Windows.Forms.ToolStripMenuItem
+    Friend WithEvents EditorToolStripMenuItem As System.Windows.Forms.ToolStripMenuItem
+    Friend WithEvents ToolStripSeparator15 As System.Windows.Forms.ToolStripSeparator
+    Friend WithEvents AudioEditorToolStripMenuItem As System.Windows.Forms.ToolStripMenuItem
+    Friend WithEvents LeftScaleToolStripMenuItem As System.Windows.Forms.ToolStripMenuItem
+    Friend WithEvents ToolStripSeparator17 As System.Windows.Forms.ToolStripSeparator
+    Friend WithEvents RightScaleToolStripMenuItem As System.Windows.Forms.ToolStripMenuItem
+    Friend WithEvents ToolStripSeparator16 As System.Windows.Forms.ToolStripSeparator
+    Friend WithEvents SpectrogramToolStripMenuItem As System.Windows.Forms.ToolStripMenuItem
+    Friend WithEvents SpectrogramColorsToolStripMenuItem As System.Windows.Forms.ToolStripMenuItem
+    Friend WithEvents tlsAudio As System.Windows.Forms.ToolStrip
+    Friend WithEvents BottomPanel As System.Windows.Forms.Panel
+    Friend WithEvents rollEditor As ZMaestroApp.RollEditor
+    Friend WithEvents drumEditor As ZMaestroApp.DrumEditor
+    Friend WithEvents NewVideoTrackToolStripMenuItem As System.Windows.Forms.ToolStripMenuItem
+    Friend WithEvents VideoTrackToolStripMenuItem As System.Windows.Forms.ToolStripMenuItem
+    Friend WithEvents ToolStripSeparator19 As System.Windows.Forms.ToolStripSeparator
+    Friend WithEvents ShowMasterTrackToolStripMenuItem As System.Windows.Forms.ToolStripMenuItem
+    Friend WithEvents RollEditorContainer1 As RollEditorContainer
+    Friend WithEvents Button1 As System.Windows.Forms.Button
+    Friend WithEvents Button2 As System.Windows.Forms.Button
+    Friend WithEvents Button3 As System.Windows.Forms.Button
+    Friend WithEvents Button4 As System.Windows.Forms.Button
+    Friend WithEvents NewTextTrackToolStripMenuItem As System.Windows.Forms.ToolStripMenuItem
+    Friend WithEvents TextTrackToolStripMenuItem As System.Windows.Forms.ToolStripMenuItem
+    Friend WithEvents recordView As RecordingContainer
+    Friend WithEvents ProjectMenu As System.Windows.Forms.ContextMenuStrip
+    Friend WithEvents NewTrackToolStripMenuItem2 As System.Windows.Forms.ToolStripMenuItem
+    Friend WithEvents InstTrackToolStripMenuItem As System.Windows.Forms.ToolStripMenuItem
+    Friend WithEvents DrumTrackToolStripMenuItem2 As System.Windows.Forms.ToolStripMenuItem
+    Friend WithEvents AudioTrackToolStripMenuItem2 As System.Windows.Forms.ToolStripMenuItem
+    Friend WithEvents VideoTrackToolStripMenuItem2 As System.Windows.Forms.ToolStripMenuItem
+    Friend WithEvents TextTrackToolStripMenuItem2 As System.Windows.Forms.ToolStripMenuItem
+    Friend WithEvents PasteTrackToolStripMenuItem As System.Windows.Forms.ToolStripMenuItem
+    Friend WithEvents ToolStripSeparator20 As System.Windows.Forms.ToolStripSeparator
+    Friend WithEvents ProjPropsToolStripMenuItem As System.Windows.Forms.ToolStripMenuItem
+    Friend WithEvents prgSyncAudio As System.Windows.Forms.ToolStripProgressBar
+    Friend WithEvents lblSyncAudio As System.Windows.Forms.ToolStripLabel
+    Friend WithEvents BuyNowToolStripSeparator As System.Windows.Forms.ToolStripSeparator
+    Friend WithEvents BuyNowToolStripButton As System.Windows.Forms.ToolStripButton
+    Friend WithEvents UpdateToolStripButton As System.Windows.Forms.ToolStripButton
+    Friend WithEvents TimeSelectToolStripButton As ZMaestro.GraphiteStyle.GraphiteToolStripButton
+End Class
