@@ -8,7 +8,7 @@ Imports ZPixel
 Imports System.Threading
 Imports System.ComponentModel
 Imports System.IO
-Imports GraphiteStyle = ZMaestro.GraphiteStyle.GraphiteStyle
+Imports GraphiteStyle = GalneRia.GraphiteStyle.GraphiteStyle
 
 ''' <summary>
 ''' Editor for one AudioPart. It draws one waveform lane and one optional spectrum lane per channel,

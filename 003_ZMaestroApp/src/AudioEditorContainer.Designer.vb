@@ -45,31 +45,31 @@ Partial Class AudioEditorContainer
         Me.sclLeft = New ZMaestroApp.DecibelScale()
         Me.sclRight = New ZMaestroApp.DecibelScale()
         Me.timPart = New ZMaestroApp.TimeSlider()
-        Me.Label5 = New ZMaestro.GraphiteStyle.GraphiteLabel()
-        Me.Label6 = New ZMaestro.GraphiteStyle.GraphiteLabel()
-        Me.btnFadeApply = New ZMaestro.GraphiteStyle.GraphiteButton()
-        Me.lnkFadeBack = New ZMaestro.GraphiteStyle.GraphiteLinkLabel()
-        Me.Label4 = New ZMaestro.GraphiteStyle.GraphiteLabel()
-        Me.Label3 = New ZMaestro.GraphiteStyle.GraphiteLabel()
-        Me.Label2 = New ZMaestro.GraphiteStyle.GraphiteLabel()
-        Me.btnInsAud = New ZMaestro.GraphiteStyle.GraphiteButton()
-        Me.lnkInsAudBack = New ZMaestro.GraphiteStyle.GraphiteLinkLabel()
+        Me.Label5 = New GalneRia.GraphiteStyle.GraphiteLabel()
+        Me.Label6 = New GalneRia.GraphiteStyle.GraphiteLabel()
+        Me.btnFadeApply = New GalneRia.GraphiteStyle.GraphiteButton()
+        Me.lnkFadeBack = New GalneRia.GraphiteStyle.GraphiteLinkLabel()
+        Me.Label4 = New GalneRia.GraphiteStyle.GraphiteLabel()
+        Me.Label3 = New GalneRia.GraphiteStyle.GraphiteLabel()
+        Me.Label2 = New GalneRia.GraphiteStyle.GraphiteLabel()
+        Me.btnInsAud = New GalneRia.GraphiteStyle.GraphiteButton()
+        Me.lnkInsAudBack = New GalneRia.GraphiteStyle.GraphiteLinkLabel()
         Me.effectProps = New ZMaestroApp.AudioEffectPropSheet()
-        Me.lnkEffectsBack = New ZMaestro.GraphiteStyle.GraphiteLinkLabel()
-        Me.btnEffectApply = New ZMaestro.GraphiteStyle.GraphiteButton()
-        Me.lnkChanFlip = New ZMaestro.GraphiteStyle.GraphiteLinkLabel()
-        Me.lnkFade = New ZMaestro.GraphiteStyle.GraphiteLinkLabel()
-        Me.lnkEffect = New ZMaestro.GraphiteStyle.GraphiteLinkLabel()
-        Me.lnkExportFile = New ZMaestro.GraphiteStyle.GraphiteLinkLabel()
-        Me.lnkInsertBegin = New ZMaestro.GraphiteStyle.GraphiteLinkLabel()
-        Me.lnkInsertEnd = New ZMaestro.GraphiteStyle.GraphiteLinkLabel()
+        Me.lnkEffectsBack = New GalneRia.GraphiteStyle.GraphiteLinkLabel()
+        Me.btnEffectApply = New GalneRia.GraphiteStyle.GraphiteButton()
+        Me.lnkChanFlip = New GalneRia.GraphiteStyle.GraphiteLinkLabel()
+        Me.lnkFade = New GalneRia.GraphiteStyle.GraphiteLinkLabel()
+        Me.lnkEffect = New GalneRia.GraphiteStyle.GraphiteLinkLabel()
+        Me.lnkExportFile = New GalneRia.GraphiteStyle.GraphiteLinkLabel()
+        Me.lnkInsertBegin = New GalneRia.GraphiteStyle.GraphiteLinkLabel()
+        Me.lnkInsertEnd = New GalneRia.GraphiteStyle.GraphiteLinkLabel()
         Me.TasksHeadingControl = New ZMaestroApp.HeadingControl()
-        Me.Label1 = New ZMaestro.GraphiteStyle.GraphiteLabel()
-        Me.lblChannels = New ZMaestro.GraphiteStyle.GraphiteLabel()
-        Me.Label8 = New ZMaestro.GraphiteStyle.GraphiteLabel()
-        Me.lblSampleRate = New ZMaestro.GraphiteStyle.GraphiteLabel()
-        Me.Label7 = New ZMaestro.GraphiteStyle.GraphiteLabel()
-        Me.lblBits = New ZMaestro.GraphiteStyle.GraphiteLabel()
+        Me.Label1 = New GalneRia.GraphiteStyle.GraphiteLabel()
+        Me.lblChannels = New GalneRia.GraphiteStyle.GraphiteLabel()
+        Me.Label8 = New GalneRia.GraphiteStyle.GraphiteLabel()
+        Me.lblSampleRate = New GalneRia.GraphiteStyle.GraphiteLabel()
+        Me.Label7 = New GalneRia.GraphiteStyle.GraphiteLabel()
+        Me.lblBits = New GalneRia.GraphiteStyle.GraphiteLabel()
         Me.PropsHeadingControl = New ZMaestroApp.HeadingControl()
         Me.zoomBar = New ZMaestroApp.ZoomTrackBar()
         Me.MainSplitContainer.Panel1.SuspendLayout()
@@ -734,50 +734,50 @@ Partial Class AudioEditorContainer
     Friend WithEvents MainSplitContainer As System.Windows.Forms.SplitContainer
     Friend WithEvents effectPanel As System.Windows.Forms.Panel
     Friend WithEvents lstEffects As System.Windows.Forms.ListBox
-    Friend WithEvents lnkEffect As ZMaestro.GraphiteStyle.GraphiteLinkLabel
+    Friend WithEvents lnkEffect As GalneRia.GraphiteStyle.GraphiteLinkLabel
     Friend WithEvents Panel1 As System.Windows.Forms.Panel
-    Friend WithEvents btnEffectApply As ZMaestro.GraphiteStyle.GraphiteButton
-    Friend WithEvents lnkEffectsBack As ZMaestro.GraphiteStyle.GraphiteLinkLabel
-    Friend WithEvents lnkExportFile As ZMaestro.GraphiteStyle.GraphiteLinkLabel
+    Friend WithEvents btnEffectApply As GalneRia.GraphiteStyle.GraphiteButton
+    Friend WithEvents lnkEffectsBack As GalneRia.GraphiteStyle.GraphiteLinkLabel
+    Friend WithEvents lnkExportFile As GalneRia.GraphiteStyle.GraphiteLinkLabel
     Friend WithEvents effectProps As AudioEffectPropSheet
-    Friend WithEvents lnkInsertBegin As ZMaestro.GraphiteStyle.GraphiteLinkLabel
-    Friend WithEvents lnkInsertEnd As ZMaestro.GraphiteStyle.GraphiteLinkLabel
+    Friend WithEvents lnkInsertBegin As GalneRia.GraphiteStyle.GraphiteLinkLabel
+    Friend WithEvents lnkInsertEnd As GalneRia.GraphiteStyle.GraphiteLinkLabel
     Friend WithEvents pnlInsAud As System.Windows.Forms.Panel
-    Friend WithEvents Label3 As ZMaestro.GraphiteStyle.GraphiteLabel
+    Friend WithEvents Label3 As GalneRia.GraphiteStyle.GraphiteLabel
     Friend WithEvents numInsAud As System.Windows.Forms.NumericUpDown
-    Friend WithEvents Label2 As ZMaestro.GraphiteStyle.GraphiteLabel
-    Friend WithEvents btnInsAud As ZMaestro.GraphiteStyle.GraphiteButton
-    Friend WithEvents lnkInsAudBack As ZMaestro.GraphiteStyle.GraphiteLinkLabel
-    Friend WithEvents Label4 As ZMaestro.GraphiteStyle.GraphiteLabel
+    Friend WithEvents Label2 As GalneRia.GraphiteStyle.GraphiteLabel
+    Friend WithEvents btnInsAud As GalneRia.GraphiteStyle.GraphiteButton
+    Friend WithEvents lnkInsAudBack As GalneRia.GraphiteStyle.GraphiteLinkLabel
+    Friend WithEvents Label4 As GalneRia.GraphiteStyle.GraphiteLabel
     Friend WithEvents sclRight As ZMaestroApp.DecibelScale
     Friend WithEvents pnlApplyFade As System.Windows.Forms.Panel
     Friend WithEvents radFadeOut As System.Windows.Forms.RadioButton
     Friend WithEvents radFadeIn As System.Windows.Forms.RadioButton
-    Friend WithEvents Label6 As ZMaestro.GraphiteStyle.GraphiteLabel
-    Friend WithEvents btnFadeApply As ZMaestro.GraphiteStyle.GraphiteButton
-    Friend WithEvents lnkFadeBack As ZMaestro.GraphiteStyle.GraphiteLinkLabel
+    Friend WithEvents Label6 As GalneRia.GraphiteStyle.GraphiteLabel
+    Friend WithEvents btnFadeApply As GalneRia.GraphiteStyle.GraphiteButton
+    Friend WithEvents lnkFadeBack As GalneRia.GraphiteStyle.GraphiteLinkLabel
     Friend WithEvents FadeToolStrip As System.Windows.Forms.ToolStrip
     Friend WithEvents ToolStripButton1 As System.Windows.Forms.ToolStripButton
     Friend WithEvents ToolStripButton2 As System.Windows.Forms.ToolStripButton
     Friend WithEvents ToolStripButton3 As System.Windows.Forms.ToolStripButton
     Friend WithEvents ToolStripButton4 As System.Windows.Forms.ToolStripButton
     Friend WithEvents pnlTasks As System.Windows.Forms.Panel
-    Friend WithEvents lnkFade As ZMaestro.GraphiteStyle.GraphiteLinkLabel
-    Friend WithEvents Label5 As ZMaestro.GraphiteStyle.GraphiteLabel
-    Friend WithEvents lnkChanFlip As ZMaestro.GraphiteStyle.GraphiteLinkLabel
+    Friend WithEvents lnkFade As GalneRia.GraphiteStyle.GraphiteLinkLabel
+    Friend WithEvents Label5 As GalneRia.GraphiteStyle.GraphiteLabel
+    Friend WithEvents lnkChanFlip As GalneRia.GraphiteStyle.GraphiteLinkLabel
     Friend WithEvents sclLeft As ZMaestroApp.DecibelScale
     Friend WithEvents ToolsPanel As System.Windows.Forms.Panel
     Friend WithEvents TasksHeadingControl As ZMaestroApp.HeadingControl
     Friend WithEvents PropsHeadingControl As ZMaestroApp.HeadingControl
     Friend WithEvents PropsPanel As System.Windows.Forms.Panel
-    Friend WithEvents lblChannels As ZMaestro.GraphiteStyle.GraphiteLabel
-    Friend WithEvents Label8 As ZMaestro.GraphiteStyle.GraphiteLabel
-    Friend WithEvents lblSampleRate As ZMaestro.GraphiteStyle.GraphiteLabel
-    Friend WithEvents Label1 As ZMaestro.GraphiteStyle.GraphiteLabel
+    Friend WithEvents lblChannels As GalneRia.GraphiteStyle.GraphiteLabel
+    Friend WithEvents Label8 As GalneRia.GraphiteStyle.GraphiteLabel
+    Friend WithEvents lblSampleRate As GalneRia.GraphiteStyle.GraphiteLabel
+    Friend WithEvents Label1 As GalneRia.GraphiteStyle.GraphiteLabel
     Friend WithEvents SideSplitContainer As System.Windows.Forms.SplitContainer
     Friend WithEvents TableLayoutPanel1 As System.Windows.Forms.TableLayoutPanel
-    Friend WithEvents Label7 As ZMaestro.GraphiteStyle.GraphiteLabel
-    Friend WithEvents lblBits As ZMaestro.GraphiteStyle.GraphiteLabel
+    Friend WithEvents Label7 As GalneRia.GraphiteStyle.GraphiteLabel
+    Friend WithEvents lblBits As GalneRia.GraphiteStyle.GraphiteLabel
     Friend WithEvents zoomBar As ZMaestroApp.ZoomTrackBar
     Friend WithEvents timPart As ZMaestroApp.TimeSlider
 

@@ -1,7 +1,7 @@
 Imports System.Collections.ObjectModel
 Imports ZMaestro.DOM
 Imports ZMaestro.Codecs
-Imports ZMaestro.GraphiteStyle
+Imports GalneRia.GraphiteStyle
 Imports ZMaestro.AudioEffects
 Imports ZMaestro.Progress
 Imports Microsoft.WindowsAPICodePack.Dialogs

@@ -22,12 +22,12 @@ Partial Class AudioEffectPropSheet
     'Do not modify it using the code editor.
     <System.Diagnostics.DebuggerStepThrough()> _
     Private Sub InitializeComponent()
-        Me.GroupBox1 = New ZMaestro.GraphiteStyle.GraphiteGroupBox()
+        Me.GroupBox1 = New GalneRia.GraphiteStyle.GraphiteGroupBox()
         Me.Panel1 = New System.Windows.Forms.Panel()
         Me.SplitContainer1 = New System.Windows.Forms.SplitContainer()
-        Me.GroupBox2 = New ZMaestro.GraphiteStyle.GraphiteGroupBox()
-        Me.lblDescription = New ZMaestro.GraphiteStyle.GraphiteLabel()
-        Me.Label1 = New ZMaestro.GraphiteStyle.GraphiteLabel()
+        Me.GroupBox2 = New GalneRia.GraphiteStyle.GraphiteGroupBox()
+        Me.lblDescription = New GalneRia.GraphiteStyle.GraphiteLabel()
+        Me.Label1 = New GalneRia.GraphiteStyle.GraphiteLabel()
         Me.GroupBox1.SuspendLayout()
         Me.SplitContainer1.Panel1.SuspendLayout()
         Me.SplitContainer1.Panel2.SuspendLayout()
@@ -120,11 +120,11 @@ Partial Class AudioEffectPropSheet
         Me.ResumeLayout(False)
 
     End Sub
-    Friend WithEvents GroupBox1 As ZMaestro.GraphiteStyle.GraphiteGroupBox
+    Friend WithEvents GroupBox1 As GalneRia.GraphiteStyle.GraphiteGroupBox
     Friend WithEvents Panel1 As System.Windows.Forms.Panel
     Friend WithEvents SplitContainer1 As System.Windows.Forms.SplitContainer
-    Friend WithEvents GroupBox2 As ZMaestro.GraphiteStyle.GraphiteGroupBox
-    Friend WithEvents lblDescription As ZMaestro.GraphiteStyle.GraphiteLabel
-    Friend WithEvents Label1 As ZMaestro.GraphiteStyle.GraphiteLabel
+    Friend WithEvents GroupBox2 As GalneRia.GraphiteStyle.GraphiteGroupBox
+    Friend WithEvents lblDescription As GalneRia.GraphiteStyle.GraphiteLabel
+    Friend WithEvents Label1 As GalneRia.GraphiteStyle.GraphiteLabel
 
 End Class

@@ -1,5 +1,5 @@
 Imports ZPixel
-Imports ZMaestro.GraphiteStyle.GraphiteStyle
+Imports GalneRia.GraphiteStyle.GraphiteStyle
 
 Public Class BubbleControl
     Inherits LayeredForm

@@ -1,4 +1,4 @@
-Imports ZMaestro.GraphiteStyle
+Imports GalneRia.GraphiteStyle
 
 ''' <summary>
 ''' Toolbar button drawn in the GraphiteStyle look. With CheckOnClick set, each click toggles
@@ -88,18 +88,18 @@ Public Class ControlButton
         End Select
 
         If HorizontalType = HorizontalControlType.Center Then
-            ZMaestro.GraphiteStyle.GraphiteStyle.DrawButton(e.Graphics, Rectangle.FromLTRB(CInt(x1), CInt(y1), CInt(x2), CInt(y2)), state)
+            GalneRia.GraphiteStyle.GraphiteStyle.DrawButton(e.Graphics, Rectangle.FromLTRB(CInt(x1), CInt(y1), CInt(x2), CInt(y2)), state)
         ElseIf HorizontalType = HorizontalControlType.Free Then
-            ZMaestro.GraphiteStyle.GraphiteStyle.DrawSquaredButton(e.Graphics, Rectangle.FromLTRB(CInt(x1), CInt(y1), CInt(x2), CInt(y2)), state)
+            GalneRia.GraphiteStyle.GraphiteStyle.DrawSquaredButton(e.Graphics, Rectangle.FromLTRB(CInt(x1), CInt(y1), CInt(x2), CInt(y2)), state)
         Else
             ' Left and Right draw each half with a different shape. Right uses the rounded style
             ' on the left half and the squared style on the right half; Left is the reverse.
             Dim clip As Region = e.Graphics.Clip
             e.Graphics.SetClip(New Rectangle(0, 0, Width \ 2, Height), Drawing2D.CombineMode.Intersect)
             If HorizontalType = HorizontalControlType.Right Then
-                ZMaestro.GraphiteStyle.GraphiteStyle.DrawButton(e.Graphics, Rectangle.FromLTRB(CInt(x1), CInt(y1), CInt(x2), CInt(y2)), state)
+                GalneRia.GraphiteStyle.GraphiteStyle.DrawButton(e.Graphics, Rectangle.FromLTRB(CInt(x1), CInt(y1), CInt(x2), CInt(y2)), state)
             Else
-                ZMaestro.GraphiteStyle.GraphiteStyle.DrawSquaredButton(e.Graphics, Rectangle.FromLTRB(CInt(x1), CInt(y1), CInt(x2), CInt(y2)), state)
+                GalneRia.GraphiteStyle.GraphiteStyle.DrawSquaredButton(e.Graphics, Rectangle.FromLTRB(CInt(x1), CInt(y1), CInt(x2), CInt(y2)), state)
             End If
             ' The saved clip must be restored before the second SetClip. Intersecting while the
             ' left-half clip is still active would leave nothing to draw.
@@ -107,9 +107,9 @@ Public Class ControlButton
 
             e.Graphics.SetClip(New Rectangle(Width \ 2, 0, Width \ 2, Height), Drawing2D.CombineMode.Intersect)
             If HorizontalType = HorizontalControlType.Right Then
-                ZMaestro.GraphiteStyle.GraphiteStyle.DrawSquaredButton(e.Graphics, Rectangle.FromLTRB(CInt(x1), CInt(y1), CInt(x2), CInt(y2)), state)
+                GalneRia.GraphiteStyle.GraphiteStyle.DrawSquaredButton(e.Graphics, Rectangle.FromLTRB(CInt(x1), CInt(y1), CInt(x2), CInt(y2)), state)
             Else
-                ZMaestro.GraphiteStyle.GraphiteStyle.DrawButton(e.Graphics, Rectangle.FromLTRB(CInt(x1), CInt(y1), CInt(x2), CInt(y2)), state)
+                GalneRia.GraphiteStyle.GraphiteStyle.DrawButton(e.Graphics, Rectangle.FromLTRB(CInt(x1), CInt(y1), CInt(x2), CInt(y2)), state)
             End If
             e.Graphics.Clip = clip
         End If
@@ -119,7 +119,7 @@ Public Class ControlButton
             ' 16 px image gives x = 4. A larger image is cut off at the control's edges.
             Dim r As New Rectangle(CInt(Me.Width / 2 - Me.Image.Width / 2), CInt(Me.Height / 2 - Me.Image.Height / 2), Me.Image.Width, Me.Image.Height)
             If Monochrome Then
-                ZMaestro.GraphiteStyle.GraphiteStyle.DrawImage(e.Graphics, Image, r, True, True)
+                GalneRia.GraphiteStyle.GraphiteStyle.DrawImage(e.Graphics, Image, r, True, True)
             Else
                 e.Graphics.DrawImage(Image, r)
             End If
@@ -162,11 +162,11 @@ Public Class ControlButton
     End Sub
 
 
-    Public Property HorizontalType() As ZMaestro.GraphiteStyle.HorizontalControlType
+    Public Property HorizontalType() As GalneRia.GraphiteStyle.HorizontalControlType
         Get
             Return _horType
         End Get
-        Set(ByVal value As ZMaestro.GraphiteStyle.HorizontalControlType)
+        Set(ByVal value As GalneRia.GraphiteStyle.HorizontalControlType)
             _horType = value
         End Set
     End Property

@@ -274,9 +274,9 @@ Public MustInherit Class CustomScrollableControl
             ' _panStart is stored in screen coordinates.
             Dim p As Point = PointToClient(_panStart)
             Dim r As Rectangle = New Rectangle(p.X - 20, p.Y - 20, 40, 40)
-            gr.FillEllipse(New SolidBrush(Color.FromArgb(127, ZMaestro.GraphiteStyle.GraphiteStyle.TextColor)), r)
-            gr.DrawEllipse(New Pen(ZMaestro.GraphiteStyle.GraphiteStyle.TextColor, 2), r)
-            Dim p2 As New Pen(ZMaestro.GraphiteStyle.GraphiteStyle.TextColor, 3)
+            gr.FillEllipse(New SolidBrush(Color.FromArgb(127, GalneRia.GraphiteStyle.GraphiteStyle.TextColor)), r)
+            gr.DrawEllipse(New Pen(GalneRia.GraphiteStyle.GraphiteStyle.TextColor, 2), r)
+            Dim p2 As New Pen(GalneRia.GraphiteStyle.GraphiteStyle.TextColor, 3)
             p2.StartCap = LineCap.ArrowAnchor
             p2.EndCap = LineCap.ArrowAnchor
             gr.DrawLine(p2, p.X, p.Y - 15, p.X, p.Y + 15)

@@ -202,9 +202,9 @@ Public Class CustomScrollbar
 
 
     Private Sub DrawArrowButton(ByVal gr As Graphics, ByVal r As Rectangle, ByVal arrowDirection As Direction, ByVal state As ButtonState)
-        ZMaestro.GraphiteStyle.GraphiteStyle.DrawButton(gr, r, state)
+        GalneRia.GraphiteStyle.GraphiteStyle.DrawButton(gr, r, state)
 
-        Dim p As New Pen(ZMaestro.GraphiteStyle.GraphiteStyle.LineColor)
+        Dim p As New Pen(GalneRia.GraphiteStyle.GraphiteStyle.LineColor)
 
         Dim cx As Integer = r.X + r.Width \ 2
         Dim cy As Integer = r.Y + r.Height \ 2
@@ -222,7 +222,7 @@ Public Class CustomScrollbar
     End Sub
 
     Private Sub DrawThumb(ByVal gr As Graphics, ByVal r As Rectangle, ByVal thumbOrientation As System.Windows.Forms.Orientation, ByVal state As ButtonState)
-        ZMaestro.GraphiteStyle.GraphiteStyle.DrawButton(gr, r, state)
+        GalneRia.GraphiteStyle.GraphiteStyle.DrawButton(gr, r, state)
     End Sub
 
     Private hovering As ScrollBarPart = ScrollBarPart.None

@@ -1,4 +1,4 @@
-Imports ZMaestro.GraphiteStyle
+Imports GalneRia.GraphiteStyle
 
 ''' <summary>
 ''' Ruler beside the editor. The top WaveformHeight pixels are split evenly into one decibel scale

@@ -78,7 +78,7 @@ Public Class DrumEditor
                                                           (Me.EditorHeight / Me.GetPitches() * i), _
                                                           Math.Max(CType(Me, ScrollableControl).AutoScrollMinSize.Width, Me.Width), _
                                                           Me.EditorHeight / Me.GetPitches())
-                    e.Graphics.FillRectangle(New SolidBrush(Drawing.Color.FromArgb(128, ZMaestro.GraphiteStyle.GraphiteStyle.GetColor(0.3))), rect)
+                    e.Graphics.FillRectangle(New SolidBrush(Drawing.Color.FromArgb(128, GalneRia.GraphiteStyle.GraphiteStyle.GetColor(0.3))), rect)
             End Select
         Next
     End Sub

@@ -1,5 +1,5 @@
 Partial Class MainForm
-    Inherits ZMaestro.GraphiteStyle.GraphiteForm
+    Inherits GalneRia.GraphiteStyle.GraphiteForm
 
 #Region "Windows Form Designer generated code"
 

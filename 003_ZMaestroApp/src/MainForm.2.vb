@@ -1,7 +1,7 @@
 Option Strict On
 Imports ZMaestro.Playback
 Imports ZMaestro
-Imports ZMaestro.GraphiteStyle
+Imports GalneRia.GraphiteStyle
 
 Partial Public Class MainForm
     Inherits GraphiteForm
@@ -146,7 +146,7 @@ Partial Public Class MainForm
             My.Settings.BottomPanelHeight = BottomPanel.Height
         End If
 
-        BackColor = ZMaestro.GraphiteStyle.GraphiteStyle.GetColor(0)
+        BackColor = GalneRia.GraphiteStyle.GraphiteStyle.GetColor(0)
         CustomScrollableControl.SetupContainer(trkView)
         CustomScrollableControl.SetupContainer(rollEditor)
         CustomScrollableControl.SetupContainer(drumEditor)

@@ -1,5 +1,5 @@
 Partial Class MainForm
-    Inherits ZMaestro.GraphiteStyle.GraphiteForm
+    Inherits GalneRia.GraphiteStyle.GraphiteForm
 
     Friend WithEvents ofdOpen As System.Windows.Forms.OpenFileDialog
     Friend WithEvents sfdSave As System.Windows.Forms.SaveFileDialog

@@ -1,6 +1,6 @@
 Imports ZMaestro
 Imports ZMaestro.DOM
-Imports ZMaestro.GraphiteStyle
+Imports GalneRia.GraphiteStyle
 Imports ZMaestro.Codecs
 Imports System.ComponentModel
 Imports ZMaestro.Progress

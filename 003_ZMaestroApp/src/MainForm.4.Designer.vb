@@ -1,5 +1,5 @@
 Partial Class MainForm
-    Inherits ZMaestro.GraphiteStyle.GraphiteForm
+    Inherits GalneRia.GraphiteStyle.GraphiteForm
 
     Friend WithEvents CheckForUpdatesToolStripMenuItem As System.Windows.Forms.ToolStripMenuItem
     Friend WithEvents SampleProjectsToolStripMenuItem As System.Windows.Forms.ToolStripMenuItem
@@ -51,5 +51,5 @@ Partial Class MainForm
     Friend WithEvents BuyNowToolStripSeparator As System.Windows.Forms.ToolStripSeparator
     Friend WithEvents BuyNowToolStripButton As System.Windows.Forms.ToolStripButton
     Friend WithEvents UpdateToolStripButton As System.Windows.Forms.ToolStripButton
-    Friend WithEvents TimeSelectToolStripButton As ZMaestro.GraphiteStyle.GraphiteToolStripButton
+    Friend WithEvents TimeSelectToolStripButton As GalneRia.GraphiteStyle.GraphiteToolStripButton
 End Class

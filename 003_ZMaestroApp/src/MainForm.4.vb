@@ -2,7 +2,7 @@ Imports ZMaestro.DOM
 Imports System.ComponentModel
 Imports System.IO
 Imports System.Reflection
-Imports ZMaestro.GraphiteStyle
+Imports GalneRia.GraphiteStyle
 Imports ZMaestro.Codecs
 Imports ZSpeed = ZMaestro.DOM.Speed
 Imports ZSpeed.ProjectExtensions

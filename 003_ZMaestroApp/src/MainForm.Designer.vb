@@ -1,5 +1,5 @@
 Partial Class MainForm
-    Inherits ZMaestro.GraphiteStyle.GraphiteForm
+    Inherits GalneRia.GraphiteStyle.GraphiteForm
 
     'NOTE: The following procedure is required by the Windows Form Designer
     'It can be modified using the Windows Form Designer.  
@@ -153,10 +153,10 @@ Partial Class MainForm
         Me.PasteTrackToolStripMenuItem = New System.Windows.Forms.ToolStripMenuItem
         Me.ToolStripSeparator20 = New System.Windows.Forms.ToolStripSeparator
         Me.ProjPropsToolStripMenuItem = New System.Windows.Forms.ToolStripMenuItem
-        Me.TimeSelectToolStripButton = New ZMaestro.GraphiteStyle.GraphiteToolStripButton
-        Me.FreqSelectToolStripButton = New ZMaestro.GraphiteStyle.GraphiteToolStripButton
-        Me.RectSelectToolStripButton = New ZMaestro.GraphiteStyle.GraphiteToolStripButton
-        Me.LassoSelectToolStripButton = New ZMaestro.GraphiteStyle.GraphiteToolStripButton
+        Me.TimeSelectToolStripButton = New GalneRia.GraphiteStyle.GraphiteToolStripButton
+        Me.FreqSelectToolStripButton = New GalneRia.GraphiteStyle.GraphiteToolStripButton
+        Me.RectSelectToolStripButton = New GalneRia.GraphiteStyle.GraphiteToolStripButton
+        Me.LassoSelectToolStripButton = New GalneRia.GraphiteStyle.GraphiteToolStripButton
         Me.MainToolStripContainer.ContentPanel.SuspendLayout()
         Me.MainToolStripContainer.TopToolStripPanel.SuspendLayout()
         Me.MainToolStripContainer.SuspendLayout()

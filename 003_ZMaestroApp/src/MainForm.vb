@@ -1,6 +1,6 @@
 <Global.Microsoft.VisualBasic.CompilerServices.DesignerGenerated()> _
 Partial Public Class MainForm
-    Inherits ZMaestro.GraphiteStyle.GraphiteForm
+    Inherits GalneRia.GraphiteStyle.GraphiteForm
 
     'Form overrides dispose to clean up the component list.
     <System.Diagnostics.DebuggerNonUserCode()> _
@@ -20,9 +20,9 @@ Partial Public Class MainForm
     'Required by the Windows Form Designer
     Private components As System.ComponentModel.IContainer
 
-    Friend WithEvents FreqSelectToolStripButton As ZMaestro.GraphiteStyle.GraphiteToolStripButton
-    Friend WithEvents RectSelectToolStripButton As ZMaestro.GraphiteStyle.GraphiteToolStripButton
-    Friend WithEvents LassoSelectToolStripButton As ZMaestro.GraphiteStyle.GraphiteToolStripButton
+    Friend WithEvents FreqSelectToolStripButton As GalneRia.GraphiteStyle.GraphiteToolStripButton
+    Friend WithEvents RectSelectToolStripButton As GalneRia.GraphiteStyle.GraphiteToolStripButton
+    Friend WithEvents LassoSelectToolStripButton As GalneRia.GraphiteStyle.GraphiteToolStripButton
 
     'Library instances
     Dim defSF As String

@@ -197,9 +197,9 @@ Public Class PlayControlStrip
     Dim startSender As Control
 
     Private Sub PlayControlStrip_Paint(ByVal sender As Object, ByVal e As System.Windows.Forms.PaintEventArgs) Handles MyBase.Paint
-        e.Graphics.Clear(ZMaestro.GraphiteStyle.GraphiteStyle.GetColor(0))
-        e.Graphics.DrawRectangle(New Pen(ZMaestro.GraphiteStyle.GraphiteStyle.LineColor), New Rectangle(0, 0, Me.Width - 1, Me.Height))
-        e.Graphics.DrawRectangle(New Pen(ZMaestro.GraphiteStyle.GraphiteStyle.LineShadow), New Rectangle(1, 1, Me.Width - 3, Me.Height - 2))
+        e.Graphics.Clear(GalneRia.GraphiteStyle.GraphiteStyle.GetColor(0))
+        e.Graphics.DrawRectangle(New Pen(GalneRia.GraphiteStyle.GraphiteStyle.LineColor), New Rectangle(0, 0, Me.Width - 1, Me.Height))
+        e.Graphics.DrawRectangle(New Pen(GalneRia.GraphiteStyle.GraphiteStyle.LineShadow), New Rectangle(1, 1, Me.Width - 3, Me.Height - 2))
     End Sub
 
     ''' <summary>

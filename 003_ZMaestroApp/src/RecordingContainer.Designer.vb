@@ -24,12 +24,12 @@ Partial Class RecordingContainer
     Private Sub InitializeComponent()
         Me.SplitContainer1 = New System.Windows.Forms.SplitContainer()
         Me.TableLayoutPanel1 = New System.Windows.Forms.TableLayoutPanel()
-        Me.GraphiteLabel2 = New ZMaestro.GraphiteStyle.GraphiteLabel()
-        Me.GraphiteLabel3 = New ZMaestro.GraphiteStyle.GraphiteLabel()
-        Me.lblStart = New ZMaestro.GraphiteStyle.GraphiteLabel()
-        Me.lblTime = New ZMaestro.GraphiteStyle.GraphiteLabel()
+        Me.GraphiteLabel2 = New GalneRia.GraphiteStyle.GraphiteLabel()
+        Me.GraphiteLabel3 = New GalneRia.GraphiteStyle.GraphiteLabel()
+        Me.lblStart = New GalneRia.GraphiteStyle.GraphiteLabel()
+        Me.lblTime = New GalneRia.GraphiteStyle.GraphiteLabel()
         Me.HeadingControl1 = New HeadingControl()
-        Me.GraphitePanel1 = New ZMaestro.GraphiteStyle.GraphitePanel()
+        Me.GraphitePanel1 = New GalneRia.GraphiteStyle.GraphitePanel()
         Me.FlowLayoutPanel1 = New System.Windows.Forms.FlowLayoutPanel()
         Me.SplitContainer1.Panel1.SuspendLayout()
         Me.SplitContainer1.Panel2.SuspendLayout()
@@ -133,7 +133,7 @@ Partial Class RecordingContainer
         'GraphitePanel1
         '
         Me.GraphitePanel1.Controls.Add(Me.FlowLayoutPanel1)
-        Me.GraphitePanel1.DisplayMode = ZMaestro.GraphiteStyle.GraphiteBorderStyle.WorkspaceInactive
+        Me.GraphitePanel1.DisplayMode = GalneRia.GraphiteStyle.GraphiteBorderStyle.WorkspaceInactive
         Me.GraphitePanel1.Dock = System.Windows.Forms.DockStyle.Fill
         Me.GraphitePanel1.Location = New System.Drawing.Point(0, 0)
         Me.GraphitePanel1.Name = "GraphitePanel1"
@@ -170,10 +170,10 @@ Partial Class RecordingContainer
     Friend WithEvents FlowLayoutPanel1 As System.Windows.Forms.FlowLayoutPanel
     Friend WithEvents SplitContainer1 As System.Windows.Forms.SplitContainer
     Friend WithEvents TableLayoutPanel1 As System.Windows.Forms.TableLayoutPanel
-    Friend WithEvents GraphiteLabel2 As ZMaestro.GraphiteStyle.GraphiteLabel
-    Friend WithEvents GraphiteLabel3 As ZMaestro.GraphiteStyle.GraphiteLabel
-    Friend WithEvents lblStart As ZMaestro.GraphiteStyle.GraphiteLabel
-    Friend WithEvents lblTime As ZMaestro.GraphiteStyle.GraphiteLabel
+    Friend WithEvents GraphiteLabel2 As GalneRia.GraphiteStyle.GraphiteLabel
+    Friend WithEvents GraphiteLabel3 As GalneRia.GraphiteStyle.GraphiteLabel
+    Friend WithEvents lblStart As GalneRia.GraphiteStyle.GraphiteLabel
+    Friend WithEvents lblTime As GalneRia.GraphiteStyle.GraphiteLabel
     Friend WithEvents HeadingControl1 As HeadingControl
-    Friend WithEvents GraphitePanel1 As ZMaestro.GraphiteStyle.GraphitePanel
+    Friend WithEvents GraphitePanel1 As GalneRia.GraphiteStyle.GraphitePanel
 End Class

@@ -1,6 +1,6 @@
 <Global.Microsoft.VisualBasic.CompilerServices.DesignerGenerated()> _
 Partial Class SoundFontForm
-    Inherits ZMaestro.GraphiteStyle.GraphiteForm
+    Inherits GalneRia.GraphiteStyle.GraphiteForm
 
     'Form overrides dispose to clean up the component list.
     <System.Diagnostics.DebuggerNonUserCode()> _
@@ -24,10 +24,10 @@ Partial Class SoundFontForm
     Private Sub InitializeComponent()
         Me.components = New System.ComponentModel.Container()
         Dim resources As System.ComponentModel.ComponentResourceManager = New System.ComponentModel.ComponentResourceManager(GetType(SoundFontForm))
-        Me.btnOK = New ZMaestro.GraphiteStyle.GraphiteButton()
+        Me.btnOK = New GalneRia.GraphiteStyle.GraphiteButton()
         Me.ofdSF = New System.Windows.Forms.OpenFileDialog()
         Me.HelpProvider1 = New System.Windows.Forms.HelpProvider()
-        Me.btnCancel = New ZMaestro.GraphiteStyle.GraphiteButton()
+        Me.btnCancel = New GalneRia.GraphiteStyle.GraphiteButton()
         Me.Panel1 = New System.Windows.Forms.Panel()
         Me.btnFolder = New ZMaestroApp.ControlButton()
         Me.btnAdd = New ZMaestroApp.ControlButton()
@@ -42,13 +42,13 @@ Partial Class SoundFontForm
         Me.SplitContainer1 = New System.Windows.Forms.SplitContainer()
         Me.btnUp = New ZMaestroApp.ControlButton()
         Me.btnDown = New ZMaestroApp.ControlButton()
-        Me.GraphitePanel1 = New ZMaestro.GraphiteStyle.GraphitePanel()
+        Me.GraphitePanel1 = New GalneRia.GraphiteStyle.GraphitePanel()
         Me.PictureBox1 = New System.Windows.Forms.PictureBox()
         Me.FlowLayoutPanel1 = New System.Windows.Forms.FlowLayoutPanel()
-        Me.lblName = New ZMaestro.GraphiteStyle.GraphiteLabel()
-        Me.lblSize = New ZMaestro.GraphiteStyle.GraphiteLabel()
-        Me.lblAuthor = New ZMaestro.GraphiteStyle.GraphiteLabel()
-        Me.lblCopyright = New ZMaestro.GraphiteStyle.GraphiteLabel()
+        Me.lblName = New GalneRia.GraphiteStyle.GraphiteLabel()
+        Me.lblSize = New GalneRia.GraphiteStyle.GraphiteLabel()
+        Me.lblAuthor = New GalneRia.GraphiteStyle.GraphiteLabel()
+        Me.lblCopyright = New GalneRia.GraphiteStyle.GraphiteLabel()
         Me.SoundFontMenu = New System.Windows.Forms.ContextMenuStrip(Me.components)
         Me.OpenContainingFolderToolStripMenuItem = New System.Windows.Forms.ToolStripMenuItem()
         Me.PropertiesToolStripMenuItem = New System.Windows.Forms.ToolStripMenuItem()
@@ -94,7 +94,7 @@ Partial Class SoundFontForm
         resources.ApplyResources(Me.btnFolder, "btnFolder")
         Me.btnFolder.Checked = False
         Me.btnFolder.CheckOnClick = False
-        Me.btnFolder.HorizontalType = ZMaestro.GraphiteStyle.HorizontalControlType.Popup
+        Me.btnFolder.HorizontalType = GalneRia.GraphiteStyle.HorizontalControlType.Popup
         Me.btnFolder.Image = My.Resources.Resources.folder_open_16
         Me.btnFolder.Monochrome = False
         Me.btnFolder.Name = "btnFolder"
@@ -106,7 +106,7 @@ Partial Class SoundFontForm
         resources.ApplyResources(Me.btnAdd, "btnAdd")
         Me.btnAdd.Checked = False
         Me.btnAdd.CheckOnClick = False
-        Me.btnAdd.HorizontalType = ZMaestro.GraphiteStyle.HorizontalControlType.Popup
+        Me.btnAdd.HorizontalType = GalneRia.GraphiteStyle.HorizontalControlType.Popup
         Me.btnAdd.Image = My.Resources.Resources.arrow_forward_16
         Me.btnAdd.Monochrome = False
         Me.btnAdd.Name = "btnAdd"
@@ -118,7 +118,7 @@ Partial Class SoundFontForm
         resources.ApplyResources(Me.btnRemove, "btnRemove")
         Me.btnRemove.Checked = False
         Me.btnRemove.CheckOnClick = False
-        Me.btnRemove.HorizontalType = ZMaestro.GraphiteStyle.HorizontalControlType.Popup
+        Me.btnRemove.HorizontalType = GalneRia.GraphiteStyle.HorizontalControlType.Popup
         Me.btnRemove.Image = My.Resources.Resources.delete_16
         Me.btnRemove.Monochrome = False
         Me.btnRemove.Name = "btnRemove"
@@ -209,7 +209,7 @@ Partial Class SoundFontForm
         resources.ApplyResources(Me.btnUp, "btnUp")
         Me.btnUp.Checked = False
         Me.btnUp.CheckOnClick = False
-        Me.btnUp.HorizontalType = ZMaestro.GraphiteStyle.HorizontalControlType.Popup
+        Me.btnUp.HorizontalType = GalneRia.GraphiteStyle.HorizontalControlType.Popup
         Me.btnUp.Image = My.Resources.Resources.arrow_up_16
         Me.btnUp.Monochrome = False
         Me.btnUp.Name = "btnUp"
@@ -221,7 +221,7 @@ Partial Class SoundFontForm
         resources.ApplyResources(Me.btnDown, "btnDown")
         Me.btnDown.Checked = False
         Me.btnDown.CheckOnClick = False
-        Me.btnDown.HorizontalType = ZMaestro.GraphiteStyle.HorizontalControlType.Popup
+        Me.btnDown.HorizontalType = GalneRia.GraphiteStyle.HorizontalControlType.Popup
         Me.btnDown.Image = My.Resources.Resources.arrow_down_16
         Me.btnDown.Monochrome = False
         Me.btnDown.Name = "btnDown"
@@ -232,7 +232,7 @@ Partial Class SoundFontForm
         resources.ApplyResources(Me.GraphitePanel1, "GraphitePanel1")
         Me.GraphitePanel1.Controls.Add(Me.PictureBox1)
         Me.GraphitePanel1.Controls.Add(Me.FlowLayoutPanel1)
-        Me.GraphitePanel1.DisplayMode = ZMaestro.GraphiteStyle.GraphiteBorderStyle.Panel
+        Me.GraphitePanel1.DisplayMode = GalneRia.GraphiteStyle.GraphiteBorderStyle.Panel
         Me.GraphitePanel1.Name = "GraphitePanel1"
         Me.HelpProvider1.SetShowHelp(Me.GraphitePanel1, CType(resources.GetObject("GraphitePanel1.ShowHelp"), Boolean))
         '
@@ -323,10 +323,10 @@ Partial Class SoundFontForm
         Me.ResumeLayout(False)
 
     End Sub
-    Friend WithEvents btnOK As ZMaestro.GraphiteStyle.GraphiteButton
+    Friend WithEvents btnOK As GalneRia.GraphiteStyle.GraphiteButton
     Friend WithEvents ofdSF As System.Windows.Forms.OpenFileDialog
     Friend WithEvents HelpProvider1 As System.Windows.Forms.HelpProvider
-    Friend WithEvents btnCancel As ZMaestro.GraphiteStyle.GraphiteButton
+    Friend WithEvents btnCancel As GalneRia.GraphiteStyle.GraphiteButton
     Friend WithEvents btnUp As ControlButton
     Friend WithEvents btnDown As ControlButton
     Friend WithEvents Panel1 As System.Windows.Forms.Panel
@@ -339,12 +339,12 @@ Partial Class SoundFontForm
     Friend WithEvents trvAvailable As System.Windows.Forms.TreeView
     Friend WithEvents imlSoundfonts As System.Windows.Forms.ImageList
     Friend WithEvents SplitContainer1 As System.Windows.Forms.SplitContainer
-    Friend WithEvents GraphitePanel1 As ZMaestro.GraphiteStyle.GraphitePanel
+    Friend WithEvents GraphitePanel1 As GalneRia.GraphiteStyle.GraphitePanel
     Friend WithEvents FlowLayoutPanel1 As System.Windows.Forms.FlowLayoutPanel
-    Friend WithEvents lblName As ZMaestro.GraphiteStyle.GraphiteLabel
-    Friend WithEvents lblAuthor As ZMaestro.GraphiteStyle.GraphiteLabel
-    Friend WithEvents lblCopyright As ZMaestro.GraphiteStyle.GraphiteLabel
-    Friend WithEvents lblSize As ZMaestro.GraphiteStyle.GraphiteLabel
+    Friend WithEvents lblName As GalneRia.GraphiteStyle.GraphiteLabel
+    Friend WithEvents lblAuthor As GalneRia.GraphiteStyle.GraphiteLabel
+    Friend WithEvents lblCopyright As GalneRia.GraphiteStyle.GraphiteLabel
+    Friend WithEvents lblSize As GalneRia.GraphiteStyle.GraphiteLabel
     Friend WithEvents PictureBox1 As System.Windows.Forms.PictureBox
     Friend WithEvents HeadingControl1 As ZMaestroApp.HeadingControl
     Friend WithEvents HeadingControl2 As ZMaestroApp.HeadingControl

@@ -1,5 +1,5 @@
 Imports ZMaestro.DOM
-Imports ZMaestro.GraphiteStyle
+Imports GalneRia.GraphiteStyle
 Imports System.Runtime.InteropServices
 Imports ZMaestro
 

@@ -1,5 +1,5 @@
 Imports System.Drawing.Drawing2D
-Imports ZMaestro.GraphiteStyle.GraphiteStyle
+Imports GalneRia.GraphiteStyle.GraphiteStyle
 
 ''' <summary>
 ''' Edits a ColorBlend through stop markers drawn along the top margin. The first and last stops can

@@ -1,5 +1,5 @@
 Imports System.Drawing.Drawing2D
-Imports ZMaestro.GraphiteStyle.GraphiteStyle
+Imports GalneRia.GraphiteStyle.GraphiteStyle
 Imports ZMaestro.DOM
 Imports ZMaestro.Playback
 

@@ -1,4 +1,4 @@
-Imports ZMaestro.GraphiteStyle
+Imports GalneRia.GraphiteStyle
 
 ''' <summary>
 ''' Timeline ruler. Positions are in bars, and one bar spans UnitSize pixels. Painting and mouse

@@ -1,6 +1,6 @@
 Imports ZMaestro
-Imports ZMaestro.GraphiteStyle
-Imports Graphite = ZMaestro.GraphiteStyle.GraphiteStyle
+Imports GalneRia.GraphiteStyle
+Imports Graphite = GalneRia.GraphiteStyle.GraphiteStyle
 Imports System.Drawing.Drawing2D
 Imports ZMaestro.DOM
 Imports ZMaestroApp.Rendering
@@ -444,7 +444,7 @@ Redraw:
 
     Protected Overrides Sub OnPaint(ByVal e As System.Windows.Forms.PaintEventArgs)
         MyBase.OnPaint(e)
-        e.Graphics.Clear(GraphiteStyle.GraphiteStyle.GetColor(0.1))
+        e.Graphics.Clear(GalneRia.GraphiteStyle.GraphiteStyle.GetColor(0.1))
 
 
         If Project Is Nothing = False Then

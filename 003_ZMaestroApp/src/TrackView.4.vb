@@ -1,7 +1,7 @@
 Imports ZMaestro.DOM
-Imports ZMaestro.GraphiteStyle
+Imports GalneRia.GraphiteStyle
 Imports System.Drawing.Drawing2D
-Imports ZMaestro.GraphiteStyle.GraphiteStyle
+Imports GalneRia.GraphiteStyle.GraphiteStyle
 
 Partial Public Class TrackView
     Inherits EditorBase

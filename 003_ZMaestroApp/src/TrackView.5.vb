@@ -57,10 +57,10 @@ Partial Public Class TrackView : Inherits EditorBase
             End If
         End If
         e.Graphics.FillPath(If(p.Selection.IsSelected, be.SelectedBrush, be.UnselectedBrush), path)
-        e.Graphics.DrawPath(New Pen(GraphiteStyle.GraphiteStyle.LineColor, 1.0F), path)
+        e.Graphics.DrawPath(New Pen(GalneRia.GraphiteStyle.GraphiteStyle.LineColor, 1.0F), path)
 
         '' Paint the header
-        Dim nxBrush As New Drawing2D.LinearGradientBrush(rect.Location, rect.Location + New Size(0, CornerRadius), GraphiteStyle.GraphiteStyle.GetColor(0.6), Color.Transparent)
+        Dim nxBrush As New Drawing2D.LinearGradientBrush(rect.Location, rect.Location + New Size(0, CornerRadius), GalneRia.GraphiteStyle.GraphiteStyle.GetColor(0.6), Color.Transparent)
         ' The clip is saved and restored so the header gradient stays within the top CornerRadius
         ' pixels.
         Dim nxClip As Region = e.Graphics.Clip

@@ -2,7 +2,7 @@ Imports System.Collections.ObjectModel
 Imports System.Drawing.Drawing2D
 Imports ZMaestro.Codecs
 Imports ZMaestro.DOM
-Imports ZMaestro.GraphiteStyle
+Imports GalneRia.GraphiteStyle
 Imports ZPixel
 
 Partial Public Class TrackView

@@ -15,7 +15,7 @@ Imports SlimDX.Direct2D
 Imports SlimDX.DXGI
 Imports SlimDX.Windows
 Imports ZPixel
-Imports ZMaestro.GraphiteStyle
+Imports GalneRia.GraphiteStyle
 
 Imports System.Security.Cryptography
 Imports Microsoft.WindowsAPICodePack.Taskbar

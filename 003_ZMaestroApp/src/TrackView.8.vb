@@ -1,5 +1,5 @@
 Imports ZMaestro.DOM
-Imports ZMaestro.GraphiteStyle
+Imports GalneRia.GraphiteStyle
 
 Partial Public Class TrackView
     Inherits EditorBase

@@ -1,7 +1,7 @@
 Imports System.ComponentModel
 Imports System.Runtime.InteropServices
 Imports System.Windows.Forms.VisualStyles.VisualStyleElement
-Imports GraphiteStyle
+Imports GalneRia.GraphiteStyle
 Imports System.Collections.ObjectModel
 Imports System.Drawing.Drawing2D
 Imports Microsoft.WindowsAPICodePack.Dialogs

@@ -1,4 +1,4 @@
-Imports ZMaestro.GraphiteStyle
+Imports GalneRia.GraphiteStyle
 
 ''' <summary>
 ''' Zoom slider. Value stays within Minimum and Maximum, 4 to 300 by default. The track starts _minX

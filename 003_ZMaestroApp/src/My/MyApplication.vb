@@ -1,7 +1,7 @@
 Imports System.IO
 Imports System.Xml.Serialization
 Imports System.Threading
-Imports ZMaestro.GraphiteStyle
+Imports GalneRia.GraphiteStyle
 Imports ZMaestro.Core
 Imports ZMaestro.Playback
 Imports System.Reflection
@@ -169,7 +169,7 @@ Partial Friend Class MyApplication
 
     Private Sub MyApplication_Startup(ByVal sender As Object, ByVal e As Microsoft.VisualBasic.ApplicationServices.StartupEventArgs) Handles Me.Startup
         System.Threading.Thread.CurrentThread.Name = "Z-Maestro Primary UI"
-        GraphiteStyle.GraphiteStyle.Provider = My.Settings
+        GalneRia.GraphiteStyle.GraphiteStyle.Provider = My.Settings
         FFTFactory.AllowCUDA = My.Settings.AllowCUDA
 
         ' Runs the activation form as its own message loop, then ends the process without opening

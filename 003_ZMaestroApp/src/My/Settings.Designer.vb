@@ -10,7 +10,7 @@ Namespace My
      Global.System.ComponentModel.EditorBrowsableAttribute(Global.System.ComponentModel.EditorBrowsableState.Advanced)>  _
     Partial Friend NotInheritable Class MySettings
         Inherits Global.System.Configuration.ApplicationSettingsBase
-        Implements ZMaestro.GraphiteStyle.IUIColorProvider
+        Implements GalneRia.GraphiteStyle.IUIColorProvider
 
         Private Shared defaultInstance As MySettings = CType(Global.System.Configuration.ApplicationSettingsBase.Synchronized(New MySettings), MySettings)
 
@@ -279,7 +279,7 @@ Namespace My
         <Global.System.Configuration.UserScopedSettingAttribute(),  _
          Global.System.Diagnostics.DebuggerNonUserCodeAttribute(),  _
          Global.System.Configuration.DefaultSettingValueAttribute("0.4")>  _
-        Public Property UIColor() As Double Implements ZMaestro.GraphiteStyle.IUIColorProvider.UIColor
+        Public Property UIColor() As Double Implements GalneRia.GraphiteStyle.IUIColorProvider.UIColor
             Get
                 Return CType(Me("UIColor"),Double)
             End Get

@@ -1,0 +1,4 @@
+Namespace ZPixel
+    Public Module GraphicsUtils
+    End Module
+End Namespace

@@ -1,0 +1,2 @@
+' WinForms under Mono hangs when tests run in parallel.
+<Assembly: Xunit.CollectionBehavior(DisableTestParallelization:=True)>
