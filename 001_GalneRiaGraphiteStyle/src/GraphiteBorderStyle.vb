@@ -6,4 +6,8 @@ Public Enum GraphiteBorderStyle
     Inset
     Flat
     SquaredInset
+    ''' <summary>A raised panel with square corners.</summary>
+    Panel
+    ''' <summary>Filled with the workspace colour (as behind the editors), without a border.</summary>
+    WorkspaceInactive
 End Enum

@@ -68,6 +68,10 @@ Public Class GraphitePanel
 
 					e.Graphics.DrawRectangle(New Pen(LineColor), OuterRect)
 					e.Graphics.DrawRectangle(New Pen(BrushF), InnerRect)
+				ElseIf DisplayMode = GraphiteBorderStyle.Panel Then
+					DrawSquaredButton(e.Graphics, ClientRectangle, ButtonState.Normal)
+				ElseIf DisplayMode = GraphiteBorderStyle.WorkspaceInactive Then
+					e.Graphics.Clear(GetColor(-0.1))
 				End If
 			End If
 		End If
@@ -77,7 +81,7 @@ Public Class GraphitePanel
 	Protected Overrides Sub OnParentBackColorChanged(ByVal e As EventArgs)
 		MyBase.OnParentBackColorChanged(e)
 
-		If DisplayMode = GraphiteBorderStyle.SquaredInset Then
+		If DisplayMode = GraphiteBorderStyle.SquaredInset OrElse DisplayMode = GraphiteBorderStyle.WorkspaceInactive Then
 			' BackColor is kept equal to the colour OnPaint clears to in this mode, so areas
 			' painted by the base match the fill.
 			BackColor = GetColor(-0.1)

@@ -6,4 +6,6 @@ Public Enum HorizontalControlType
     Right
     Left
     [Single]
+    ''' <summary>A free-standing button that shows its frame only while hovered, pushed or checked.</summary>
+    Popup
 End Enum

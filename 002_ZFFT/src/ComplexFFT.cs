@@ -181,6 +181,33 @@ namespace ZFFT {
         private unsafe float2* deviceMem;
         #endregion
 
+        #region Constructor
+
+        /// <summary>
+        /// Makes a single-batch complex-to-complex cufft plan of n points and a device buffer of n
+        /// float2 values, which the transforms use in place.
+        /// </summary>
+        public unsafe CudaComplexFFT(int n)
+        {
+            // Nothing native exists yet, so a failure below must not reach the finalizer.
+            GC.SuppressFinalize(this);
+            _numSamples = n;
+            var err = NativeMethods.cufftPlan1d(out cudaHandle, n, NativeMethods.CUFFT_C2C, 1);
+            if (err != 0)
+                throw new CudaFFTException(err);
+            void* mem;
+            var cudaErr = NativeMethods.cudaMalloc(&mem, (uint)(n * sizeof(float2)));
+            if (cudaErr != cudaError.cudaSuccess)
+            {
+                NativeMethods.cufftDestroy(cudaHandle);
+                throw new CudaException(cudaErr);
+            }
+            deviceMem = (float2*)mem;
+            GC.ReRegisterForFinalize(this);
+        }
+
+        #endregion
+
         #region Destructors
         private unsafe void FinalizeNative()
         {

@@ -36,7 +36,18 @@ namespace ZFFT
         public static extern cudaError cudaMemcpy(void* dst, void* src, uint count, cudaMemcpyKind kind);
 
         [DllImport("cudart")]
+        public static extern cudaError cudaMalloc(void** devPtr, uint size);
+
+        [DllImport("cudart")]
         public static extern cudaError cudaFree(void* devPtr);
+
+        /// <summary>
+        /// cufftType of a complex-to-complex single-precision transform.
+        /// </summary>
+        public const int CUFFT_C2C = 0x29;
+
+        [DllImport("cufft")]
+        public static extern int cufftPlan1d(out uint plan, int nx, int type, int batch);
 
         [DllImport("cufft")]
         public static extern int cufftDestroy(uint plan);

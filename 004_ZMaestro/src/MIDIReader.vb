@@ -14,7 +14,7 @@ End Class
 ''' Parses standard MIDI files. All multi-byte fields in the file are big-endian, so each reader
 ''' reverses the bytes on little-endian hosts.
 ''' </summary>
-Module MIDIReader
+Public Module MIDIReader
 
     Public Const MetaCommand As Byte = &HFF
 
@@ -442,12 +442,18 @@ Module MIDIReader
                     End If
                 End While
 
+                ' Notes still sounding at the end of the track, such as drum notes written without
+                ' a note-off, end there.
+                For i As Integer = 0 To noteStart.Length - 1
+                    If noteStart(i) >= 0 Then part.Notes.Add(New DOM.Note(noteStart(i) / division / 4, (position - noteStart(i)) / division / 4, i, noteVelocity(i)))
+                Next
+
                 ' Tracks without notes, such as a tempo-only track, are not added to the project.
                 If part.Notes.Count <> 0 Then
                     track.Parts.Add(part)
                     ' Non-drum tracks take their icon from the instrument list, indexed by program
                     ' number (0 when no program change was seen).
-                    If track.Type = DOM.TrackPartType.MIDI Then track.Icon = Instruments.Items(track.InstrumentCode).Icon
+                    If track.Type = DOM.TrackPartType.MIDI Then track.Icon = Instruments.Instruments(track.InstrumentCode).Icon
                     proj.Tracks.Add(track)
                 End If
             Next

@@ -17,7 +17,7 @@ Public Class MIDITrack
         MyBase.new()
         Me.Icon = InstrumentIcon.keyboard
     End Sub
-    Private _instrument As Instrument = Instruments.k(0)
+    Private _instrument As Instrument = Instruments.Instruments(0)
     Private _bank As Integer = 0
     ''' <summary>
     ''' Not serialized. On load the instrument is rebuilt from the InstrumentCode attribute.
@@ -39,7 +39,7 @@ Public Class MIDITrack
             Return _instrument.MIDICode
         End Get
         Set(ByVal value As Byte)
-            _instrument = Instruments.k(CInt(value))
+            _instrument = Instruments.Instruments(CInt(value))
         End Set
     End Property
     <System.Xml.Serialization.XmlAttributeAttribute()> _

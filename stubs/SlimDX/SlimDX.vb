@@ -1,0 +1,115 @@
+' Plain stand-in for SlimDX (managed Direct3D), which no registry serves and which needs Direct3D:
+' only the types the program names. Nothing creates a Device here, so nothing is drawn through it.
+Namespace SlimDX
+
+    Public Structure Vector3
+        Public X As Single
+        Public Y As Single
+        Public Z As Single
+
+        Public Sub New(ByVal x As Single, ByVal y As Single, ByVal z As Single)
+            Me.X = x
+            Me.Y = y
+            Me.Z = z
+        End Sub
+    End Structure
+
+End Namespace
+
+Namespace SlimDX.Direct2D
+End Namespace
+
+Namespace SlimDX.DXGI
+End Namespace
+
+Namespace SlimDX.Windows
+End Namespace
+
+Namespace SlimDX.Direct3D9
+
+    ''' <summary>
+    ''' A Direct3D 9 device. None exists here.
+    ''' </summary>
+    Public Class Device
+        Implements IDisposable
+
+        Private Sub New()
+        End Sub
+
+        Public Property VertexDeclaration As VertexDeclaration
+
+        Public Sub DrawUserPrimitives(Of T As Structure)(ByVal primitiveType As PrimitiveType, ByVal primitiveCount As Integer, ByVal data() As T)
+        End Sub
+
+        Public Sub Dispose() Implements IDisposable.Dispose
+        End Sub
+    End Class
+
+    Public Class VertexDeclaration
+        Implements IDisposable
+
+        Private ReadOnly _elements() As VertexElement
+
+        Public Sub New(ByVal device As Device, ByVal elements() As VertexElement)
+            _elements = elements
+        End Sub
+
+        Public ReadOnly Property Elements As VertexElement()
+            Get
+                Return _elements
+            End Get
+        End Property
+
+        Public Sub Dispose() Implements IDisposable.Dispose
+        End Sub
+    End Class
+
+    Public Structure VertexElement
+        Public Stream As Short
+        Public Offset As Short
+        Public Type As DeclarationType
+        Public Method As DeclarationMethod
+        Public Usage As DeclarationUsage
+        Public UsageIndex As Byte
+
+        ''' <summary>
+        ''' Marks the end of a vertex declaration.
+        ''' </summary>
+        Public Shared ReadOnly VertexDeclarationEnd As New VertexElement(255, 0, DeclarationType.Unused, DeclarationMethod.Default, DeclarationUsage.Position, 0)
+
+        Public Sub New(ByVal stream As Short, ByVal offset As Short, ByVal type As DeclarationType, ByVal method As DeclarationMethod, ByVal usage As DeclarationUsage, ByVal usageIndex As Byte)
+            Me.Stream = stream
+            Me.Offset = offset
+            Me.Type = type
+            Me.Method = method
+            Me.Usage = usage
+            Me.UsageIndex = usageIndex
+        End Sub
+    End Structure
+
+    Public Enum DeclarationType
+        Float1 = 0
+        Float2 = 1
+        Float3 = 2
+        Float4 = 3
+        Color = 4
+        Unused = 17
+    End Enum
+
+    Public Enum DeclarationMethod
+        [Default] = 0
+    End Enum
+
+    Public Enum DeclarationUsage
+        Position = 0
+        Color = 10
+    End Enum
+
+    Public Enum PrimitiveType
+        PointList = 1
+        LineList = 2
+        LineStrip = 3
+        TriangleList = 4
+    End Enum
+
+End Namespace
