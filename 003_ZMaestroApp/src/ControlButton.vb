@@ -68,12 +68,12 @@ Public Class ControlButton
             state = ButtonState.Flat
         End If
 
-        ' Left, Right and Free push the rectangle past one or both side edges, so that side's
+        ' Left, Right and Middle push the rectangle past one or both side edges, so that side's
         ' border falls outside the client area. Example: width 40 with Left gives LTRB(-1, 0, 40,
         ' height).
         clipper = 2
         Select Case HorizontalType
-            Case HorizontalControlType.Center
+            Case HorizontalControlType.[Single]
                 x1 = 0
                 x2 = Me.Width
             Case HorizontalControlType.Left
@@ -82,14 +82,17 @@ Public Class ControlButton
             Case HorizontalControlType.Right
                 x1 = 0
                 x2 = Me.Width + clipper
-            Case HorizontalControlType.Free
+            Case HorizontalControlType.Middle
                 x1 = -clipper + 1
                 x2 = Me.Width + clipper
         End Select
 
-        If HorizontalType = HorizontalControlType.Center Then
+        If HorizontalType = HorizontalControlType.[Single] Then
             GalneRia.GraphiteStyle.GraphiteStyle.DrawButton(e.Graphics, Rectangle.FromLTRB(CInt(x1), CInt(y1), CInt(x2), CInt(y2)), state)
-        ElseIf HorizontalType = HorizontalControlType.Free Then
+        ElseIf HorizontalType = HorizontalControlType.Popup Then
+            ' A popup button shows its frame only while hovered, pressed or disabled.
+            If state <> ButtonState.Normal Then GalneRia.GraphiteStyle.GraphiteStyle.DrawButton(e.Graphics, ClientRectangle, state)
+        ElseIf HorizontalType = HorizontalControlType.Middle Then
             GalneRia.GraphiteStyle.GraphiteStyle.DrawSquaredButton(e.Graphics, Rectangle.FromLTRB(CInt(x1), CInt(y1), CInt(x2), CInt(y2)), state)
         Else
             ' Left and Right draw each half with a different shape. Right uses the rounded style

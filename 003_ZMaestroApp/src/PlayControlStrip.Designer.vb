@@ -39,7 +39,7 @@ Partial Class PlayControlStrip
         Me.EditButton.BackColor = System.Drawing.Color.Transparent
         Me.EditButton.Checked = True
         Me.EditButton.CheckOnClick = True
-        Me.EditButton.HorizontalType = GalneRia.GraphiteStyle.HorizontalControlType.Rounded
+        Me.EditButton.HorizontalType = GalneRia.GraphiteStyle.HorizontalControlType.Left
         Me.EditButton.Image = My.Resources.Resources.Edit
         Me.EditButton.Location = New System.Drawing.Point(60, 13)
         Me.EditButton.Margin = New System.Windows.Forms.Padding(0)
@@ -56,7 +56,7 @@ Partial Class PlayControlStrip
         Me.LoopButton.BackColor = System.Drawing.Color.Transparent
         Me.LoopButton.Checked = False
         Me.LoopButton.CheckOnClick = True
-        Me.LoopButton.HorizontalType = GalneRia.GraphiteStyle.HorizontalControlType.Rounded
+        Me.LoopButton.HorizontalType = GalneRia.GraphiteStyle.HorizontalControlType.Left
         Me.LoopButton.Image = My.Resources.Resources.LoopSection
         Me.LoopButton.Location = New System.Drawing.Point(544, 14)
         Me.LoopButton.Margin = New System.Windows.Forms.Padding(0)
@@ -73,7 +73,7 @@ Partial Class PlayControlStrip
         Me.LibraryButton.BackColor = System.Drawing.Color.Transparent
         Me.LibraryButton.Checked = False
         Me.LibraryButton.CheckOnClick = True
-        Me.LibraryButton.HorizontalType = GalneRia.GraphiteStyle.HorizontalControlType.RoundedLeft
+        Me.LibraryButton.HorizontalType = GalneRia.GraphiteStyle.HorizontalControlType.Right
         Me.LibraryButton.Image = My.Resources.Resources.Books
         Me.LibraryButton.Location = New System.Drawing.Point(20, 13)
         Me.LibraryButton.Margin = New System.Windows.Forms.Padding(0)
@@ -90,7 +90,7 @@ Partial Class PlayControlStrip
         Me.ForwardButton.BackColor = System.Drawing.Color.Transparent
         Me.ForwardButton.Checked = False
         Me.ForwardButton.CheckOnClick = False
-        Me.ForwardButton.HorizontalType = GalneRia.GraphiteStyle.HorizontalControlType.Squared
+        Me.ForwardButton.HorizontalType = GalneRia.GraphiteStyle.HorizontalControlType.Middle
         Me.ForwardButton.Image = My.Resources.Resources.FastForward
         Me.ForwardButton.Location = New System.Drawing.Point(498, 14)
         Me.ForwardButton.Margin = New System.Windows.Forms.Padding(0)
@@ -107,7 +107,7 @@ Partial Class PlayControlStrip
         Me.BeginningButton.BackColor = System.Drawing.Color.Transparent
         Me.BeginningButton.Checked = False
         Me.BeginningButton.CheckOnClick = False
-        Me.BeginningButton.HorizontalType = GalneRia.GraphiteStyle.HorizontalControlType.RoundedLeft
+        Me.BeginningButton.HorizontalType = GalneRia.GraphiteStyle.HorizontalControlType.Right
         Me.BeginningButton.Image = My.Resources.Resources.Beginning
         Me.BeginningButton.Location = New System.Drawing.Point(360, 14)
         Me.BeginningButton.Margin = New System.Windows.Forms.Padding(0)
@@ -124,7 +124,7 @@ Partial Class PlayControlStrip
         Me.PlayButton.BackColor = System.Drawing.Color.Transparent
         Me.PlayButton.Checked = False
         Me.PlayButton.CheckOnClick = True
-        Me.PlayButton.HorizontalType = GalneRia.GraphiteStyle.HorizontalControlType.Squared
+        Me.PlayButton.HorizontalType = GalneRia.GraphiteStyle.HorizontalControlType.Middle
         Me.PlayButton.Image = My.Resources.Resources.Play
         Me.PlayButton.Location = New System.Drawing.Point(452, 14)
         Me.PlayButton.Margin = New System.Windows.Forms.Padding(0)
@@ -141,7 +141,7 @@ Partial Class PlayControlStrip
         Me.BackwardButton.BackColor = System.Drawing.Color.Transparent
         Me.BackwardButton.Checked = False
         Me.BackwardButton.CheckOnClick = False
-        Me.BackwardButton.HorizontalType = GalneRia.GraphiteStyle.HorizontalControlType.Squared
+        Me.BackwardButton.HorizontalType = GalneRia.GraphiteStyle.HorizontalControlType.Middle
         Me.BackwardButton.Image = My.Resources.Resources.Rewind
         Me.BackwardButton.Location = New System.Drawing.Point(406, 14)
         Me.BackwardButton.Margin = New System.Windows.Forms.Padding(0)

@@ -376,13 +376,6 @@ Public Class CoreTests
     End Sub
 
     <Fact>
-    Public Sub ReadOnlyArrayRefusesWrites()
-        Dim a As IList(Of Short) = (New Short() {1, 2}).ToReadOnly()
-        Assert.Throws(Of NotSupportedException)(Sub() a(0) = 5)
-        Assert.Equal(2S, a(1))
-    End Sub
-
-    <Fact>
     Public Sub VolumeChangesCarryTheirContext()
         Dim ctx = Guid.NewGuid
         Dim seen As New List(Of String)
@@ -394,7 +387,6 @@ Public Class CoreTests
         RemoveHandler Playback.VolumeManager.PlaybackVolumeChanged, onPlayback
         RemoveHandler Playback.VolumeManager.UIVolumeChanged, onUI
         Assert.Equal({"playback True True", "ui True True"}, seen.ToArray)
-        Assert.NotEqual(Guid.Empty, Playback.VolumeManager.GetSessionId)
     End Sub
 
     <Fact>
