@@ -848,6 +848,41 @@ Public Class AudioEditor
         Return Nothing
     End Function
 
+    ''' <summary>
+    ''' Multiplies the selection of the selected channels by factor, clipping at full scale: the
+    ''' selected samples of a time selection, or only the selected frequency band (over the whole
+    ''' part, or over the selected samples of a rectangle) through AmplifyWork. The caller saves
+    ''' the undo step.
+    ''' </summary>
+    Public Sub AmplifySelection(ByVal factor As Double)
+        If Part Is Nothing Then Exit Sub
+        Dim chans As New List(Of Short())
+        For c As Integer = 0 To Part.Format.nChannels - 1
+            If _channelSelected(c) Then chans.Add(Part.EditableChannel(c))
+        Next
+        If _currentTool = ToolTypeEnum.TimeSelect Then
+            For Each ch As Short() In chans
+                For i As Integer = _selectedSamples.Start To Math.Min(ch.Length, _selectedSamples.Start + _selectedSamples.Length) - 1
+                    ch(i) = CShort(Math.Max(Short.MinValue, Math.Min(Short.MaxValue, ch(i) * factor)))
+                Next
+            Next
+        ElseIf _selectedFreqs.Length > 0 Then
+            Dim args As New AmplifyWorkArgs
+            args.SampleRange = If(_currentTool = ToolTypeEnum.RectangleFrequencySelect, _selectedSamples, New Range(0, Part.ReadOnlyChannel(0).Count))
+            args.FreqRange = _selectedFreqs
+            args.Amplify = factor
+            args.Channels = chans.ToArray()
+            args.SampleRate = Part.Format.nSamplesPerSec
+            args.FreqRes = 4096
+            ProgressForm.DoWork("Amplifying Audio", New ProgressForm.DoWorkWithProgress(AddressOf AmplifyWork), args, True, FindForm())
+        Else
+            Exit Sub
+        End If
+        RefreshBitmaps()
+        Part.Selection.NeedsRefresh = True
+        If Not Part.OneShot Then Part.ReRenderAudio()
+    End Sub
+
     Private _isMoving, _isSelecting, _isDraggingSpectrumBar, _isAmplifying, _isChecking As Boolean
     Private _checkChan As Integer
     Private _freqSelectCurs As Cursor
@@ -1345,13 +1380,13 @@ Public Class AudioEditor
     End Function
 
 #Region " Get Bitmaps "
-    Private _currentWaveBitmap, _currentWaveSelBitmap As Bitmap()
+    Private _currentWaveBitmap As Bitmap() = {}, _currentWaveSelBitmap As Bitmap() = {}
     Private _needsWaveRefresh As Boolean
 
-    Private _currentSpectBitmap As Bitmap()
+    Private _currentSpectBitmap As Bitmap() = {}
     Private _currentSpectPosition, _currentSpectSamples As Integer
     Private _needsSpectRefresh As Boolean
-    Private _stretchedSpectBitmap As Bitmap()
+    Private _stretchedSpectBitmap As Bitmap() = {}
     Private _wasSpectrumError As Boolean
     Public Sub RefreshBitmaps()
         AutoResize()
@@ -1724,7 +1759,7 @@ Public Class AudioEditor
         ReDim workRes.Bitmap(args.Samples.GetUpperBound(0))
 
         For c As Integer = 0 To args.Samples.Length - 1
-            workRes.Bitmap(c) = AudioVisualization.GetSpectrum(args.Samples(c), 0, args.Samples(c).Length, args.Width, args.Height, SpectrumPalettes.SpectrumPalettes(My.Settings.DefaultSpectrumPalette).ToColorBlend(), AudioVisualization.SpectrumType.Logarithmic, CType(sender, System.ComponentModel.BackgroundWorker))
+            workRes.Bitmap(c) = AudioVisualization.GetSpectrum(args.Samples(c), 0, args.Samples(c).Length, args.Width, args.Height, SpectrumPalettes.SpectrumPalettes(My.Settings.DefaultSpectrumPalette).ToColorBlend(), AudioVisualization.SpectrumType.Magnitude, CType(sender, System.ComponentModel.BackgroundWorker))
             ' On cancellation e.Result stays Nothing, and the completed handler ignores the run.
             If spectrumWorker.CancellationPending Then Exit Sub
 

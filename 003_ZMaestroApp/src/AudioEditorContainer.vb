@@ -272,7 +272,7 @@ Public Class AudioEditorContainer
                     Dim result As System.ComponentModel.RunWorkerCompletedEventArgs = _
                          ProgressForm.DoWork("Exporting Audio", AddressOf ExportSelectionWork, args, True, FindForm())
 
-                    If Not result.Error Is Nothing Then
+                    If result IsNot Nothing AndAlso Not result.Error Is Nothing Then
                         ' Rethrowing sends worker errors to the same message box as errors raised
                         ' here.
                         Throw result.Error
@@ -384,14 +384,14 @@ Public Class AudioEditorContainer
         Dim timeline As New Timeline, typ As FadeType
         UndoRedo.SaveUndo(MainForm.Project, "Apply Fade")
         ' Button order in FadeToolStrip decides the fade type, so reordering the buttons changes
-        ' which curve is applied. The second button, labelled Cosine, maps to FadeType.Sine.
+        ' which curve is applied.
         For i As Integer = 0 To FadeToolStrip.Items.Count - 1
             If CType(FadeToolStrip.Items(i), ToolStripButton).Checked Then
                 Select Case i
                     Case 0
                         typ = FadeType.Linear
                     Case 1
-                        typ = FadeType.Sine
+                        typ = FadeType.Cosine
                     Case 2
                         typ = FadeType.Exponential
                     Case 3

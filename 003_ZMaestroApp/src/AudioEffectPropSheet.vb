@@ -16,10 +16,39 @@ Public Class AudioEffectPropSheet
         End Set
     End Property
 
-    Public ReadOnly Property Effect As AudioEffect
+    ''' <summary>
+    ''' Setting an effect lists one editor row for each of its properties that carries an
+    ''' AudioEffectPropertyAttribute; "None" shows when there is no such property.
+    ''' </summary>
+    Public Property Effect As AudioEffect
         Get
             Return _effect
         End Get
+        Set(value As AudioEffect)
+            If _effect IsNot Nothing Then RemoveHandler _effect.PropertyChanged, AddressOf EffectPropChanged
+            _effect = value
+            For Each ct As Control In Panel1.Controls.OfType(Of AudioEffectProperty).ToList
+                Panel1.Controls.Remove(ct)
+                ct.Dispose()
+            Next
+            Dim y As Integer = 0
+            If _effect IsNot Nothing Then
+                For Each pi As Reflection.PropertyInfo In _effect.GetType().GetProperties()
+                    Dim attr = CType(Attribute.GetCustomAttribute(pi, GetType(AudioEffectPropertyAttribute)), AudioEffectPropertyAttribute)
+                    If attr IsNot Nothing Then
+                        Dim pr As New AudioEffectProperty(pi.Name, attr)
+                        pr.Value = CDbl(pi.GetValue(_effect, Nothing))
+                        pr.SetBounds(0, y, Panel1.ClientSize.Width, pr.Height)
+                        pr.Anchor = AnchorStyles.Left Or AnchorStyles.Right Or AnchorStyles.Top
+                        AddHandler pr.ValueChanged, AddressOf PropControlEdit
+                        Panel1.Controls.Add(pr)
+                        y += pr.Height
+                    End If
+                Next
+                AddHandler _effect.PropertyChanged, AddressOf EffectPropChanged
+            End If
+            Label1.Visible = (y = 0)
+        End Set
     End Property
 
     ''' <summary>

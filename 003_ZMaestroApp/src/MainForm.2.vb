@@ -92,7 +92,7 @@ Partial Public Class MainForm
     Private _filename As String = ""
     Private wasPlaying As Boolean = False
     Private resumeAfterDrag As Boolean = False
-    Dim FluidSynthPlayBack As New ZMaestro.Playback.LowLevel.FluidSynthSynthesizer
+    Friend FluidSynthPlayBack As New ZMaestro.Playback.LowLevel.FluidSynthSynthesizer
     Public Sub New()
         ' This call is required by the designer.
         InitializeComponent()
@@ -102,6 +102,7 @@ Partial Public Class MainForm
         AddHandler UndoRedo.UndoRedoUpdate, AddressOf UndoRedoHandler
         UndoRedoHandler()
 
+        UIEvents.Player = player
         AddHandler UIEvents.EnterRecordMode, AddressOf OnRecordModeEnter
         AddHandler UIEvents.LeaveTrackRecordMode, AddressOf OnRecordModeLeave
         AddHandler UIEvents.LeaveAllRecordMode, AddressOf OnRecordModeLeave
@@ -247,7 +248,7 @@ Partial Public Class MainForm
         GetDefaultProject = New DOM.Project()
         GetDefaultProject.Name = "New Project"
         Dim track As New DOM.MIDITrack()
-        track.Icon = InstrumentIcon.Guitar
+        track.Icon = InstrumentIcon.AcousticGuitar
         GetDefaultProject.Tracks.Add(track)
     End Function
 
@@ -303,8 +304,8 @@ Partial Public Class MainForm
 
             ' Each editor receives the part only when the part type matches. Otherwise it receives
             ' Nothing.
-            rollEditor.Part = DirectCast(If(p.Type = ZMaestro.DOM.TrackPartType.Notes, p, Nothing), ZMaestro.DOM.MIDIPart)
-            drumEditor.Part = DirectCast(If(p.Type = ZMaestro.DOM.TrackPartType.Drums, p, Nothing), ZMaestro.DOM.MIDIPart)
+            rollEditor.Part = DirectCast(If(p.Type = ZMaestro.DOM.TrackPartType.MIDI, p, Nothing), ZMaestro.DOM.MIDIPart)
+            drumEditor.Part = DirectCast(If(p.Type = ZMaestro.DOM.TrackPartType.MIDIDrum, p, Nothing), ZMaestro.DOM.MIDIPart)
             audEditor.audEdit.Part = DirectCast(If(p.Type = ZMaestro.DOM.TrackPartType.Audio, p, Nothing), ZMaestro.DOM.AudioPart)
             ' The editor is switched only while the part browser is hidden, so selecting a part
             ' does not cover the browser.
@@ -334,7 +335,7 @@ Partial Public Class MainForm
         ' Volume changes may arrive on another thread.
         If InvokeRequired Then
 
-            BeginInvoke(New EventHandler(AddressOf ae), sender, e)
+            BeginInvoke(New EventHandler(Of VolumeChangedEventArgs)(AddressOf VolumeManager_PlaybackVolumeChanged), sender, e)
 
         Else
 
@@ -514,9 +515,9 @@ Partial Public Class MainForm
         Select Case type
             Case DOM.TrackPartType.Audio
                 SetSelectedControl(audEditor)
-            Case DOM.TrackPartType.Notes
+            Case DOM.TrackPartType.MIDI
                 SetSelectedControl(rollEditor)
-            Case DOM.TrackPartType.Drums
+            Case DOM.TrackPartType.MIDIDrum
                 SetSelectedControl(drumEditor)
         End Select
     End Sub

@@ -138,7 +138,7 @@ Partial Public Class MainForm
 
     Private Sub OpenToolStripMenuItem_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles OpenToolStripMenuItem.Click, OpenToolStripButton.Click
         If AskToSave() Then
-            Open(Nothing)
+            Open()
         End If
     End Sub
 
@@ -461,7 +461,7 @@ Partial Public Class MainForm
 
                 Dim rwcea = ProgressForm.DoWork("Exporting Project", New ProgressForm.DoWorkWithProgress(AddressOf ExportAudioWork), eaArgs, True, Me)
                 ' Exceptions from the worker show up here through Error rather than being thrown.
-                If rwcea.Error IsNot Nothing Then MessageBox.Show("An error occurred while exporting the project. " + rwcea.Error.Message)
+                If rwcea IsNot Nothing AndAlso rwcea.Error IsNot Nothing Then MessageBox.Show("An error occurred while exporting the project. " + rwcea.Error.Message)
             End If
         End If
 

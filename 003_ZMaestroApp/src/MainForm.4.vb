@@ -4,7 +4,6 @@ Imports System.IO
 Imports System.Reflection
 Imports GalneRia.GraphiteStyle
 Imports ZMaestro.Codecs
-Imports ZSpeed = ZMaestro.DOM.Speed
 Imports ZSpeed.ProjectExtensions
 Imports ZMaestro.Audio
 Imports Microsoft.WindowsAPICodePack.Dialogs
@@ -299,7 +298,7 @@ Partial Public Class MainForm
             Project.Selection.TimelineOpen = TimelineType.None
             ShowMasterTrackToolStripMenuItem.Checked = False
         Else
-            Project.Selection.TimelineOpen = TimelineType.Master
+            Project.Selection.TimelineOpen = TimelineType.Volume
             ShowMasterTrackToolStripMenuItem.Checked = True
         End If
         Refresh()
@@ -455,7 +454,7 @@ Partial Public Class MainForm
             If args IsNot Nothing AndAlso args.Error IsNot Nothing Then
                 MessageBox.Show("There was an error opening the audio file. " & args.Error.Message, "Error", MessageBoxButtons.OK, MessageBoxIcon.Error)
                 Return False
-            Else
+            ElseIf args IsNot Nothing Then
                 ' No path is passed, so the imported project has no file name until it is saved.
                 Open(CType(args.Result, Project)) 'args.Result is an opened project if there was no error.
                 Return True
@@ -553,7 +552,7 @@ Partial Public Class MainForm
                 Dim args = ProgressForm.DoWork("Importing Audio", AddressOf ImportAudioProjectWork, CDImportForm.GetAudioStream(), True, If(owner Is Nothing, Me, owner))
                 If args IsNot Nothing AndAlso args.Error IsNot Nothing Then
                     MessageBox.Show("There was an error importing the audio track. " & args.Error.Message, "Error", MessageBoxButtons.OK, MessageBoxIcon.Error)
-                Else
+                ElseIf args IsNot Nothing Then
                     Open(CType(args.Result, Project)) 'args.Result is an opened project if there was no error.
                     Return True
                 End If

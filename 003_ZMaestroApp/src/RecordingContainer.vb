@@ -23,7 +23,7 @@ Public Class RecordingContainer
         Select Case t.Type
             Case TrackPartType.Audio
                 Me.FlowLayoutPanel1.Controls.Add(New AudioRecordingControl(t))
-            Case TrackPartType.Midi, TrackPartType.Instrument
+            Case TrackPartType.Midi, TrackPartType.MIDI
                 Me.FlowLayoutPanel1.Controls.Add(New MIDIRecordingControl(t))
         End Select
 

@@ -13,9 +13,9 @@ Public Class TempoControl
     Dim _proj As Project
     Dim VolumeSlider As Rectangle
     Private _volume As Single
-    Dim _bpm As Bitmap
-    Dim _amplify As Bitmap
-    Private _level() As Double
+    Dim _bpm As Bitmap = My.Resources.BPM
+    Dim _amplify As Bitmap = My.Resources.Amplify
+    Private _level() As Double = {0, 0}
     Private _visLevel As Double
     Dim dragVol As Boolean
     Public Event GlobalVolumeChanged(ByVal sender As Object, ByVal volume As Byte)
@@ -77,7 +77,7 @@ Public Class TempoControl
         End If
     End Sub
 
-    Public Property Level(ByVal chan As Integer) As Double
+    Default Public Property Level(ByVal chan As Integer) As Double
         Get
             Return _level(chan)
         End Get
@@ -290,6 +290,32 @@ Public Class TempoControl
         UpdateBackground()
         MyBase.OnPaint(e)
     End Sub
+    ''' <summary>
+    ''' Lays the live parts over the background: the tempo and the time in transistor digits,
+    ''' the two level meters and the volume slider. The rectangles set here are the ones the
+    ''' mouse handlers test.
+    ''' </summary>
+    Protected Overrides Sub FastPaint(ByVal gr As Graphics)
+        If background Is Nothing Then UpdateBackground()
+        gr.DrawImageUnscaled(background, 0, 0)
+        gr.SmoothingMode = SmoothingMode.HighQuality
+
+        tmpRect = New Rectangle(8, 16, 72, Height - 18)
+        If Project IsNot Nothing Then
+            Dim w As Single = DisplayNumber(gr, Project.Tempo.ToString, New RectangleF(10, 20, 60, 16))
+            DrawImage(gr, _bpm, New Rectangle(CInt(10 + w), 20, 16, 16), True, True)
+        End If
+
+        timRect = New Rectangle(93, 0, 105, Height)
+        DisplayNumber(gr, TimeText, New RectangleF(97, 20, 100, 16))
+
+        DrawLevel(gr, New Rectangle(226, 5, 100, 10), CSng(Level(0)))
+        DrawLevel(gr, New Rectangle(226, 15, 100, 10), CSng(Level(1)))
+
+        VolumeSlider = New Rectangle(230, Height \ 2 + 2, 90, 16)
+        DrawSlider(gr, VolumeSlider, GlobalVolume, True)
+    End Sub
+
     Public Sub UpdateBackground()
 
         ' Bitmap rejects a zero width or height, so a 1x1 image stands in.

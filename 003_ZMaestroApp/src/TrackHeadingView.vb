@@ -253,7 +253,7 @@ Partial Public Class TrackHeadingView
                                     My.Forms.MainForm.StopPlayback()
                                     My.Forms.AudioEffectsForm.Track = CType(tk, AudioTrack)
                                     My.Forms.AudioEffectsForm.ShowDialog(Me.FindForm)
-                                Case TrackPartType.MIDI_Drum
+                                Case TrackPartType.MIDIDrum
                                     My.Forms.DrumConfigForm.Track = CType(tk, MIDIDrumTrack)
                                     My.Forms.DrumConfigForm.ShowDialog(Me.FindForm)
                             End Select
@@ -618,11 +618,11 @@ Redraw:
                 gr.FillRectangle(gradInstrument, tkFilledBounds)
             ElseIf t.Type = TrackPartType.Audio Then
                 gr.FillRectangle(gradAudio, tkFilledBounds)
-            ElseIf t.Type = TrackPartType.MIDI_Drum Then
+            ElseIf t.Type = TrackPartType.MIDIDrum Then
                 gr.FillRectangle(gradDrum, tkFilledBounds)
-            ElseIf t.Type = TrackPartType.CGI Then
+            ElseIf t.Type = TrackPartType.Video Then
                 gr.FillRectangle(gradVideo, tkFilledBounds)
-            ElseIf t.Type = TrackPartType.Image Then
+            ElseIf t.Type = TrackPartType.Text Then
                 gr.FillRectangle(gradPicture, tkFilledBounds)
             End If
         Else
@@ -661,7 +661,7 @@ Redraw:
         Select Case t.Type
             Case TrackPartType.Audio
                 DrawMiniToolbarButton(gr, icons.Effects, New Rectangle(rectInstX, rectInstY, rectInstH, rectInstH), "Live Effects", Not Me.ReadOnly, True)
-            Case TrackPartType.MIDI_Drum, TrackPartType.MIDI
+            Case TrackPartType.MIDIDrum, TrackPartType.MIDI
                 DrawMiniToolbarButton(gr, icons.Wrench, New Rectangle(rectInstX, rectInstY, rectInstH, rectInstH), "Track Instrument Options", Not Me.ReadOnly, True)
             ' Other track types get their options button drawn disabled.
             Case Else

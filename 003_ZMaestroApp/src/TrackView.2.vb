@@ -196,69 +196,69 @@ Partial Public Class TrackView
 
         'Green square
         'Selected brush for Green note
-        BrushDictionary.Add(TrackPartType.Note, New BrushDictionaryEntry)
+        BrushDictionary.Add(TrackPartType.MIDI, New BrushDictionaryEntry)
         ' The gradient runs from y 0 to TrackHeight and tiles outside that band. Changing
         ' TrackHeight rescales every block brush built here.
-        BrushDictionary.Item(TrackPartType.Note).SelectedBrush = New Drawing2D.LinearGradientBrush(New Point(0, 0), New Point(0, TrackHeight), Color.FromArgb(0, 189, 0), Color.FromArgb(0, 124, 0))
+        BrushDictionary.Item(TrackPartType.MIDI).SelectedBrush = New Drawing2D.LinearGradientBrush(New Point(0, 0), New Point(0, TrackHeight), Color.FromArgb(0, 189, 0), Color.FromArgb(0, 124, 0))
         ' Brushes.White is a shared brush owned by the framework, unlike the SolidBrush and
         ' gradient brushes created here. Any code disposing these entries must leave it alone.
-        BrushDictionary.Item(TrackPartType.Note).SelectedText = Brushes.White
+        BrushDictionary.Item(TrackPartType.MIDI).SelectedText = Brushes.White
 
         'Unselected brush for green note
-        BrushDictionary.Item(TrackPartType.Note).UnselectedBrush = New Drawing2D.LinearGradientBrush(New Point(0, 0), New Point(0, TrackHeight), Color.LightGreen, Color.Green)
-        BrushDictionary.Item(TrackPartType.Note).UnselectedText = New SolidBrush(Color.FromArgb(230, 230, 230))
+        BrushDictionary.Item(TrackPartType.MIDI).UnselectedBrush = New Drawing2D.LinearGradientBrush(New Point(0, 0), New Point(0, TrackHeight), Color.LightGreen, Color.Green)
+        BrushDictionary.Item(TrackPartType.MIDI).UnselectedText = New SolidBrush(Color.FromArgb(230, 230, 230))
 
         'Contents Brushes
-        BrushDictionary.Item(TrackPartType.Note).SelectedContent = New SolidBrush(Color.FromArgb(0, 88, 0))
+        BrushDictionary.Item(TrackPartType.MIDI).SelectedContent = New SolidBrush(Color.FromArgb(0, 88, 0))
         ' Alpha 200 of 255 makes unselected content about 78% opaque, so the block colour shows
         ' faintly through it.
-        BrushDictionary.Item(TrackPartType.Note).UnselectedContent = New SolidBrush(Color.FromArgb(200, 0, 88, 0))
+        BrushDictionary.Item(TrackPartType.MIDI).UnselectedContent = New SolidBrush(Color.FromArgb(200, 0, 88, 0))
 
         'Darker red
-        BrushDictionary.Add(TrackPartType.Percussion, New BrushDictionaryEntry)
-        BrushDictionary.Item(TrackPartType.Percussion).SelectedBrush = New Drawing2D.LinearGradientBrush(New Point(0, 0), New Point(0, TrackHeight), Color.FromArgb(207, 0, 0), Color.DarkRed)
-        BrushDictionary.Item(TrackPartType.Percussion).SelectedText = Brushes.White
-        BrushDictionary.Item(TrackPartType.Percussion).UnselectedBrush = New Drawing2D.LinearGradientBrush(New Point(0, 0), New Point(0, TrackHeight), Color.LightCoral, Color.DarkRed)
-        BrushDictionary.Item(TrackPartType.Percussion).UnselectedText = New SolidBrush(Color.FromArgb(230, 230, 230))
-        BrushDictionary.Item(TrackPartType.Percussion).SelectedContent = New SolidBrush(Color.FromArgb(90, 0, 0))
-        BrushDictionary.Item(TrackPartType.Percussion).UnselectedContent = New SolidBrush(Color.FromArgb(200, 90, 0, 0))
+        BrushDictionary.Add(TrackPartType.MIDIDrum, New BrushDictionaryEntry)
+        BrushDictionary.Item(TrackPartType.MIDIDrum).SelectedBrush = New Drawing2D.LinearGradientBrush(New Point(0, 0), New Point(0, TrackHeight), Color.FromArgb(207, 0, 0), Color.DarkRed)
+        BrushDictionary.Item(TrackPartType.MIDIDrum).SelectedText = Brushes.White
+        BrushDictionary.Item(TrackPartType.MIDIDrum).UnselectedBrush = New Drawing2D.LinearGradientBrush(New Point(0, 0), New Point(0, TrackHeight), Color.LightCoral, Color.DarkRed)
+        BrushDictionary.Item(TrackPartType.MIDIDrum).UnselectedText = New SolidBrush(Color.FromArgb(230, 230, 230))
+        BrushDictionary.Item(TrackPartType.MIDIDrum).SelectedContent = New SolidBrush(Color.FromArgb(90, 0, 0))
+        BrushDictionary.Item(TrackPartType.MIDIDrum).UnselectedContent = New SolidBrush(Color.FromArgb(200, 90, 0, 0))
 
 
         'Sampled audio  brushes
         'Selected brush for sampled audio
-        BrushDictionary.Add(TrackPartType.SampledAudio, New BrushDictionaryEntry)
-        BrushDictionary.Item(TrackPartType.SampledAudio).SelectedBrush = New Drawing2D.LinearGradientBrush(New Point(0, 0), New Point(0, TrackHeight), Color.FromArgb(135, 186, 215), Color.SteelBlue)
-        BrushDictionary.Item(TrackPartType.SampledAudio).SelectedText = Brushes.White
+        BrushDictionary.Add(TrackPartType.Audio, New BrushDictionaryEntry)
+        BrushDictionary.Item(TrackPartType.Audio).SelectedBrush = New Drawing2D.LinearGradientBrush(New Point(0, 0), New Point(0, TrackHeight), Color.FromArgb(135, 186, 215), Color.SteelBlue)
+        BrushDictionary.Item(TrackPartType.Audio).SelectedText = Brushes.White
 
         'Unselected brush for sampled audio
-        BrushDictionary.Item(TrackPartType.SampledAudio).UnselectedBrush = New Drawing2D.LinearGradientBrush(New Point(0, 0), New Point(0, TrackHeight), Color.LightBlue, Color.SteelBlue)
-        BrushDictionary.Item(TrackPartType.SampledAudio).UnselectedText = New SolidBrush(Color.FromArgb(230, 230, 230))
-        BrushDictionary.Item(TrackPartType.SampledAudio).SelectedContent = New SolidBrush(Color.FromArgb(12, 75, 134))
-        BrushDictionary.Item(TrackPartType.SampledAudio).UnselectedContent = New SolidBrush(Color.FromArgb(200, 12, 75, 134))
+        BrushDictionary.Item(TrackPartType.Audio).UnselectedBrush = New Drawing2D.LinearGradientBrush(New Point(0, 0), New Point(0, TrackHeight), Color.LightBlue, Color.SteelBlue)
+        BrushDictionary.Item(TrackPartType.Audio).UnselectedText = New SolidBrush(Color.FromArgb(230, 230, 230))
+        BrushDictionary.Item(TrackPartType.Audio).SelectedContent = New SolidBrush(Color.FromArgb(12, 75, 134))
+        BrushDictionary.Item(TrackPartType.Audio).UnselectedContent = New SolidBrush(Color.FromArgb(200, 12, 75, 134))
 
         'Sequencer  brushes
         
         'Selected brush for sequencer
-        BrushDictionary.Add(TrackPartType.Sequencer, New BrushDictionaryEntry)
-        BrushDictionary.Item(TrackPartType.Sequencer).SelectedBrush = New Drawing2D.LinearGradientBrush(New Point(0, 0), New Point(0, TrackHeight), Color.FromArgb(155, 126, 214), Color.FromArgb(91, 41, 195))
-        BrushDictionary.Item(TrackPartType.Sequencer).SelectedText = Brushes.White
+        BrushDictionary.Add(TrackPartType.Video, New BrushDictionaryEntry)
+        BrushDictionary.Item(TrackPartType.Video).SelectedBrush = New Drawing2D.LinearGradientBrush(New Point(0, 0), New Point(0, TrackHeight), Color.FromArgb(155, 126, 214), Color.FromArgb(91, 41, 195))
+        BrushDictionary.Item(TrackPartType.Video).SelectedText = Brushes.White
 
         'Unselected brush for sequencer
-        BrushDictionary.Item(TrackPartType.Sequencer).UnselectedBrush = New Drawing2D.LinearGradientBrush(New Point(0, 0), New Point(0, TrackHeight), Color.FromArgb(193, 175, 230), Color.FromArgb(91, 41, 195))
-        BrushDictionary.Item(TrackPartType.Sequencer).UnselectedText = New SolidBrush(Color.FromArgb(230, 230, 230))
-        BrushDictionary.Item(TrackPartType.Sequencer).SelectedContent = Brushes.Black
+        BrushDictionary.Item(TrackPartType.Video).UnselectedBrush = New Drawing2D.LinearGradientBrush(New Point(0, 0), New Point(0, TrackHeight), Color.FromArgb(193, 175, 230), Color.FromArgb(91, 41, 195))
+        BrushDictionary.Item(TrackPartType.Video).UnselectedText = New SolidBrush(Color.FromArgb(230, 230, 230))
+        BrushDictionary.Item(TrackPartType.Video).SelectedContent = Brushes.Black
 
         'Part with repeats  brushes
         
         'Selected brush for Part with repitition
-        BrushDictionary.Add(TrackPartType.Part, New BrushDictionaryEntry)
-        BrushDictionary.Item(TrackPartType.Part).SelectedBrush = New Drawing2D.LinearGradientBrush(New Point(0, 0), New Point(0, TrackHeight), Color.FromArgb(255, 216, 122), Color.FromArgb(202, 142, 0))
-        BrushDictionary.Item(TrackPartType.Part).SelectedText = Brushes.White
+        BrushDictionary.Add(TrackPartType.Text, New BrushDictionaryEntry)
+        BrushDictionary.Item(TrackPartType.Text).SelectedBrush = New Drawing2D.LinearGradientBrush(New Point(0, 0), New Point(0, TrackHeight), Color.FromArgb(255, 216, 122), Color.FromArgb(202, 142, 0))
+        BrushDictionary.Item(TrackPartType.Text).SelectedText = Brushes.White
 
         'Unselected brush for Part with repitition
-        BrushDictionary.Item(TrackPartType.Part).UnselectedBrush = New Drawing2D.LinearGradientBrush(New Point(0, 0), New Point(0, TrackHeight), Color.FromArgb(255, 247, 227), Color.FromArgb(202, 142, 0))
-        BrushDictionary.Item(TrackPartType.Part).UnselectedText = New SolidBrush(Color.FromArgb(230, 230, 230))
-        BrushDictionary.Item(TrackPartType.Part).SelectedContent = Brushes.Black
+        BrushDictionary.Item(TrackPartType.Text).UnselectedBrush = New Drawing2D.LinearGradientBrush(New Point(0, 0), New Point(0, TrackHeight), Color.FromArgb(255, 247, 227), Color.FromArgb(202, 142, 0))
+        BrushDictionary.Item(TrackPartType.Text).UnselectedText = New SolidBrush(Color.FromArgb(230, 230, 230))
+        BrushDictionary.Item(TrackPartType.Text).SelectedContent = Brushes.Black
     End Sub
 
 #End Region

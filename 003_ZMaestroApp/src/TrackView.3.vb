@@ -109,11 +109,11 @@ Partial Public Class TrackView
                     Case TrackPartType.Audio
                         Dim tAudio As New AudioTrack
                         t = tAudio
-                        t.Icon = InstrumentIcon.Microphone
+                        t.Icon = InstrumentIcon.Audio
                     Case TrackPartType.MIDIDrum
                         Dim tDrum As New MIDIDrumTrack
                         t = tDrum
-                        t.Icon = InstrumentIcon.Drums
+                        t.Icon = InstrumentIcon.Drum
                 End Select
 
                 UnselectAll()

@@ -194,11 +194,11 @@ Partial Public Class TrackView
                     volumeTimelineEnabled = Project.UseVolumeTimeline
                     ' Painting adds a default event at position 0 to an empty project timeline, so
                     ' opening the timeline changes the project data.
-                    If volumeTimeline.Count = 0 Then volumeTimeline.Add(New TimelineEvent(0, 100, FadeType.Square))
+                    If volumeTimeline.Count = 0 Then volumeTimeline.Add(New TimelineEvent(0, 100, FadeType.Edge))
                 Case TimelineType.Pan
                     volumeTimeline = Project.PanTimeline
                     volumeTimelineEnabled = Project.UsePanTimeline
-                    If volumeTimeline.Count = 0 Then volumeTimeline.Add(New TimelineEvent(0, 50, FadeType.Square))
+                    If volumeTimeline.Count = 0 Then volumeTimeline.Add(New TimelineEvent(0, 50, FadeType.Edge))
             End Select
             DrawTimeline(e.Graphics, 0, volumeTimeline, Project.Selection.TimelineOpen, volumeTimelineEnabled)
             offset += TrackHeight
@@ -293,7 +293,7 @@ Partial Public Class TrackView
                 e.Graphics.SetClip(selectionRegion, CombineMode.Exclude)
 
                 Dim startPos As Double = CurrentPosition * MeasureSize
-                e.Graphics.FillRectangle(New LinearGradientBrush(New Point(startPos, 0), New Point(startPos + 100, 0), Color.FromArgb(100, 255, 0, 0), Color.Transparent), startPos, 0, 99, Math.Max(AutoScrollMinSize.Height, Height))
+                e.Graphics.FillRectangle(New LinearGradientBrush(New Point(startPos, 0), New Point(startPos + 100, 0), Color.FromArgb(100, 255, 0, 0), Color.Transparent), CSng(startPos), 0, 99, Math.Max(AutoScrollMinSize.Height, Height))
 
                 e.Graphics.Clip = clipRegion
             End If

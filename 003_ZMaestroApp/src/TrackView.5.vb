@@ -83,7 +83,7 @@ Partial Public Class TrackView : Inherits EditorBase
         ' it.
         Dim partBounds As New RectangleF(p.Start * MeasureSize, y + 1, p.Length * MeasureSize, rect.Height)
         Select Case p.Type
-            Case TrackPartType.MIDI, TrackPartType.Pattern
+            Case TrackPartType.MIDI, TrackPartType.MIDIDrum
                 MIDIPartPainter(e.Graphics, CType(p, DOM.MIDIPart), partBounds)
             Case TrackPartType.Audio
                 AudioPartPainter(e.Graphics, CType(p, DOM.AudioPart), partBounds)
@@ -115,7 +115,7 @@ Partial Public Class TrackView : Inherits EditorBase
         '' Calculate selection region
         p.Selection.Rect = New Rectangle(path.GetBounds.X, path.GetBounds.Y, path.GetBounds.Width, path.GetBounds.Height)
 
-        If SpecialMode = SpecialModeEnum.SplitParts AndAlso (p.Type = TrackPartType.MIDI OrElse p.Type = TrackPartType.Pattern) AndAlso p.Length > Convert.ToDouble(GetIncrement()) Then
+        If SpecialMode = SpecialModeEnum.SplitParts AndAlso (p.Type = TrackPartType.MIDI OrElse p.Type = TrackPartType.MIDIDrum) AndAlso p.Length > Convert.ToDouble(GetIncrement()) Then
             Dim partRect As Rectangle = p.Selection.Rect
             Dim partRegion As New Rectangle(partRect.Location, New Size(p.Length * MeasureSize, TrackHeight))
             specialRegion.Exclude(partRegion)

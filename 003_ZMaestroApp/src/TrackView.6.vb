@@ -73,11 +73,11 @@ Partial Public Class TrackView
                         ' Both control points sit at the segment's midpoint x. One holds the start
                         ' value and one holds the end value, which gives an S-shaped ease.
                         gr.DrawBezier(pen, New Point(MeasureSize * .Position, (100 - .Value) / 100 * 46 + y), New Point(MeasureSize * (.Position + (nextEvent.Position - .Position) / 2), (100 - .Value) / 100 * 46 + y), New Point(MeasureSize * (.Position + (nextEvent.Position - .Position) / 2), (100 - nextEvent.Value) / 100 * 46 + y), New Point(MeasureSize * nextEvent.Position, (100 - nextEvent.Value) / 100 * 46 + y))
-                    Case FadeType.Exp
+                    Case FadeType.Exponential
                         ' The first control point holds the start value at the midpoint. The
                         ' second sits at the end x, halfway between the two values.
                         gr.DrawBezier(pen, New Point(MeasureSize * .Position, (100 - .Value) / 100 * 46 + y), New Point(MeasureSize * (.Position + (nextEvent.Position - .Position) / 2), (100 - .Value) / 100 * 46 + y), New Point(MeasureSize * nextEvent.Position, (100 - (nextEvent.Value - (nextEvent.Value - .Value) / 2)) / 100 * 46 + y), New Point(MeasureSize * nextEvent.Position, (100 - nextEvent.Value) / 100 * 46 + y))
-                    Case FadeType.Log
+                    Case FadeType.Logarithmic
                         ' Mirror of Exp: the first control point sits at the start x, halfway
                         ' between the values. The second sits at the midpoint holding the end
                         ' value.
@@ -117,9 +117,9 @@ Partial Public Class TrackView
                                         fadeImage = My.Resources.LinearFade
                                     Case FadeType.Cosine
                                         fadeImage = My.Resources.CosineFade
-                                    Case FadeType.Exp
+                                    Case FadeType.Exponential
                                         fadeImage = My.Resources.ExpFade
-                                    Case FadeType.Log
+                                    Case FadeType.Logarithmic
                                         fadeImage = My.Resources.LogFade
                                     Case FadeType.Edge
                                         fadeImage = My.Resources.EdgeFade
@@ -303,7 +303,7 @@ Partial Public Class TrackView
                 Next
             Case TrackPartType.MIDI
                 p = New MIDIPart
-            Case TrackPartType.MIDIDrums
+            Case TrackPartType.MIDIDrum
                 p = New MIDIDrumPart
             Case TrackPartType.Video
                 p = New VideoPart

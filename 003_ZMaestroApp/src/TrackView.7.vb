@@ -41,7 +41,7 @@ Partial Public Class TrackView
                         ' Any worker error is rethrown here so that the catch below shows the same
                         ' access message as for a failure on this thread.
                         Dim rwca As RunWorkerCompletedEventArgs = ProgressForm.DoWork("Exporting Audio", New ProgressForm.DoWorkWithProgress(AddressOf ExportAudioWork), eaa, True, Me.FindForm)
-                        If rwca.Error IsNot Nothing Then
+                        If rwca IsNot Nothing AndAlso rwca.Error IsNot Nothing Then
                             Throw rwca.Error
                         End If
                     Catch ex As Exception
@@ -56,13 +56,13 @@ Partial Public Class TrackView
 
     Private Sub ExportToMIDIFileToolStripMenuItem_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles ExportToMIDIFileToolStripMenuItem.Click
         Dim p As Part = GetFirstSelectedPart()
-        If p.Type = TrackPartType.Instrument OrElse p.Type = TrackPartType.Percussion Then
+        If p.Type = TrackPartType.MIDI OrElse p.Type = TrackPartType.MIDIDrum Then
             With Me.sfdExportMIDI
                 If .ShowDialog(Me.FindForm) = DialogResult.OK Then
                     Try
                         ' Create a temporary project to save with just this part
                         Dim proj As New Project
-                        If p.Type = TrackPartType.Instrument Then
+                        If p.Type = TrackPartType.MIDI Then
                             proj.Tracks.Add(New MIDITrack())
                         Else
                             proj.Tracks.Add(New MIDIDrumTrack())
@@ -79,7 +79,7 @@ Partial Public Class TrackView
                         mw.WriteHeader()
                         ' Drum parts go on channel index 9, the General MIDI percussion channel
                         ' (channel 10), and instrument parts on channel 0.
-                        mw.WriteMIDITrack(proj.Tracks(0), If(proj.Tracks(0).Type = TrackPartType.Instrument, 0, 9))
+                        mw.WriteMIDITrack(proj.Tracks(0), If(proj.Tracks(0).Type = TrackPartType.MIDI, 0, 9))
                         mw.MIDIStream.Close()
                     Catch ex As Exception
                         MessageBox.Show("An error occured while trying to export. Make sure you have access to the file location.", "Error", MessageBoxButtons.OK, MessageBoxIcon.Warning)
@@ -171,7 +171,7 @@ Partial Public Class TrackView
                 ap.RecordedTempo = (ap.Length / (ap.ReadOnlyChannel(0).Count / ap.Format.nSamplesPerSec) * 4) * 60
                 ap.OneShot = False
                 ap.ReRenderAudio()
-            ElseIf p.Type = TrackPartType.Instrument OrElse p.Type = TrackPartType.Percussion Then
+            ElseIf p.Type = TrackPartType.MIDI OrElse p.Type = TrackPartType.MIDIDrum Then
                 Dim mp As MIDIPart = CType(p, MIDIPart)
                 Dim n As Double = 0
                 For Each note As Note In mp.Notes
@@ -202,7 +202,7 @@ Partial Public Class TrackView
                 ' Lengths are never shorter than 1/16, the same minimum used when a part is
                 ' created.
                 SetPartValues(ap.Start, Math.Max(1.0 / 16.0, (oldTempo / 60 / 4) * (ap.ReadOnlyChannel(0).Count / ap.Format.nSamplesPerSec)), ap.Repeats, selectedTrack, ap)
-            ElseIf p.Type = TrackPartType.Instrument OrElse p.Type = TrackPartType.Percussion Then
+            ElseIf p.Type = TrackPartType.MIDI OrElse p.Type = TrackPartType.MIDIDrum Then
                 Dim mp As MIDIPart = CType(p, MIDIPart)
                 Dim n As Double = 0
                 For Each note As Note In mp.Notes
@@ -315,7 +315,7 @@ Partial Public Class TrackView
         Dim bmp As New Bitmap(rwca.Width, rwca.Height)
         ' The spectrum is rendered at the requested size and then drawn onto a fresh bitmap with
         ' bicubic interpolation before it is saved.
-        Dim spec As Bitmap = AudioVisualization.GetSpectrum(rwca.Audio, 0, rwca.Audio.Count, rwca.Width, rwca.Height, rwca.Blend, AudioVisualization.SpectrumType.Spectrogram)
+        Dim spec As Bitmap = AudioVisualization.GetSpectrum(rwca.Audio, 0, rwca.Audio.Count, rwca.Width, rwca.Height, rwca.Blend, AudioVisualization.SpectrumType.Magnitude)
         Dim g As Graphics = Graphics.FromImage(bmp)
         g.InterpolationMode = Drawing2D.InterpolationMode.HighQualityBicubic
         g.DrawImage(spec, 0, 0, bmp.Width, bmp.Height)

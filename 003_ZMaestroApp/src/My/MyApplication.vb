@@ -221,7 +221,7 @@ Partial Friend Class MyApplication
         PartLibraries.Init()
         ZMaestro.Instruments.Init()
         ZMaestro.Core.UndoRedo.InitUndo()
-        ZMaestro.Gui.SpectrumPalettes.Init()
+        SpectrumPalettes.Init()
 
         'This forces the main form and the updates form to be created on the GUI thread.
         'If they aren't, it causes problems later!
