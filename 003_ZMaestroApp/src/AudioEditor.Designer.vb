@@ -149,8 +149,8 @@ Partial Class AudioEditor
     Friend WithEvents SelectAllToolStripMenuItem1 As System.Windows.Forms.ToolStripMenuItem
     Friend WithEvents SilenceToolStripMenuItem As System.Windows.Forms.ToolStripMenuItem
     Friend WithEvents RefreshSpectrumToolStripMenuItem As System.Windows.Forms.ToolStripMenuItem
-    Private WithEvents spectrumWorker As System.ComponentModel.BackgroundWorker
-    Private WithEvents logZoomWorker As System.ComponentModel.BackgroundWorker
+    Private WithEvents spectrumWorker As New System.ComponentModel.BackgroundWorker With {.WorkerSupportsCancellation = True}
+    Private WithEvents logZoomWorker As New System.ComponentModel.BackgroundWorker With {.WorkerSupportsCancellation = True}
     Private WithEvents waveformWorker As System.ComponentModel.BackgroundWorker
-    Private WithEvents tips As System.Windows.Forms.ToolTip
+    Private WithEvents tips As New System.Windows.Forms.ToolTip
 End Class

@@ -37,7 +37,9 @@ Public Class AudioEffectPropSheet
                     Dim attr = CType(Attribute.GetCustomAttribute(pi, GetType(AudioEffectPropertyAttribute)), AudioEffectPropertyAttribute)
                     If attr IsNot Nothing Then
                         Dim pr As New AudioEffectProperty(pi.Name, attr)
-                        pr.Value = CDbl(pi.GetValue(_effect, Nothing))
+                        Dim v As Object = pi.GetValue(_effect, Nothing)
+                        ' An on/off property shows as 1 or 0 (CDbl(True) would be -1).
+                        pr.Value = If(TypeOf v Is Boolean, If(CBool(v), 1.0, 0.0), CDbl(v))
                         pr.SetBounds(0, y, Panel1.ClientSize.Width, pr.Height)
                         pr.Anchor = AnchorStyles.Left Or AnchorStyles.Right Or AnchorStyles.Top
                         AddHandler pr.ValueChanged, AddressOf PropControlEdit

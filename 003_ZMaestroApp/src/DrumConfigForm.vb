@@ -27,7 +27,7 @@ Public Class DrumConfigForm
         For Each sf As String In MainForm.Project.SoundFonts
             cboSoundFont.Items.Add(sf)
         Next
-        cboSoundFont.SelectedIndex = Math.Max(0, cboSoundFont.Items.IndexOf(_track.SoundFont))
+        cboSoundFont.SelectedIndex = Math.Max(0, cboSoundFont.Items.IndexOf(If(_track.SoundFont, "")))
     End Sub
 
     Private Sub btnOK_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles btnOK.Click

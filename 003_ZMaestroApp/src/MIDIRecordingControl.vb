@@ -104,8 +104,11 @@ Public Class MIDIRecordingControl
         End SyncLock
     End Sub
 
+    ''' <summary>
+    ''' A note never ends before the length UpdateStep has already given it.
+    ''' </summary>
     Private Sub EndNote(ByVal key As Integer, ByVal pos As Double)
-        _held(key).Length = pos - _held(key).Start
+        _held(key).Length = Math.Max(_held(key).Length, pos - _held(key).Start)
         _held.Remove(key)
     End Sub
 

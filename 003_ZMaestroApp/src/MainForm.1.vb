@@ -184,7 +184,7 @@ Partial Public Class MainForm
     Private Sub Mover()
         timSlider.ScrolledOffset = -Math.Abs(trkView.AutoScrollPosition.X)
         timSlider.UnitSize = trkView.MeasureSize
-        trkHeading.TrackStart = trkView.AutoScrollPosition.Y
+        trkHeading.TrackStart = trkView.AutoScrollPosition.Y + trkView.TrackStart
     End Sub
 
     Private Sub trkView_Scroll(ByVal sender As Object, ByVal e As System.EventArgs) Handles trkView.Scroll, trkView.Resize, ViewPanel.Resize, Me.Resize
@@ -273,6 +273,21 @@ Partial Public Class MainForm
             If IO.File.Exists(defSF) Then FluidSynthPlayBack.LoadSoundFont(defSF)
         Catch ex As Exception
         End Try
+    End Sub
+
+    ''' <summary>
+    ''' Mono's ToolStripPanel lays every strip in one row of its own height, which hides the menu
+    ''' under the tool strips. There the menu and a flowing row of tool strips sit above the content.
+    ''' </summary>
+    Private Sub MainForm_Load(ByVal sender As Object, ByVal e As System.EventArgs) Handles Me.Load
+        If Type.GetType("Mono.Runtime") Is Nothing Then Exit Sub
+        Dim strips As New FlowLayoutPanel With {.Dock = DockStyle.Top, .AutoSize = True, .WrapContents = True, .Margin = Padding.Empty}
+        For Each ts As ToolStrip In {tlsMain, tlsTrack, tlsPart, tlsAudio}
+            strips.Controls.Add(ts)
+        Next
+        mnuMain.Dock = DockStyle.Top
+        MainToolStripContainer.ContentPanel.Controls.Add(strips)
+        MainToolStripContainer.ContentPanel.Controls.Add(mnuMain)
     End Sub
 
 End Class

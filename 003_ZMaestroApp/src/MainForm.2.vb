@@ -339,7 +339,7 @@ Partial Public Class MainForm
 
         Else
 
-            If FluidSynthPlayBack Is Nothing = False Then FluidSynthPlayBack.Synthesizer.Gain = e.NewVolume
+            If FluidSynthPlayBack Is Nothing = False AndAlso FluidSynthPlayBack.Engaged Then FluidSynthPlayBack.Synthesizer.Gain = e.NewVolume
 
             If player Is Nothing = False Then player.GlobalVolume = e.NewVolume
 

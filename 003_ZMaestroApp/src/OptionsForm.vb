@@ -8,6 +8,10 @@ Public Class OptionsForm
 
     Private Sub OptionsForm_VisibleChanged(ByVal sender As Object, ByVal e As System.EventArgs) Handles Me.VisibleChanged
         If Not Visible Then Exit Sub
+        ' The pages take the form's shade, on which the Graphite text colour reads.
+        For Each page As TabPage In TabControl1.TabPages
+            page.BackColor = BackColor
+        Next
         With My.Settings
             chkAutoUpdate.Checked = .AutoUpdateCheck
             chkDoubleClick.Checked = .DoubleClickCreate

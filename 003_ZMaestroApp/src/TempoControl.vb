@@ -68,6 +68,13 @@ Public Class TempoControl
         UpdateBackground()
         My.Settings.GlobalVolume = _volume
     End Sub
+    Public Sub New()
+        InitializeComponent()
+        ' The slider starts at the stored volume and follows volume changes made elsewhere.
+        _volume = My.Settings.GlobalVolume
+        AddHandler VolumeManager.UIVolumeChanged, AddressOf VolumeManager_UIVolumeChanged
+    End Sub
+
     Private Sub VolumeManager_UIVolumeChanged(ByVal sender As Object, ByVal e As VolumeChangedEventArgs)
 
         If e.EventContext <> New Guid("C045AA4B-1129-4046-979B-04FE09190ED0") Then 'Ignore our own event

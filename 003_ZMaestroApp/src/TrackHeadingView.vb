@@ -593,7 +593,7 @@ Redraw:
     ''' Keyed by the source bitmap. Filled by DrawMiniToolbarButton and emptied at the end of each
     ''' OnPaint.
     ''' </summary>
-    Private cachedGraphiteIcons As Dictionary(Of Bitmap, Bitmap)
+    Private cachedGraphiteIcons As New Dictionary(Of Bitmap, Bitmap)
 
     Protected Sub DrawTrackHeading(ByVal gr As Graphics, ByVal t As Track, ByVal y As Integer)
 

@@ -25,10 +25,7 @@ Public Class WelcomeForm
     End Sub
 
     Private Sub Done(ByVal replaced As Boolean)
-        If replaced Then
-            DialogResult = Windows.Forms.DialogResult.OK
-            Close()
-        End If
+        If replaced Then DialogResult = Windows.Forms.DialogResult.OK
     End Sub
 
     Private Sub btnNew_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles btnNew.Click

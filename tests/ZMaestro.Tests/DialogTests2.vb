@@ -1,0 +1,514 @@
+Imports System.IO
+Imports System.Reflection
+Imports Xunit
+Imports ZMaestro.AudioEffects
+Imports ZMaestro.DOM
+Imports ZMaestroApp
+
+''' <summary>
+''' The licence, update, options and editor dialogs of the program (003), each driven through its
+''' own controls while it is shown, against the licence and update server stand-ins (stubs/) on
+''' this machine; then the error paths that their callers check.
+''' </summary>
+Public Class DialogTests2
+
+    Private Const LicencePort As String = "8581"
+    Private Const UpdatePort As String = "8582"
+
+    Private Shared ReadOnly UpdateDir As String = Path.Combine(Path.GetTempPath(), "zm-update-test")
+    Private Shared _serversStarted As Boolean
+
+    ''' <summary>
+    ''' The program's My.Settings (a Friend class of the program), used late-bound.
+    ''' </summary>
+    Private Shared Function Settings() As Object
+        Return GetType(MainForm).Assembly.GetType("ZMaestroApp.My.MySettings").GetProperty("Default").GetValue(Nothing, Nothing)
+    End Function
+
+    ''' <summary>
+    ''' Runs both stand-ins in this process and points the program's server settings at them.
+    ''' </summary>
+    Private Shared Sub UseServers()
+        Settings()("Z_MaestroApp_gallanex_ProductActivation") = "http://127.0.0.1:" & LicencePort & "/ProductActivation.asmx"
+        Settings()("UpdateUrl") = "http://127.0.0.1:" & UpdatePort & "/update.xml"
+        If _serversStarted Then Exit Sub
+        _serversStarted = True
+        Directory.CreateDirectory(UpdateDir)
+        File.WriteAllText(Path.Combine(UpdateDir, "update.xml"), "")
+        For Each server In {New String() {"LicenceServer", LicencePort}, New String() {"UpdateServer", Path.Combine(UpdateDir, "update.xml"), UpdatePort}}
+            Dim main As MethodInfo = Assembly.Load(server(0)).GetType(server(0) & ".Program").GetMethod("Main", BindingFlags.Static Or BindingFlags.Public Or BindingFlags.NonPublic)
+            Dim args As String() = server.Skip(1).ToArray()
+            Dim t As New Threading.Thread(Sub() main.Invoke(Nothing, New Object() {args})) With {.IsBackground = True}
+            t.Start()
+        Next
+        Threading.Thread.Sleep(500)
+    End Sub
+
+    ''' <summary>
+    ''' Shows the dialog modally; each time it comes on screen, runs what the user does in it. A
+    ''' failed assertion closes the dialog and is thrown from here.
+    ''' </summary>
+    Private Shared Function Run(ByVal dlg As Form, ByVal user As Action, Optional ByVal owner As Form = Nothing) As DialogResult
+        Dim failure As Exception = Nothing
+        Dim onShow As EventHandler = Nothing
+        onShow = Sub(s, e)
+                     If Not dlg.Visible Then Exit Sub
+                     RemoveHandler dlg.VisibleChanged, onShow
+                     dlg.BeginInvoke(New MethodInvoker(Sub()
+                                                           Try
+                                                               user()
+                                                           Catch ex As Exception
+                                                               failure = ex
+                                                               dlg.Close()
+                                                           End Try
+                                                       End Sub))
+                 End Sub
+        AddHandler dlg.VisibleChanged, onShow
+        Dim res = dlg.ShowDialog(owner)
+        If failure IsNot Nothing Then Runtime.ExceptionServices.ExceptionDispatchInfo.Capture(failure).Throw()
+        Return res
+    End Function
+
+    Private Shared Function Find(ByVal dlg As Form, ByVal name As String) As Control
+        Return dlg.Controls.Find(name, True)(0)
+    End Function
+
+    Private Shared Sub Click(ByVal dlg As Form, ByVal name As String)
+        CType(Find(dlg, name), Button).PerformClick()
+    End Sub
+
+    ''' <summary>
+    ''' Runs the action, answering each message box that comes up meanwhile; gives their number.
+    ''' </summary>
+    Private Shared Function Answering(ByVal action As Action) As Integer
+        Dim count As Integer = 0
+        Using t As New Timer With {.Interval = 100}
+            AddHandler t.Tick, Sub()
+                                   For Each f As Form In Application.OpenForms
+                                       If f.GetType.FullName.Contains("MessageBox") Then
+                                           count += 1
+                                           f.Close()
+                                           Exit For
+                                       End If
+                                   Next
+                               End Sub
+            t.Start()
+            action()
+        End Using
+        Return count
+    End Function
+
+    ''' <summary>
+    ''' Lets the dialog handle its messages (the server replies among them) until the condition
+    ''' holds, for at most 10 seconds, answering message boxes.
+    ''' </summary>
+    Private Shared Function WaitFor(ByVal condition As Func(Of Boolean)) As Boolean
+        Dim until As Date = Now.AddSeconds(10)
+        Answering(Sub()
+                      While Not condition() AndAlso Now < until
+                          Application.DoEvents()
+                          Threading.Thread.Sleep(20)
+                      End While
+                  End Sub)
+        Return condition()
+    End Function
+
+    ''' <summary>
+    ''' The program's MainForm default instance (My.Forms.MainForm), which the tool windows and
+    ''' dialogs below work with.
+    ''' </summary>
+    Private Shared Function DefaultMainForm() As MainForm
+        Dim forms As Object = GetType(MainForm).Assembly.GetType("ZMaestroApp.My.MyProject").GetProperty("Forms", BindingFlags.Static Or BindingFlags.NonPublic Or BindingFlags.Public).GetValue(Nothing, Nothing)
+        Return CType(forms.GetType().GetProperty("MainForm").GetValue(forms, Nothing), MainForm)
+    End Function
+
+    ''' <summary>
+    ''' MainForm's preview synthesizer, opened without an audio device and with the General MIDI
+    ''' SoundFont, as MainForm opens it when shown.
+    ''' </summary>
+    Private Shared Function PreviewSynth() As FluidSynthWrapper.Synthesizer
+        Dim fsp = CType(GetType(MainForm).GetField("FluidSynthPlayBack", BindingFlags.Instance Or BindingFlags.NonPublic Or BindingFlags.Public).GetValue(DefaultMainForm()), ZMaestro.Playback.LowLevel.FluidSynthSynthesizer)
+        If Not fsp.Engaged Then
+            fsp.UseAudioDriver = False
+            fsp.Open()
+            fsp.LoadSoundFont("/usr/share/sounds/sf2/TimGM6mb.sf2")
+        End If
+        Return fsp.Synthesizer
+    End Function
+
+    ''' <summary>
+    ''' The loudest sample of the next tenth of a second the synthesizer renders.
+    ''' </summary>
+    Private Shared Function Loudness(ByVal synth As FluidSynthWrapper.Synthesizer) As Integer
+        Dim buffer(2 * 4410 - 1) As Short
+        synth.FillBuffer(buffer, 0, 4410)
+        Return buffer.Max(Function(v) Math.Abs(CInt(v)))
+    End Function
+
+    ''' <summary>
+    ''' The key goes to the licence server; the stand-in refuses it, the dialog shows the server's
+    ''' error text and lets the user try again, and the program stays unlicensed (Lite).
+    ''' </summary>
+    <Fact>
+    Public Sub ActivateFormShowsTheServersRefusal()
+        UseServers()
+        Using dlg As New ActivateForm
+            Dim status As Control = Find(dlg, "lblStatus")
+            Run(dlg, Sub()
+                         Find(dlg, "txtKey").Text = "ZM-1234-5678"
+                         Click(dlg, "btnActivate")
+                         Assert.True(WaitFor(Function() status.Text = "This product key could not be activated."), status.Text)
+                         Assert.True(Find(dlg, "btnActivate").Enabled)
+                         dlg.Close()
+                     End Sub)
+        End Using
+        Assert.False(AssemblyDigest.DigestMatches())
+        Assert.Equal(AssemblyDigest.DigestTypeEnum.One, AssemblyDigest.DigestType())
+    End Sub
+
+    ''' <summary>
+    ''' No key: nothing is sent. A server that does not answer: the dialog says so. Neither
+    ''' activates the program.
+    ''' </summary>
+    <Fact>
+    Public Sub ActivateFormAsksForAKeyAndReportsAnUnreachableServer()
+        UseServers()
+        Settings()("Z_MaestroApp_gallanex_ProductActivation") = "http://127.0.0.1:8583/ProductActivation.asmx"
+        Using dlg As New ActivateForm
+            Dim status As Control = Find(dlg, "lblStatus")
+            Run(dlg, Sub()
+                         Click(dlg, "btnActivate")
+                         Assert.Equal("Please enter your product key.", status.Text)
+                         Find(dlg, "txtKey").Text = "ZM-1234-5678"
+                         Click(dlg, "btnActivate")
+                         Assert.True(WaitFor(Function() status.Text.StartsWith("The activation server could not be reached.")), status.Text)
+                         dlg.Close()
+                     End Sub)
+        End Using
+        Assert.False(AssemblyDigest.DigestMatches())
+    End Sub
+
+    ''' <summary>
+    ''' Showing the dialog asks the update server; a newer version raises UpdateReady with it, and
+    ''' Install downloads the installer the server names into the temporary folder.
+    ''' </summary>
+    <Fact>
+    Public Sub UpdatesFormFindsANewerVersionAndDownloadsIt()
+        UseServers()
+        File.WriteAllText(Path.Combine(UpdateDir, "update.xml"), "<Update><Version>99.1.0.0</Version><Url>http://127.0.0.1:" & UpdatePort & "/zm-setup-test.exe</Url></Update>")
+        File.WriteAllText(Path.Combine(UpdateDir, "zm-setup-test.exe"), "installer")
+        Dim installer As String = Path.Combine(Path.GetTempPath(), "zm-setup-test.exe")
+        File.Delete(installer)
+        Dim found As UpdatesForm.UpdateInformation = Nothing
+        Dim handler As UpdatesForm.UpdateReadyEventHandler = Sub(info) found = info
+        AddHandler UpdatesForm.UpdateReady, handler
+        Try
+            Using dlg As New UpdatesForm
+                Run(dlg, Sub()
+                             Assert.True(WaitFor(Function() found IsNot Nothing))
+                             Assert.Equal(New Version(99, 1, 0, 0), found.Version)
+                             Assert.True(Find(dlg, "btnInstall").Enabled)
+                             Click(dlg, "btnInstall")
+                             Assert.True(WaitFor(Function() Find(dlg, "btnInstall").Enabled))
+                             dlg.Close()
+                         End Sub)
+            End Using
+        Finally
+            RemoveHandler UpdatesForm.UpdateReady, handler
+        End Try
+        Assert.Equal("installer", File.ReadAllText(installer))
+        File.Delete(installer)
+    End Sub
+
+    ''' <summary>
+    ''' The program's own version, or no answer from the server, raises no UpdateReady and leaves
+    ''' Install disabled.
+    ''' </summary>
+    <Fact>
+    Public Sub UpdatesFormStaysQuietWhenUpToDateOrUnreachable()
+        UseServers()
+        File.WriteAllText(Path.Combine(UpdateDir, "update.xml"), "<Update><Version>" & GetType(MainForm).Assembly.GetName().Version.ToString() & "</Version><Url>http://127.0.0.1:" & UpdatePort & "/zm-setup-test.exe</Url></Update>")
+        Dim raised As Boolean = False
+        Dim handler As UpdatesForm.UpdateReadyEventHandler = Sub(info) raised = True
+        AddHandler UpdatesForm.UpdateReady, handler
+        Try
+            For Each url In {"http://127.0.0.1:" & UpdatePort & "/update.xml", "http://127.0.0.1:8583/update.xml"}
+                Settings()("UpdateUrl") = url
+                Using dlg As New UpdatesForm
+                    Dim status As Control = Find(dlg, "lblStatus")
+                    Run(dlg, Sub()
+                                 Assert.True(WaitFor(Function() status.Text <> "Checking for updates..."))
+                                 Assert.False(Find(dlg, "btnInstall").Enabled)
+                                 dlg.Close()
+                             End Sub)
+                    Assert.StartsWith(If(url.Contains(UpdatePort), "Z-Maestro is up to date.", "Could not check for updates."), status.Text)
+                End Using
+            Next
+        Finally
+            RemoveHandler UpdatesForm.UpdateReady, handler
+        End Try
+        Assert.False(raised)
+    End Sub
+
+    ''' <summary>
+    ''' OK saves what the user set on both tabs; the dialog shows the saved values when it opens
+    ''' again, and Cancel saves nothing.
+    ''' </summary>
+    <Fact>
+    Public Sub OptionsFormSavesTheSettingsOnOK()
+        Dim s = Settings()
+        Dim oldAuto As Boolean = s("AutoUpdateCheck"), oldMidi As String = s("MIDIInDevice"), oldColor As Double = s("UIColor")
+        GalneRia.GraphiteStyle.GraphiteStyle.Provider = CType(s, GalneRia.GraphiteStyle.IUIColorProvider)
+        Try
+            Using dlg As New OptionsForm
+                CType(Find(dlg, "TabControl1"), TabControl).SelectedIndex = 1
+                Dim res = Run(dlg, Sub()
+                                       CType(Find(dlg, "chkAutoUpdate"), CheckBox).Checked = Not oldAuto
+                                       CType(Find(dlg, "cboMIDIIn"), ComboBox).SelectedItem = "MIDI In"
+                                       CType(Find(dlg, "trkColor"), TrackBar).Value = 60
+                                       Click(dlg, "btnOK")
+                                   End Sub)
+                Assert.Equal(DialogResult.OK, res)
+                Assert.Equal(Not oldAuto, s("AutoUpdateCheck"))
+                Assert.Equal("MIDI In", s("MIDIInDevice"))
+                Assert.Equal(0.6, CDbl(s("UIColor")), 6)
+                Assert.Equal(0.6, GalneRia.GraphiteStyle.GraphiteStyle.Variation, 6)
+
+                res = Run(dlg, Sub()
+                                   Assert.Equal(Not oldAuto, CType(Find(dlg, "chkAutoUpdate"), CheckBox).Checked)
+                                   Assert.Equal("MIDI In", CType(Find(dlg, "cboMIDIIn"), ComboBox).SelectedItem)
+                                   CType(Find(dlg, "cboMIDIIn"), ComboBox).SelectedIndex = 0
+                                   Click(dlg, "btnCancel")
+                               End Sub)
+                Assert.Equal(DialogResult.Cancel, res)
+                Assert.Equal("MIDI In", s("MIDIInDevice"))
+            End Using
+        Finally
+            s("AutoUpdateCheck") = oldAuto
+            s("MIDIInDevice") = oldMidi
+            s("UIColor") = oldColor
+            s.Save()
+        End Try
+    End Sub
+
+    ''' <summary>
+    ''' New copies the selected palette; OK keeps it under the name the user typed, makes it the
+    ''' spectrogram's palette and saves the palettes, so that they load again from the file.
+    ''' Cancel keeps nothing.
+    ''' </summary>
+    <Fact>
+    Public Sub SpectrumColorsFormAddsAPaletteAndSavesIt()
+        Dim palettes As Type = GetType(MainForm).Assembly.GetType("ZMaestroApp.SpectrumPalettes")
+        Dim list = Function() CType(palettes.GetProperty("SpectrumPalettes", Type.EmptyTypes).GetValue(Nothing, Nothing), IList).Cast(Of SpectrumPalette)()
+        Dim file = CStr(palettes.GetProperty("PaletteFile", BindingFlags.Static Or BindingFlags.NonPublic).GetValue(Nothing, Nothing))
+        Dim saved As Byte() = If(IO.File.Exists(file), IO.File.ReadAllBytes(file), Nothing)
+        Dim oldDefault As String = Settings()("DefaultSpectrumPalette")
+        Dim count As Integer = list().Count
+        Try
+            Using dlg As New SpectrumColorsForm
+                Run(dlg, Sub()
+                             CType(Find(dlg, "lstPalettes"), ListBox).SelectedItem = "Fire"
+                             Click(dlg, "btnNew")
+                             Click(dlg, "btnCancel")
+                         End Sub)
+            End Using
+            Assert.Equal(count, list().Count)
+
+            Using dlg As New SpectrumColorsForm
+                Run(dlg, Sub()
+                             CType(Find(dlg, "lstPalettes"), ListBox).SelectedItem = "Fire"
+                             Click(dlg, "btnNew")
+                             Find(dlg, "txtName").Text = "Embers"
+                             Click(dlg, "btnOK")
+                         End Sub)
+            End Using
+            palettes.GetMethod("Init").Invoke(Nothing, Nothing)
+            Dim embers = list().Single(Function(p) p.Name = "Embers")
+            Dim fire = list().Single(Function(p) p.Name = "Fire")
+            Assert.Equal(fire.Colors, embers.Colors)
+            Assert.Equal(fire.Positions, embers.Positions)
+            Assert.Equal("Embers", Settings()("DefaultSpectrumPalette"))
+        Finally
+            If saved Is Nothing Then IO.File.Delete(file) Else IO.File.WriteAllBytes(file, saved)
+            Settings()("DefaultSpectrumPalette") = oldDefault
+            CType(palettes.GetProperty("SpectrumPalettes", Type.EmptyTypes).GetValue(Nothing, Nothing), IList).Clear()
+            palettes.GetMethod("Init").Invoke(Nothing, Nothing)
+        End Try
+    End Sub
+
+    ''' <summary>
+    ''' Add puts the chosen live effect on the track and shows it in the property sheet; Remove
+    ''' takes the selected one off.
+    ''' </summary>
+    <Fact>
+    Public Sub AudioEffectsFormAddsAndRemovesLiveEffects()
+        Dim track As New AudioTrack With {.Name = "Vocals"}
+        Using dlg As New AudioEffectsForm
+            dlg.Track = track
+            Run(dlg, Sub()
+                         Dim cbo = CType(Find(dlg, "cboEffect"), ComboBox)
+                         Assert.DoesNotContain("Normalize", cbo.Items.Cast(Of String))
+                         cbo.SelectedItem = "Echo"
+                         Click(dlg, "btnAdd")
+                         cbo.SelectedItem = "Invert"
+                         Click(dlg, "btnAdd")
+                         Assert.Same(track.LiveEffects(1), CType(Find(dlg, "effectProps"), AudioEffectPropSheet).Effect)
+                         CType(Find(dlg, "lstEffects"), ListBox).SelectedIndex = 0
+                         Click(dlg, "btnRemove")
+                         Assert.Equal({"Invert"}, CType(Find(dlg, "lstEffects"), ListBox).Items.Cast(Of String))
+                         dlg.Close()
+                     End Sub)
+        End Using
+        Assert.IsType(Of Invert)(track.LiveEffects.Single())
+    End Sub
+
+    ''' <summary>
+    ''' The dialog offers the project's SoundFonts; OK gives the drum track the kit, bank and
+    ''' SoundFont the user chose, and Cancel leaves the track as it is.
+    ''' </summary>
+    <Fact>
+    Public Sub DrumConfigFormSetsTheKitOfTheTrack()
+        Dim project = DefaultMainForm().Project
+        project.SoundFonts.Add("Drums.sf2")
+        Try
+            Dim track As New MIDIDrumTrack With {.Name = "Beat"}
+            Using dlg As New DrumConfigForm
+                dlg.Track = track
+                Run(dlg, Sub()
+                             Dim cbo = CType(Find(dlg, "cboSoundFont"), ComboBox)
+                             Assert.Equal({"Default", "Drums.sf2"}, cbo.Items.Cast(Of String))
+                             CType(Find(dlg, "numKit"), NumericUpDown).Value = 25
+                             CType(Find(dlg, "numBank"), NumericUpDown).Value = 127
+                             cbo.SelectedItem = "Drums.sf2"
+                             Click(dlg, "btnOK")
+                         End Sub)
+                Assert.Equal(25, track.InstrumentCode)
+                Assert.Equal(127, track.InstrumentBank)
+                Assert.Equal("Drums.sf2", track.SoundFont)
+
+                Run(dlg, Sub()
+                             Assert.Equal(25D, CType(Find(dlg, "numKit"), NumericUpDown).Value)
+                             CType(Find(dlg, "numKit"), NumericUpDown).Value = 0
+                             CType(Find(dlg, "cboSoundFont"), ComboBox).SelectedIndex = 0
+                             Click(dlg, "btnCancel")
+                         End Sub)
+            End Using
+            Assert.Equal(25, track.InstrumentCode)
+            Assert.Equal("Drums.sf2", track.SoundFont)
+        Finally
+            project.SoundFonts.Remove("Drums.sf2")
+        End Try
+    End Sub
+
+    ''' <summary>
+    ''' A key the keyboard reports sounds through MainForm's preview synthesizer until it is
+    ''' released.
+    ''' </summary>
+    <Fact>
+    Public Sub PianoFormSoundsThePressedKey()
+        Dim synth = PreviewSynth()
+        synth.Reset()
+        Loudness(synth)
+        Using dlg As New PianoForm
+            Run(dlg, Sub()
+                         Dim piano = Find(dlg, "pnoMain")
+                         Dim keyPressed = CType(GetType(Piano).GetField("PianoKeyPressedEvent", BindingFlags.Instance Or BindingFlags.NonPublic).GetValue(piano), [Delegate])
+                         Assert.True(Loudness(synth) < 100)
+                         keyPressed.DynamicInvoke(piano, New Piano.PianoKeyPressedEventArgs(60))
+                         Assert.True(Loudness(synth) > 200)
+                         keyPressed.DynamicInvoke(piano, New Piano.PianoKeyPressedEventArgs(-1))
+                         dlg.Hide()
+                     End Sub)
+        End Using
+        For i As Integer = 1 To 30
+            Loudness(synth)
+        Next
+        Assert.True(Loudness(synth) < 100)
+    End Sub
+
+    ''' <summary>
+    ''' There is a pad for each drum sound; holding one down plays its drum.
+    ''' </summary>
+    <Fact>
+    Public Sub DrumSetFormPlaysThePad()
+        Dim synth = PreviewSynth()
+        synth.Reset()
+        Loudness(synth)
+        Using dlg As New DrumSetForm
+            Run(dlg, Sub()
+                         Dim pads = Find(dlg, "flpPads").Controls.Cast(Of Control)()
+                         Assert.Equal(ZMaestro.Instruments.Drums.Count, pads.Count)
+                         Dim snare = pads.Single(Function(p) CInt(p.Tag) = 38)
+                         Dim onMouse = Function(name As String) GetType(Control).GetMethod(name, BindingFlags.Instance Or BindingFlags.NonPublic)
+                         Assert.True(Loudness(synth) < 100)
+                         onMouse("OnMouseDown").Invoke(snare, New Object() {New MouseEventArgs(MouseButtons.Left, 1, 5, 5, 0)})
+                         Assert.True(Loudness(synth) > 200)
+                         onMouse("OnMouseUp").Invoke(snare, New Object() {New MouseEventArgs(MouseButtons.Left, 1, 5, 5, 0)})
+                         dlg.Hide()
+                     End Sub)
+        End Using
+    End Sub
+
+    ''' <summary>
+    ''' New Project replaces MainForm's project and closes the start screen with OK; a recent
+    ''' project that can no longer be opened is reported and the start screen stays open.
+    ''' </summary>
+    <Fact>
+    Public Sub WelcomeFormStartsANewProjectAndStaysOpenWhenOpeningFails()
+        Dim mf = DefaultMainForm()
+        Dim s = Settings()
+        Dim oldRecent = s("RecentDocuments")
+        s("RecentDocuments") = New Specialized.StringCollection From {"/tmp/zm-missing-old.zmm", "/tmp/zm-missing-new.zmm"}
+        Try
+            Dim before = mf.Project
+            Using dlg As New WelcomeForm
+                Dim res = Run(dlg, Sub()
+                                       Dim lst = CType(Find(dlg, "lstRecent"), ListBox)
+                                       Assert.Equal({"/tmp/zm-missing-new.zmm", "/tmp/zm-missing-old.zmm"}, lst.Items.Cast(Of String))
+                                       lst.SelectedIndex = 0
+                                       Assert.Equal(1, Answering(Sub() Click(dlg, "btnOpenRecent")))
+                                       Assert.True(dlg.Visible)
+                                       Assert.Same(before, mf.Project)
+                                       Click(dlg, "btnNew")
+                                   End Sub, mf)
+                Assert.Equal(DialogResult.OK, res)
+            End Using
+            Assert.NotSame(before, mf.Project)
+            Assert.Equal("New Project", mf.Project.Name)
+        Finally
+            s("RecentDocuments") = oldRecent
+        End Try
+    End Sub
+
+    ''' <summary>
+    ''' This machine has no CD drive: the dialog says so and offers no import, so the user can only
+    ''' cancel, which the callers take as "nothing imported".
+    ''' </summary>
+    <Fact>
+    Public Sub CDImportFormFindsNoDriveHere()
+        Using dlg As New CDImportForm
+            Dim res = Run(dlg, Sub()
+                                   Assert.Equal("No CD drive was found.", Find(dlg, "lblStatus").Text)
+                                   Assert.False(Find(dlg, "btnOK").Enabled)
+                                   Click(dlg, "btnCancel")
+                               End Sub)
+            Assert.Equal(DialogResult.Cancel, res)
+        End Using
+    End Sub
+
+    ''' <summary>
+    ''' The about box shows the program's version and its credits and licence texts.
+    ''' </summary>
+    <Fact>
+    Public Sub AboutBoxShowsVersionAndCredits()
+        Using dlg As New AboutBox
+            Run(dlg, Sub()
+                         Assert.Equal("Version " & GetType(MainForm).Assembly.GetName().Version.ToString(), Find(dlg, "lblVersion").Text)
+                         Assert.Contains("FluidSynth", Find(dlg, "txtCredits").Text)
+                         Assert.Contains("Lesser General Public License", Find(dlg, "txtCredits").Text)
+                         Click(dlg, "btnOK")
+                     End Sub)
+        End Using
+    End Sub
+
+End Class
