@@ -4,7 +4,7 @@
 set -u
 cd "$(dirname "$0")"
 export MONO_IOMAP=all
-for p in tests/ZMaestro.Tests; do
+for p in ZMaestro.slnx; do
   dotnet build "$p" -nologo -v q -clp:ErrorsOnly || { echo "0 passed, 1 failed"; exit 1; }
 done
 rm -rf tests/results

@@ -228,6 +228,7 @@ Partial Friend Class MyApplication
         My.Forms.MainForm.CreateControl()
         ' Both forms are created here, before the update check below can use UpdatesForm.
         My.Forms.UpdatesForm.CreateControl()
+        InitJumpList()
 
         If My.Settings.AutoUpdateCheck Then
             My.Forms.UpdatesForm.StartCheck()
