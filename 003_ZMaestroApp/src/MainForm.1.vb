@@ -182,9 +182,12 @@ Partial Public Class MainForm
     ''' Keeps the time slider and the track headings in line with the scrolled track view.
     ''' </summary>
     Private Sub Mover()
-        timSlider.ScrolledOffset = -Math.Abs(trkView.AutoScrollPosition.X)
+        ' Only changes are applied: each assignment repaints, and Mover runs on every invalidation.
+        Dim offset As Integer = -Math.Abs(trkView.AutoScrollPosition.X)
+        If timSlider.ScrolledOffset <> offset Then timSlider.ScrolledOffset = offset
         timSlider.UnitSize = trkView.MeasureSize
-        trkHeading.TrackStart = trkView.AutoScrollPosition.Y + trkView.TrackStart
+        Dim start As Integer = trkView.AutoScrollPosition.Y + trkView.TrackStart
+        If trkHeading.TrackStart <> start Then trkHeading.TrackStart = start
     End Sub
 
     Private Sub trkView_Scroll(ByVal sender As Object, ByVal e As System.EventArgs) Handles trkView.Scroll, trkView.Resize, ViewPanel.Resize, Me.Resize

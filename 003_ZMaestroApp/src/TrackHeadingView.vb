@@ -39,6 +39,40 @@ Partial Public Class TrackHeadingView
     Private Const HeadingHeight As Integer = 25
 
     ''' <summary>
+    ''' Loads the button glyphs and track icons, lays out the mixer (relative to x 175 and the
+    ''' row's top: speaker and volume above, pan below) and makes the title box and the icon menu,
+    ''' whose items follow the order of the InstrumentIcon values.
+    ''' </summary>
+    Public Sub New()
+        InitializeComponent()
+        icons.OpenPalette = My.Resources.OpenPalette : icons.ClosePalette = My.Resources.ClosePalette
+        icons.Effects = My.Resources.Effects : icons.Wrench = My.Resources.Wrench
+        icons.Record = My.Resources.Record : icons.RecordSelected = My.Resources.RecordSelected
+        icons.Amplify = My.Resources.Amplify : icons.Dropdown = My.Resources.Dropdown
+        icons.Pan = My.Resources.Pan16 : icons.Headphones = My.Resources.Headphones
+        icons.Clarinet = My.Resources.Clarinet : icons.Drum = My.Resources.Drum
+        icons.Flute = My.Resources.Flute : icons.Generic = My.Resources.Generic48
+        icons.Keyboard = My.Resources.Keyboard48 : icons.Synthpad = My.Resources.Synth_Pads
+        icons.Trumpet = My.Resources.Trumpet : icons.AcousticGuitar = My.Resources.AcousticGuitar
+        icons.RockGuitar = My.Resources.RockGuitar : icons.Audio = My.Resources.Audio48
+        icons.Cello = My.Resources.Cello
+        SpeakerIcon = New Rectangle(2, 6, 16, 16)
+        VolumeSlider = New Rectangle(22, 6, 120, 16)
+        PanIcon = New Rectangle(2, 28, 16, 16)
+        PanSlider = New Rectangle(22, 28, 120, 16)
+        txtEdit = New TextBox With {.Visible = False}
+        Controls.Add(txtEdit)
+        IconMenu = New ToolStripDropDownMenu With {.ImageScalingSize = New Size(48, 48)}
+        For Each ic As InstrumentIcon In [Enum].GetValues(GetType(InstrumentIcon))
+            IconMenu.Items.Add(ic.ToString(), Bitmap48FromIcon(ic))
+        Next
+    End Sub
+
+    Private Sub ChangeIconToolStripMenuItem_Click(ByVal sender As Object, ByVal e As System.EventArgs) Handles ChangeIconToolStripMenuItem.Click
+        If PopupTrack IsNot Nothing AndAlso Not Me.ReadOnly Then IconMenu.Show(Me, New Point(1, PopupTrack.Selection.Rect.Y + 49))
+    End Sub
+
+    ''' <summary>
     ''' When True, editing clicks are ignored. Solo, opening timelines and the mixer button still
     ''' work.
     ''' </summary>

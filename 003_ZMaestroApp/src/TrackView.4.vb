@@ -144,7 +144,8 @@ Partial Public Class TrackView
         ' repaint.
         MeasureSize = My.Settings.MeasureSize
 
-        Me.Font = SystemFonts.DefaultFont
+        ' Mono repaints on every Font assignment, so only a different font is assigned.
+        If Not Me.Font.Equals(SystemFonts.DefaultFont) Then Me.Font = SystemFonts.DefaultFont
 
         MyBase.OnFullPaint(e)
 

@@ -198,6 +198,9 @@ Partial Friend Class MyApplication
             End If
         End If
 
+        ' Installed here first, so that posts to it (worker completions) run on this thread and
+        ' not on the splash thread, which ends.
+        SynchronizationContext.SetSynchronizationContext(New WindowsFormsSynchronizationContext)
         ' The splash runs its own message loop on a separate thread, so it stays drawn while the
         ' loading below blocks this thread.
         _splashThread = New Threading.Thread(AddressOf SplashThreadProc)
