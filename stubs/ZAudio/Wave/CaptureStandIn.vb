@@ -6,27 +6,24 @@ Imports NAudio.Wave.SampleProviders
 
 Namespace ZAudio.Wave
 
-    Friend Class CaptureStandIn
+    Public MustInherit Class CaptureStandIn
+        Implements IWaveIn
 
-        Private ReadOnly _raise As Action(Of Byte(), Integer)
+        Public Event DataAvailable As EventHandler(Of WaveInEventArgs) Implements IWaveIn.DataAvailable
         ' The token of the running capture thread; Nothing when stopped. A thread runs while it holds the current token.
         Private _token As Object
 
-        Public Property Format As WaveFormat = New WaveFormat(44100, 16, 2)
-        Public Property BufferMilliseconds As Integer = 100
+        Public Property WaveFormat As WaveFormat = New WaveFormat(44100, 16, 2) Implements IWaveIn.WaveFormat
+        Protected Property BufferMilliseconds As Integer = 100
 
-        Public Sub New(ByVal raise As Action(Of Byte(), Integer))
-            _raise = raise
-        End Sub
-
-        Public Sub Start()
+        Public Sub StartRecording() Implements IWaveIn.StartRecording
             If _token IsNot Nothing Then Exit Sub
             _token = New Object
             Dim t As New Threading.Thread(AddressOf Run) With {.IsBackground = True, .Name = "Capture stand-in"}
             t.Start(_token)
         End Sub
 
-        Public Sub [Stop]()
+        Public Sub StopRecording() Implements IWaveIn.StopRecording
             ' Like a real device, this does not wait: the thread raises no more buffers and ends.
             _token = Nothing
         End Sub
@@ -39,17 +36,17 @@ Namespace ZAudio.Wave
             If String.IsNullOrEmpty(file) OrElse Not IO.File.Exists(file) Then Return Nothing
             reader = New NAudio.Wave.WaveFileReader(file)
             Dim samples As NAudio.Wave.ISampleProvider = New SampleChannel(reader)
-            If samples.WaveFormat.Channels = 1 AndAlso Format.Channels = 2 Then
+            If samples.WaveFormat.Channels = 1 AndAlso WaveFormat.Channels = 2 Then
                 samples = New MonoToStereoSampleProvider(samples)
-            ElseIf samples.WaveFormat.Channels = 2 AndAlso Format.Channels = 1 Then
+            ElseIf samples.WaveFormat.Channels = 2 AndAlso WaveFormat.Channels = 1 Then
                 samples = New StereoToMonoSampleProvider(samples)
-            ElseIf samples.WaveFormat.Channels <> Format.Channels Then
+            ElseIf samples.WaveFormat.Channels <> WaveFormat.Channels Then
                 Return Nothing
             End If
-            If samples.WaveFormat.SampleRate <> Format.SampleRate Then
-                samples = New WdlResamplingSampleProvider(samples, Format.SampleRate)
+            If samples.WaveFormat.SampleRate <> WaveFormat.SampleRate Then
+                samples = New WdlResamplingSampleProvider(samples, WaveFormat.SampleRate)
             End If
-            Select Case Format.BitsPerSample
+            Select Case WaveFormat.BitsPerSample
                 Case 16
                     Return New SampleToWaveProvider16(samples)
                 Case 24
@@ -64,7 +61,7 @@ Namespace ZAudio.Wave
             Dim reader As NAudio.Wave.WaveFileReader = Nothing
             Try
                 Dim input = OpenInput(reader)
-                Dim fmt = Format
+                Dim fmt = WaveFormat
                 Dim bytes = CInt(CLng(fmt.AverageBytesPerSecond) * BufferMilliseconds \ 1000)
                 bytes -= bytes Mod fmt.BlockAlign
                 Dim clock = Diagnostics.Stopwatch.StartNew()
@@ -86,11 +83,15 @@ Namespace ZAudio.Wave
                         Loop
                     End If
                     sent += 1
-                    If _token Is token Then _raise(buffer, bytes)
+                    If _token Is token Then RaiseEvent DataAvailable(Me, New WaveInEventArgs(buffer, bytes))
                 End While
             Finally
                 If reader IsNot Nothing Then reader.Dispose()
             End Try
+        End Sub
+
+        Public Sub Dispose() Implements IDisposable.Dispose
+            StopRecording()
         End Sub
 
     End Class

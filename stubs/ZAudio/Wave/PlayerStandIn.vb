@@ -3,32 +3,33 @@
 ' and drops them. Positions that the program derives from the bytes read advance as in playback.
 Namespace ZAudio.Wave
 
-    Friend Class PlayerStandIn
+    Public MustInherit Class PlayerStandIn
+        Implements IWavePlayer
 
         Private ReadOnly _latency As Integer
         Private _provider As IWaveProvider
         Private _thread As Threading.Thread
         Private _playing As Boolean
 
-        Public Property Volume As Single = 1
-        Public Property AutoStop As Boolean = True
+        Public Property Volume As Single = 1 Implements IWavePlayer.Volume
+        Public Property AutoStop As Boolean = True Implements IWavePlayer.AutoStop
 
-        Public Sub New(ByVal latency As Integer)
+        Protected Sub New(ByVal latency As Integer)
             _latency = Math.Max(latency, 10)
         End Sub
 
-        Public Sub Init(ByVal provider As IWaveProvider)
+        Public Sub Init(ByVal provider As IWaveProvider) Implements IWavePlayer.Init
             _provider = provider
         End Sub
 
-        Public Sub Play()
+        Public Sub Play() Implements IWavePlayer.Play
             If _playing OrElse _provider Is Nothing Then Exit Sub
             _playing = True
             _thread = New Threading.Thread(AddressOf Run) With {.IsBackground = True, .Name = "Output stand-in"}
             _thread.Start()
         End Sub
 
-        Public Sub [Stop]()
+        Public Sub [Stop]() Implements IWavePlayer.Stop
             _playing = False
             ' Like a real device, Stop returns once the provider is no longer being read.
             If _thread IsNot Nothing AndAlso _thread IsNot Threading.Thread.CurrentThread Then _thread.Join()
@@ -54,6 +55,10 @@ Namespace ZAudio.Wave
                 readMs += blockMs
             End While
             _playing = False
+        End Sub
+
+        Public Sub Dispose() Implements IDisposable.Dispose
+            [Stop]()
         End Sub
 
     End Class

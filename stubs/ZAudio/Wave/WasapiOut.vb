@@ -4,12 +4,10 @@ Imports ZAudio.CoreAudioApi
 Namespace ZAudio.Wave
 
     Public Class WasapiOut
-        Implements IWavePlayer
-
-        Private ReadOnly _out As PlayerStandIn
+        Inherits PlayerStandIn
 
         Public Sub New(ByVal shareMode As AudioClientShareMode, ByVal useEventSync As Boolean, ByVal latency As Integer, ByVal audioSession As Guid)
-            _out = New PlayerStandIn(latency)
+            MyBase.New(latency)
         End Sub
 
         ''' <summary>
@@ -20,40 +18,6 @@ Namespace ZAudio.Wave
                 Return Environment.OSVersion.Platform = PlatformID.Win32NT AndAlso Environment.OSVersion.Version.Major >= 6
             End Get
         End Property
-
-        Public Sub Init(ByVal waveProvider As IWaveProvider) Implements IWavePlayer.Init
-            _out.Init(waveProvider)
-        End Sub
-
-        Public Sub Play() Implements IWavePlayer.Play
-            _out.Play()
-        End Sub
-
-        Public Sub [Stop]() Implements IWavePlayer.Stop
-            _out.Stop()
-        End Sub
-
-        Public Property Volume As Single Implements IWavePlayer.Volume
-            Get
-                Return _out.Volume
-            End Get
-            Set(ByVal value As Single)
-                _out.Volume = value
-            End Set
-        End Property
-
-        Public Property AutoStop As Boolean Implements IWavePlayer.AutoStop
-            Get
-                Return _out.AutoStop
-            End Get
-            Set(ByVal value As Boolean)
-                _out.AutoStop = value
-            End Set
-        End Property
-
-        Public Sub Dispose() Implements IDisposable.Dispose
-            _out.Stop()
-        End Sub
 
     End Class
 
