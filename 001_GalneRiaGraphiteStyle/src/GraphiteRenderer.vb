@@ -114,8 +114,15 @@ Public Class GraphiteRenderer
 		MyBase.OnRenderItemCheck(e)
 		If e.Item.Image Is Nothing Then
 			' Only an item with no image of its own gets e.Image drawn again through
-			' DrawImage.
-			DrawImage(e.Graphics, e.Image, e.ImageRectangle, True, True)
+			' DrawImage. Mono passes no check glyph, so one is drawn for it.
+			Dim img As Bitmap = e.Image
+			If img Is Nothing Then
+				img = New Bitmap(16, 16)
+				Using g As Graphics = Graphics.FromImage(img)
+					ControlPaint.DrawMenuGlyph(g, New Rectangle(0, 0, 16, 16), MenuGlyph.Checkmark, Color.Black, Color.Transparent)
+				End Using
+			End If
+			DrawImage(e.Graphics, img, e.ImageRectangle, True, True)
 		End If
 	End Sub
 

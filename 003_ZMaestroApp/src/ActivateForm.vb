@@ -36,6 +36,13 @@ Public Class ActivateForm
         End If
     End Sub
 
+    ''' <summary>
+    ''' Shown by /activate, the form is not modal, so its DialogResult alone would not close it.
+    ''' </summary>
+    Private Sub btnCancel_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles btnCancel.Click
+        Close()
+    End Sub
+
     Private Sub ShowFailure(ByVal message As String)
         lblStatus.Text = message
         btnActivate.Enabled = True

@@ -619,6 +619,8 @@ Public Class AudioEditor
 
     Protected Overrides Sub OnMouseDown(ByVal e As System.Windows.Forms.MouseEventArgs)
         MyBase.OnMouseDown(e)
+        ' A click gives the editor the focus, so the Edit menu acts on it.
+        Focus()
         ' The mouse position is converted to content coordinates so that it can be compared with
         ' selection rectangles.
         e = New MouseEventArgs(e.Button, e.Clicks, e.X - AutoScrollPosition.X, e.Y - AutoScrollPosition.Y, e.Delta)
@@ -1685,14 +1687,16 @@ Public Class AudioEditor
                 If s.Format.nSamplesPerSec <> Part.Format.nSamplesPerSec Then s.Resample(Part.Format.nSamplesPerSec)
                 For c = 0 To Part.Format.nChannels - 1
                     Dim t As Short()
-                    ReDim t(Part.EditableChannel(c).Length + s.EditableChannel(c).Length - 1)
+                    ' A clip with fewer channels (one channel copied) repeats its last channel.
+                    Dim sc As Integer = Math.Min(c, s.Format.nChannels - 1)
+                    ReDim t(Part.EditableChannel(c).Length + s.EditableChannel(sc).Length - 1)
                     If _selectedSamples.Start <> 0 Then
                         Array.Copy(Part.EditableChannel(c), t, _selectedSamples.Start)
                     End If
                     If _selectedSamples.Start < Part.EditableChannel(c).Length Then
-                        Array.Copy(Part.EditableChannel(c), _selectedSamples.Start, t, _selectedSamples.Start + s.EditableChannel(c).Length, Part.EditableChannel(c).Length - _selectedSamples.Start)
+                        Array.Copy(Part.EditableChannel(c), _selectedSamples.Start, t, _selectedSamples.Start + s.EditableChannel(sc).Length, Part.EditableChannel(c).Length - _selectedSamples.Start)
                     End If
-                    Array.Copy(s.EditableChannel(c), 0, t, _selectedSamples.Start, s.EditableChannel(c).Length)
+                    Array.Copy(s.EditableChannel(sc), 0, t, _selectedSamples.Start, s.EditableChannel(sc).Length)
                     Part.EditableChannel(c) = t
                 Next
                 ' Afterwards the selection covers exactly the pasted audio on every channel.
@@ -1855,6 +1859,9 @@ Public Class AudioEditor
                 Next
                 Refresh()
             End If
+        Else
+            ' A cancelled zoom repaints too, so its "Zooming..." note does not stay.
+            Refresh()
         End If
         If _needsZoomRefresh Then
             RefreshZoom()

@@ -480,6 +480,8 @@ Public Class AudioEditorContainer
     Private Sub zoomBar_ValueChanged(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles zoomBar.ValueChanged
         audEdit.MeasureSize = zoomBar.Value
         timPart.UnitSize = zoomBar.Value
+        ' Setting UnitSize does not repaint the ruler.
+        timPart.Invalidate()
     End Sub
 
     Private Sub sclRight_VisibleChanged(ByVal sender As Object, ByVal e As System.EventArgs) Handles sclRight.VisibleChanged

@@ -20,6 +20,9 @@ Public Class AudioEffectsForm
     End Property
 
     Private Sub AudioEffectsForm_VisibleChanged(ByVal sender As Object, ByVal e As System.EventArgs) Handles Me.VisibleChanged
+        ' The property sheet lets go of the effect, whose event would otherwise tie the sheet to the
+        ' project that undo snapshots serialize.
+        If Not Visible Then effectProps.Effect = Nothing
         If Not Visible OrElse _track Is Nothing Then Exit Sub
         Text = "Audio Effects - " & _track.Name
         _liveEffects.Clear()

@@ -186,6 +186,8 @@ Partial Public Class MainForm
         Dim offset As Integer = -Math.Abs(trkView.AutoScrollPosition.X)
         If timSlider.ScrolledOffset <> offset Then timSlider.ScrolledOffset = offset
         timSlider.UnitSize = trkView.MeasureSize
+        ' Zooming with the wheel moves the zoom bar too.
+        If zomBar.Value <> trkView.MeasureSize Then zomBar.Value = trkView.MeasureSize
         Dim start As Integer = trkView.AutoScrollPosition.Y + trkView.TrackStart
         If trkHeading.TrackStart <> start Then trkHeading.TrackStart = start
     End Sub
@@ -252,6 +254,7 @@ Partial Public Class MainForm
         UnCollapseBottom()
         SetSelectedControl(recordView)
         playControls.RecordMode = True
+        trkView.SpecialMode = TrackView.SpecialModeEnum.Recording
     End Sub
 
     ''' <summary>
@@ -261,10 +264,29 @@ Partial Public Class MainForm
         If t IsNot Nothing Then recordView.RemoveTrack(t)
         If t Is Nothing OrElse Not UIEvents.IsRecording Then
             playControls.RecordMode = False
+            trkView.SpecialMode = TrackView.SpecialModeEnum.None
             If Project IsNot Nothing AndAlso Project.Tracks.Count > 0 Then SetSelectedControl(rollEditor)
         End If
         trkHeading.Invalidate()
         trkView.Invalidate()
+    End Sub
+
+    ''' <summary>
+    ''' One project file dropped on the window, its menu or its tool strips is opened, as on the
+    ''' track view.
+    ''' </summary>
+    Private Function DroppedProject(ByVal e As DragEventArgs) As String
+        Dim files = TryCast(e.Data.GetData(DataFormats.FileDrop), String())
+        If files IsNot Nothing AndAlso files.Length = 1 AndAlso files(0).ToLower.EndsWith(".zmm") Then Return files(0)
+        Return Nothing
+    End Function
+
+    Private Sub MainForm_DragEnter(ByVal sender As Object, ByVal e As DragEventArgs) Handles Me.DragEnter, mnuMain.DragEnter, tlsMain.DragEnter, tlsTrack.DragEnter, tlsPart.DragEnter, tlsAudio.DragEnter
+        e.Effect = If(DroppedProject(e) Is Nothing, DragDropEffects.None, DragDropEffects.Copy)
+    End Sub
+
+    Private Sub MainForm_DragDrop(ByVal sender As Object, ByVal e As DragEventArgs) Handles Me.DragDrop, mnuMain.DragDrop, tlsMain.DragDrop, tlsTrack.DragDrop, tlsPart.DragDrop, tlsAudio.DragDrop
+        If DroppedProject(e) IsNot Nothing Then AskOpen(DroppedProject(e))
     End Sub
 
     ''' <summary>
@@ -291,6 +313,17 @@ Partial Public Class MainForm
         mnuMain.Dock = DockStyle.Top
         MainToolStripContainer.ContentPanel.Controls.Add(strips)
         MainToolStripContainer.ContentPanel.Controls.Add(mnuMain)
+    End Sub
+
+    ''' <summary>
+    ''' Editors call Refresh on the form to repaint every view. Mono's Refresh repaints the form's
+    ''' direct children only, so the views deeper in are invalidated here.
+    ''' </summary>
+    Public Overrides Sub Refresh()
+        MyBase.Refresh()
+        For Each c As Control In New Control() {trkHeading, trkView, timSlider, rollEditor, drumEditor, audEditor.audEdit}
+            c.Invalidate()
+        Next
     End Sub
 
 End Class

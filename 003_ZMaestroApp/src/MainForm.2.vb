@@ -287,6 +287,8 @@ Partial Public Class MainForm
     End Sub
 
     Private Sub trkView_SelectionChanged(ByVal sender As Object, ByVal p As ZMaestro.DOM.Part) Handles trkView.SelectionChanged
+        ' The track view selects the tracks of the selected parts, which the headings show.
+        trkHeading.Invalidate()
 
         ' Reselecting the same part returns early, so the editors are not reset.
         If previouslySelected Is p Then Exit Sub
@@ -322,7 +324,6 @@ Partial Public Class MainForm
             End If
 
         End If
-        trkHeading.Invalidate()
 
     End Sub
 

@@ -27,8 +27,8 @@ Partial Public Class MainForm
                         Dim fi As New IO.FileInfo(argFile)
                         ' An existing file of the same name is never overwritten; the import is
                         ' refused instead.
-                        If Not IO.File.Exists(PartLibraries.PartLibraries.GetUserFolderPath() & fi.Name) Then
-                            fi.CopyTo(PartLibraries.PartLibraries.GetUserFolderPath() & fi.Name)
+                        If Not IO.File.Exists(IO.Path.Combine(PartLibraries.PartLibraries.GetUserFolderPath(), fi.Name)) Then
+                            fi.CopyTo(IO.Path.Combine(PartLibraries.PartLibraries.GetUserFolderPath(), fi.Name))
                         Else
                             MessageBox.Show("Could not import the part library. The file or a file with the same name already exists in your part library folder.", "Error", MessageBoxButtons.OK, MessageBoxIcon.Error)
                         End If

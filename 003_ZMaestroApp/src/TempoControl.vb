@@ -334,7 +334,9 @@ Public Class TempoControl
         Dim gr As Graphics = Graphics.FromImage(newBitmap)
         gr.SmoothingMode = SmoothingMode.HighQuality
 
-        ' The parent background comes first so the control blends with its parent.
+        ' The parent background comes first so the control blends with its parent. The strip's
+        ' colour lies under it for where DrawParentBackground paints nothing (Mono).
+        gr.Clear(GetColor(0))
         ButtonRenderer.DrawParentBackground(gr, New Rectangle(0, 0, Width, Height), Me)
 
         DrawButton(gr, New Rectangle(0, 0, 200, Height), Windows.Forms.ButtonState.Flat)

@@ -422,6 +422,8 @@ Redraw:
 
     Protected Overrides Sub OnMouseDown(ByVal e As System.Windows.Forms.MouseEventArgs)
         MyBase.OnMouseDown(e)
+        ' A click gives the headings the focus, so the Edit menu acts on them.
+        Focus()
 
         If Project Is Nothing = False Then
             For Each tk As Track In Project.Tracks
@@ -445,6 +447,11 @@ Redraw:
                     End If
 
                 End If
+            Next
+            ' The track view selects the tracks of the selected parts, so parts on the tracks left
+            ' unselected are unselected too.
+            For Each tk As Track In Project.Tracks
+                If Not tk.Selection.IsSelected Then tk.Parts.ToList().ForEach(Sub(p) p.Selection.IsSelected = False)
             Next
 
             ' Each new press starts a fresh undo step, so a whole slider drag is undone as one
@@ -1102,7 +1109,10 @@ Redraw:
                 ' The name is stored before the box is hidden. Hiding the focused box raises
                 ' txtEdit_LostFocus, which clears CurrentEditTrack, so in the other order the edit
                 ' would be dropped.
-                If CurrentEditTrack Is Nothing = False Then CurrentEditTrack.Name = txtEdit.Text
+                If CurrentEditTrack Is Nothing = False AndAlso CurrentEditTrack.Name <> txtEdit.Text Then
+                    UndoRedo.SaveUndo(Project, "Change Track Name")
+                    CurrentEditTrack.Name = txtEdit.Text
+                End If
                 txtEdit.Visible = False
                 CurrentEditTrack = Nothing
 
@@ -1130,6 +1140,7 @@ Redraw:
         If Not Project Is Nothing AndAlso Not PopupTrack Is Nothing AndAlso PopupTrack.Selection.IsSelected Then
             Clipboard.Clear()
             Clipboard.SetData("Z-MaestroTrack", PopupTrack)
+            UndoRedo.SaveUndo(Project, "Cut Track")
             Project.Tracks.Remove(PopupTrack)
             Me.FindForm.Refresh()
         End If

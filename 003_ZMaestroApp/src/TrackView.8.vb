@@ -516,6 +516,7 @@ Public MustInherit Class FastDrawControl
                 persistentGraphics.CompositingQuality = Drawing2D.CompositingQuality.HighSpeed
 
                 persistentGraphics.DrawImageUnscaled(b, 0, 0)
+                persistentGraphics.Flush()
             End If
         End If
     End Sub
@@ -557,7 +558,8 @@ Public Class HeadingControl
 
         Dim f = New Font(SystemFonts.MenuFont, FontStyle.Bold)
         Dim s = ClientRectangle
-        s.Inflate(-6, -6)
+        ' Only the sides get a margin: LineLimit drops a line taller than the box.
+        s.Inflate(-6, 0)
         Dim sf = New StringFormat(StringFormatFlags.NoWrap Or StringFormatFlags.LineLimit Or StringFormatFlags.NoClip)
         sf.LineAlignment = StringAlignment.Center
         ' The shadow is drawn first, shifted by the offset, and the text is drawn over it at the

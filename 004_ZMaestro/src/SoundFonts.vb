@@ -58,12 +58,12 @@ Public Module SoundFonts
 	End Sub
 
 	Public Function GetUserFolderPath() As String
-		' The trailing backslash lets file names from the project be appended directly.
-		Return My.Computer.FileSystem.SpecialDirectories.MyDocuments + "\SoundFonts\"
+		' The trailing separator lets file names from the project be appended directly.
+		Return IO.Path.Combine(My.Computer.FileSystem.SpecialDirectories.MyDocuments, "SoundFonts") + IO.Path.DirectorySeparatorChar
 	End Function
 
 	Public Function GetAllUsersFolderPath() As String
-		Return Win32.GetFolderPath(Win32.FolderID.CommonDocuments, Win32.FolderType.Current) + "\SoundFonts\"
+		Return IO.Path.Combine(Win32.GetFolderPath(Win32.FolderID.CommonDocuments, Win32.FolderType.Current), "SoundFonts") + IO.Path.DirectorySeparatorChar
 	End Function
 
 	''' <summary>

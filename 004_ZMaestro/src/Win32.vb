@@ -325,6 +325,12 @@ Friend Module Win32
     End Enum
 
     Public Function GetFolderPath(ByVal folder As FolderID, Optional ByVal type As FolderType = Win32.FolderType.Current) As String
+        ' Off Windows there is no shell to ask: the framework's folder of that ID stands in, or
+        ' the shared application data folder where the framework knows none.
+        If Environment.OSVersion.Platform <> PlatformID.Win32NT Then
+            Dim p As String = Environment.GetFolderPath(CType(folder, Environment.SpecialFolder))
+            Return If(p = "", Environment.GetFolderPath(Environment.SpecialFolder.CommonApplicationData), p)
+        End If
         ' 260 characters is MAX_PATH, the minimum buffer size SHGetFolderPath writes into.
         Dim s As New StringBuilder(260)
         Dim ProcessToken As IntPtr = win32.GetProcessTokenHandle(Process.GetCurrentProcess)

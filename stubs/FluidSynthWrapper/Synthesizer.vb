@@ -15,6 +15,8 @@ Namespace FluidSynthWrapper
 
         Private _handle As IntPtr
         Private _interpolation As InterpolationMethod = InterpolationMethod.FourthOrder
+        ' The ids FluidSynth gave the loaded SoundFonts, in load order.
+        Private ReadOnly _loaded As New List(Of Integer)
 
         ''' <param name="shareSettings">Kept for the callers; the settings stay owned by the caller either way.</param>
         Public Sub New(ByVal settings As Settings, ByVal shareSettings As Boolean)
@@ -29,7 +31,9 @@ Namespace FluidSynthWrapper
         ''' Loads a SoundFont and returns its id (1 for the first), or -1 on failure.
         ''' </summary>
         Public Function SFontLoad(ByVal path As String) As Integer
-            Return NativeMethods.fluid_synth_sfload(_handle, path, 1)
+            Dim id = NativeMethods.fluid_synth_sfload(_handle, path, 1)
+            If id >= 0 Then _loaded.Add(id)
+            Return id
         End Function
 
         Public Sub SFontUnload(ByVal id As UInteger, ByVal resetPresets As Boolean)
@@ -64,9 +68,11 @@ Namespace FluidSynthWrapper
         End Sub
 
         ''' <summary>
-        ''' Selects a preset by SoundFont id, bank and program.
+        ''' Selects a preset by SoundFont, bank and program. The SoundFont is its place in load order
+        ''' (0 for the first loaded).
         ''' </summary>
         Public Sub ProgChange(ByVal channel As Integer, ByVal program As Integer, ByVal bank As Integer, ByVal soundFontId As Integer)
+            If soundFontId >= 0 AndAlso soundFontId < _loaded.Count Then soundFontId = _loaded(soundFontId)
             NativeMethods.fluid_synth_program_select(_handle, channel, CUInt(soundFontId), CUInt(bank), CUInt(program))
         End Sub
 

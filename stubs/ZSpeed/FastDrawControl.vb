@@ -1,6 +1,7 @@
 ' Plain stand-in for ZSpeed's FastDrawControl, a drawing surface that painted its content through GDI
 ' and drew quick overlays (OnRender) through Direct3D. There is no Direct3D device here, so it always
-' draws through GDI: OnPaint calls OnFullPaint, and OnLoadResources/OnRender are never called.
+' draws through GDI: OnPaint calls OnFullPaint and, in fast mode, OnRender with a device that draws
+' through GDI over the content.
 Imports SlimDX.Direct3D9
 
 Namespace ZSpeed
@@ -33,9 +34,20 @@ Namespace ZSpeed
             Update()
         End Sub
 
+        Private _resourcesLoaded As Boolean
+
         Protected Overrides Sub OnPaint(ByVal e As PaintEventArgs)
             MyBase.OnPaint(e)
             OnFullPaint(e)
+            If FastMode Then
+                ' The overlays are drawn in control coordinates.
+                e.Graphics.ResetTransform()
+                Using device As New Device(e.Graphics)
+                    If Not _resourcesLoaded Then OnLoadResources(device)
+                    _resourcesLoaded = True
+                    OnRender(device)
+                End Using
+            End If
         End Sub
 
         ''' <summary>

@@ -178,7 +178,7 @@ Partial Friend Class MyApplication
             System.Windows.Forms.Application.Run(New ActivateForm)
             Environment.Exit(0)
         ElseIf e.CommandLine.Contains("/task") Then
-            If e.CommandLine.Count > 2 AndAlso e.CommandLine.Contains("activate") Then
+            If e.CommandLine.Count > 1 AndAlso e.CommandLine.Contains("activate") Then
                 ' Restarts this exe with "/activate". The "runas" verb needs UseShellExecute and
                 ' asks for elevation on version 6 and later.
                 Dim Info As New ProcessStartInfo(Assembly.GetEntryAssembly.Location)
@@ -278,9 +278,18 @@ Partial Friend Class MyApplication
         ' Registered before the base call, because the base raises Startup, which loads codecs,
         ' effects and instruments that may need this resolver.
         AddHandler AppDomain.CurrentDomain.AssemblyResolve, AddressOf AssemblyResolveFail
+        ' Mono's application base does not pass exceptions of the UI thread on to
+        ' OnUnhandledException, and Windows Forms then ends the program; here they reach it.
+        If Type.GetType("Mono.Runtime") IsNot Nothing Then AddHandler System.Windows.Forms.Application.ThreadException, AddressOf ThreadExceptionOnMono
 
         Return MyBase.OnStartup(eventArgs)
     End Function
+
+    Private Sub ThreadExceptionOnMono(ByVal sender As Object, ByVal e As ThreadExceptionEventArgs)
+        Dim args As New Microsoft.VisualBasic.ApplicationServices.UnhandledExceptionEventArgs(True, e.Exception)
+        OnUnhandledException(args)
+        If args.ExitApplication Then System.Windows.Forms.Application.Exit()
+    End Sub
 
     ''' <summary>
     ''' Called when the runtime cannot find an assembly. Only the simple name is used, so "SlimDX,
