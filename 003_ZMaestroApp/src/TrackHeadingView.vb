@@ -558,7 +558,8 @@ Redraw:
         GraphiteStyle.DrawSquaredButton(gr, New Rectangle(r.X - 1, r.Y - 1, r.Width + 2, r.Height + 2), ButtonState.Normal)
 
         Dim fnt As New Font(Me.Font, FontStyle.Bold)
-        r.Inflate(-6, -6)
+        ' Only the sides get a margin: LineLimit drops a line taller than the box.
+        r.Inflate(-6, 0)
 
         Dim str As New StringFormat(StringFormatFlags.LineLimit Or StringFormatFlags.NoClip Or StringFormatFlags.NoWrap)
         str.LineAlignment = StringAlignment.Center

@@ -1,0 +1,118 @@
+Imports System.IO
+Imports System.Reflection
+Imports Xunit
+Imports ZMaestro.Core
+Imports ZMaestro.DOM
+Imports ZMaestroApp
+
+''' <summary>
+''' Jobs that run through MainForm's record mode and its window: recording from the capture
+''' device into an armed track, and a project file dropped on the window.
+''' </summary>
+Public Class MiscJobTests
+
+    Private Shared Function TheMainForm() As MainForm
+        Dim forms As Object = GetType(MainForm).Assembly.GetType("ZMaestroApp.My.MyProject").GetProperty("Forms", BindingFlags.Static Or BindingFlags.NonPublic).GetValue(Nothing, Nothing)
+        Dim mf = CType(forms.GetType().GetProperty("MainForm").GetValue(forms, Nothing), MainForm)
+        mf.CreateControl()
+        Return mf
+    End Function
+
+    Private Shared Function Member(ByVal mf As MainForm, ByVal name As String) As Object
+        Return GetType(MainForm).GetProperty(name, BindingFlags.Instance Or BindingFlags.NonPublic).GetValue(mf, Nothing)
+    End Function
+
+    Private Shared Sub Run(ByVal mf As MainForm, ByVal method As String, ByVal ParamArray args As Object())
+        GetType(MainForm).GetMethod(method, BindingFlags.Instance Or BindingFlags.NonPublic).Invoke(mf, args)
+    End Sub
+
+    Private Shared Function WaitFor(ByVal condition As Func(Of Boolean)) As Boolean
+        Dim until As Date = Now.AddSeconds(10)
+        While Not condition() AndAlso Now < until
+            Application.DoEvents()
+            Threading.Thread.Sleep(20)
+        End While
+        Return condition()
+    End Function
+
+    ''' <summary>
+    ''' A WAV file of 3 s of a 440 Hz tone at amplitude 8000, 44.1 kHz 16-bit stereo.
+    ''' </summary>
+    Private Shared Function ToneFile() As String
+        Dim file = Path.Combine(Path.GetTempPath, Guid.NewGuid.ToString & ".wav")
+        Dim frames = 44100 * 3
+        Using w As New BinaryWriter(IO.File.Create(file))
+            w.Write(Text.Encoding.ASCII.GetBytes("RIFF")) : w.Write(36 + frames * 4) : w.Write(Text.Encoding.ASCII.GetBytes("WAVEfmt "))
+            w.Write(16) : w.Write(CShort(1)) : w.Write(CShort(2)) : w.Write(44100) : w.Write(44100 * 4) : w.Write(CShort(4)) : w.Write(CShort(16))
+            w.Write(Text.Encoding.ASCII.GetBytes("data")) : w.Write(frames * 4)
+            For i = 0 To frames - 1
+                Dim s = CShort(8000 * Math.Sin(2 * Math.PI * 440 * i / 44100))
+                w.Write(s) : w.Write(s)
+            Next
+        End Using
+        Return file
+    End Function
+
+    ''' <summary>
+    ''' H1: an armed audio track puts the arrangement in record mode; Play records the capture
+    ''' device's sound until Play is pressed again, which adds it as a part and leaves record mode.
+    ''' </summary>
+    <Fact>
+    Public Sub ArmedAudioTrackRecordsTheCaptureFromPlayToStop()
+        Dim mf = TheMainForm()
+        Dim wav = ToneFile()
+        Environment.SetEnvironmentVariable("ZMAESTRO_CAPTURE_WAV", wav)
+        Dim p = mf.GetDefaultProject()
+        Dim t As New AudioTrack
+        p.Tracks.Add(t)
+        mf.Project = p
+        Dim trkView = CType(Member(mf, "trkView"), TrackView)
+        Try
+            t.Selection.IsRecording = True
+            UIEvents.RaiseEnterRecordMode(t)
+            Assert.Equal(TrackView.SpecialModeEnum.Recording, trkView.SpecialMode)
+            Run(mf, "playControls_PlayClicked")
+            Assert.True(WaitFor(Function() t.RecordingPart IsNot Nothing AndAlso t.RecordingPart.Length >= 0.5))
+            Run(mf, "playControls_PlayClicked")
+        Finally
+            If UIEvents.IsRecording Then UIEvents.RaiseLeaveAllRecordMode()
+            Environment.SetEnvironmentVariable("ZMAESTRO_CAPTURE_WAV", Nothing)
+            IO.File.Delete(wav)
+        End Try
+        Assert.False(UIEvents.IsRecording)
+        Assert.Equal(TrackView.SpecialModeEnum.None, trkView.SpecialMode)
+        Dim part = CType(t.Parts.Single(), AudioPart)
+        Assert.True(part.Length >= 0.5)
+        Assert.True(part.EditableChannel(0).Max() > 4000)
+    End Sub
+
+    ''' <summary>
+    ''' A3: one project file dropped on the main window opens it; any other file is refused.
+    ''' </summary>
+    <Fact>
+    Public Sub ProjectFileDroppedOnTheWindowOpens()
+        Dim mf = TheMainForm()
+        Dim file = Path.Combine(Path.GetTempPath, Guid.NewGuid.ToString & ".zmm")
+        Dim p = mf.GetDefaultProject()
+        p.Tracks(0).Parts.Add(New MIDIPart("Dropped", 0, 1))
+        mf.Project = p
+        mf.Filename = file
+        Try
+            mf.Save()
+            mf.Project = mf.GetDefaultProject()
+            UndoRedo.ClearUndos()
+            Dim drag = Function(f As String) New DragEventArgs(New DataObject(DataFormats.FileDrop, New String() {f}), 0, 0, 0, DragDropEffects.Copy, DragDropEffects.None)
+            Dim wav = drag("song.wav")
+            Run(mf, "OnDragEnter", wav)
+            Assert.Equal(DragDropEffects.None, wav.Effect)
+            Dim zmm = drag(file)
+            Run(mf, "OnDragEnter", zmm)
+            Assert.Equal(DragDropEffects.Copy, zmm.Effect)
+            Run(mf, "OnDragDrop", zmm)
+            Assert.Equal("Dropped", mf.Project.Tracks(0).Parts(0).Name)
+        Finally
+            IO.File.Delete(file)
+        End Try
+    End Sub
+
+End Class
