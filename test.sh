@@ -4,9 +4,7 @@
 set -u
 cd "$(dirname "$0")"
 export MONO_IOMAP=all
-for p in ZMaestro.slnx; do
-  dotnet build "$p" -nologo -v q -clp:ErrorsOnly || { echo "0 passed, 1 failed"; exit 1; }
-done
+dotnet build ZMaestro.slnx -nologo -v q -clp:ErrorsOnly || { echo "0 passed, 1 failed"; exit 1; }
 rm -rf tests/results
 xvfb-run -a dotnet test tests/ZMaestro.Tests --no-build -nologo \
   --logger "trx;LogFileName=results.trx" --results-directory tests/results

@@ -85,7 +85,7 @@ Public Class AudioRecordingControl
     ''' Splits interleaved 16-bit samples into the channels of a new part; its length in measures
     ''' comes from the duration at the tempo, four beats to the measure.
     ''' </summary>
-    Public Shared Function CreatePart(ByVal data As Byte(), ByVal format As ZAudio.Wave.WaveFormat, ByVal start As Double, ByVal tempo As Double) As AudioPart
+    Private Shared Function CreatePart(ByVal data As Byte(), ByVal format As ZAudio.Wave.WaveFormat, ByVal start As Double, ByVal tempo As Double) As AudioPart
         Dim frames As Integer = data.Length \ format.BlockAlign
         If frames = 0 Then Return Nothing
         Dim part As New AudioPart("Recording", start)

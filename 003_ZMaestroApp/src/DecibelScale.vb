@@ -274,6 +274,17 @@ Public Class DecibelScale
         End If
     End Sub
 
+    ''' <summary>
+    ''' The property sets in InitializeComponent draw through FastRefresh, which makes the window
+    ''' before the parent has one. Mono parks such a window outside the parent while the scale is
+    ''' hidden, and restacking it there on first show is an X error that crashes Mono. The window is
+    ''' therefore made again on first show.
+    ''' </summary>
+    Protected Overrides Sub SetVisibleCore(ByVal value As Boolean)
+        If value AndAlso Not Created AndAlso IsHandleCreated Then DestroyHandle()
+        MyBase.SetVisibleCore(value)
+    End Sub
+
     Protected Overrides Sub OnMouseMove(ByVal e As System.Windows.Forms.MouseEventArgs)
         MyBase.OnMouseMove(e)
         ' This guard also keeps the divisions by Channels below from hitting zero.

@@ -162,11 +162,10 @@ Partial Public Class MainForm
     End Function
 
     ''' <summary>
-    ''' Pastes a copy of the track on the clipboard at the end of the project. The track limit of
-    ''' new tracks applies.
+    ''' Pastes a copy of the track on the clipboard at the end of the project; ProjectMenu_Opening
+    ''' offers it only for such a track and an editable project. The limit of new tracks applies.
     ''' </summary>
     Private Sub PasteTrackToolStripMenuItem_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles PasteTrackToolStripMenuItem.Click
-        If [ReadOnly] OrElse Not CanPasteTrack() Then Exit Sub
         If Not AssemblyDigest.DigestMatches() AndAlso Project.Tracks.Count >= 3 Then
             MessageBox.Show(My.Resources.LiteTrackMessage, My.Resources.LiteCaption, MessageBoxButtons.OK, MessageBoxIcon.Information)
             Exit Sub

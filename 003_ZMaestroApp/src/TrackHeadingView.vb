@@ -1110,10 +1110,7 @@ Redraw:
                 ' The name is stored before the box is hidden. Hiding the focused box raises
                 ' txtEdit_LostFocus, which clears CurrentEditTrack, so in the other order the edit
                 ' would be dropped.
-                If CurrentEditTrack Is Nothing = False AndAlso CurrentEditTrack.Name <> txtEdit.Text Then
-                    UndoRedo.SaveUndo(Project, "Change Track Name")
-                    CurrentEditTrack.Name = txtEdit.Text
-                End If
+                If CurrentEditTrack Is Nothing = False Then CurrentEditTrack.Name = txtEdit.Text
                 txtEdit.Visible = False
                 CurrentEditTrack = Nothing
 
@@ -1141,7 +1138,6 @@ Redraw:
         If Not Project Is Nothing AndAlso Not PopupTrack Is Nothing AndAlso PopupTrack.Selection.IsSelected Then
             Clipboard.Clear()
             Clipboard.SetData("Z-MaestroTrack", PopupTrack)
-            UndoRedo.SaveUndo(Project, "Cut Track")
             Project.Tracks.Remove(PopupTrack)
             Me.FindForm.Refresh()
         End If

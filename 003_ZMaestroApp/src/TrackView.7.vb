@@ -457,7 +457,6 @@ Partial Public Class TrackView
         ' The track object itself is placed on the clipboard under its own format name, separate
         ' from parts.
         Clipboard.SetData("Z-MaestroTrack", selectedTrack)
-        UndoRedo.SaveUndo(Project, "Cut Track")
         Project.Tracks.Remove(selectedTrack)
         Me.FindForm.Refresh()
     End Sub

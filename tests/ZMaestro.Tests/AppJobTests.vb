@@ -14,20 +14,6 @@ Public Class AppJobTests
 
     Private Const SoundFontFile As String = "/usr/share/sounds/sf2/TimGM6mb.sf2"
 
-    Private Shared Function TheMainForm() As MainForm
-        Dim forms As Object = GetType(MainForm).Assembly.GetType("ZMaestroApp.My.MyProject").GetProperty("Forms", BindingFlags.Static Or BindingFlags.NonPublic).GetValue(Nothing, Nothing)
-        Dim mf = CType(forms.GetType().GetProperty("MainForm").GetValue(forms, Nothing), MainForm)
-        mf.CreateControl()
-        Return mf
-    End Function
-
-    ''' <summary>
-    ''' A member of MainForm that is Private or Friend to the program.
-    ''' </summary>
-    Private Shared Function Member(ByVal mf As MainForm, ByVal name As String) As Object
-        Return GetType(MainForm).GetProperty(name, BindingFlags.Instance Or BindingFlags.NonPublic).GetValue(mf, Nothing)
-    End Function
-
     ''' <summary>
     ''' The default project with a part of three notes on its track, from measure 0 to 1.
     ''' </summary>
@@ -39,15 +25,6 @@ Public Class AppJobTests
         Next
         p.Tracks(0).Parts.Add(part)
         Return p
-    End Function
-
-    Private Shared Function WaitFor(ByVal condition As Func(Of Boolean)) As Boolean
-        Dim until As Date = Now.AddSeconds(10)
-        While Not condition() AndAlso Now < until
-            Application.DoEvents()
-            Threading.Thread.Sleep(20)
-        End While
-        Return condition()
     End Function
 
     ''' <summary>

@@ -11,38 +11,9 @@ Imports ZMaestroApp
 ''' </summary>
 Public Class DialogTests
 
-    ''' <summary>
-    ''' Shows the dialog modally and, once it is on screen, runs what the user does in it.
-    ''' </summary>
-    Private Shared Function ShowAndDo(ByVal dlg As Form, ByVal user As Action) As DialogResult
-        AddHandler dlg.Shown, Sub() dlg.BeginInvoke(user)
-        Return dlg.ShowDialog()
-    End Function
-
     Private Shared Sub Click(ByVal c As Control)
         CType(c, Button).PerformClick()
     End Sub
-
-    ''' <summary>
-    ''' Answers every message box that comes up while the action runs, and counts them.
-    ''' </summary>
-    Private Shared Function CountMessageBoxes(ByVal action As Action) As Integer
-        Dim count As Integer = 0
-        Using t As New Timer With {.Interval = 100}
-            AddHandler t.Tick, Sub()
-                                   For Each f As Form In Application.OpenForms
-                                       If f.GetType.FullName.Contains("MessageBox") Then
-                                           count += 1
-                                           f.Close()
-                                           Exit For
-                                       End If
-                                   Next
-                               End Sub
-            t.Start()
-            action()
-        End Using
-        Return count
-    End Function
 
     ''' <summary>
     ''' The work runs on the worker with its argument, its progress reaches the bar, and its return

@@ -44,31 +44,6 @@ Public Class DialogTests2
         Threading.Thread.Sleep(500)
     End Sub
 
-    ''' <summary>
-    ''' Shows the dialog modally; each time it comes on screen, runs what the user does in it. A
-    ''' failed assertion closes the dialog and is thrown from here.
-    ''' </summary>
-    Private Shared Function Run(ByVal dlg As Form, ByVal user As Action, Optional ByVal owner As Form = Nothing) As DialogResult
-        Dim failure As Exception = Nothing
-        Dim onShow As EventHandler = Nothing
-        onShow = Sub(s, e)
-                     If Not dlg.Visible Then Exit Sub
-                     RemoveHandler dlg.VisibleChanged, onShow
-                     dlg.BeginInvoke(New MethodInvoker(Sub()
-                                                           Try
-                                                               user()
-                                                           Catch ex As Exception
-                                                               failure = ex
-                                                               dlg.Close()
-                                                           End Try
-                                                       End Sub))
-                 End Sub
-        AddHandler dlg.VisibleChanged, onShow
-        Dim res = dlg.ShowDialog(owner)
-        If failure IsNot Nothing Then Runtime.ExceptionServices.ExceptionDispatchInfo.Capture(failure).Throw()
-        Return res
-    End Function
-
     Private Shared Function Find(ByVal dlg As Form, ByVal name As String) As Control
         Return dlg.Controls.Find(name, True)(0)
     End Function
@@ -78,48 +53,12 @@ Public Class DialogTests2
     End Sub
 
     ''' <summary>
-    ''' Runs the action, answering each message box that comes up meanwhile; gives their number.
-    ''' </summary>
-    Private Shared Function Answering(ByVal action As Action) As Integer
-        Dim count As Integer = 0
-        Using t As New Timer With {.Interval = 100}
-            AddHandler t.Tick, Sub()
-                                   For Each f As Form In Application.OpenForms
-                                       If f.GetType.FullName.Contains("MessageBox") Then
-                                           count += 1
-                                           f.Close()
-                                           Exit For
-                                       End If
-                                   Next
-                               End Sub
-            t.Start()
-            action()
-        End Using
-        Return count
-    End Function
-
-    ''' <summary>
     ''' Lets the dialog handle its messages (the server replies among them) until the condition
     ''' holds, for at most 10 seconds, answering message boxes.
     ''' </summary>
     Private Shared Function WaitFor(ByVal condition As Func(Of Boolean)) As Boolean
-        Dim until As Date = Now.AddSeconds(10)
-        Answering(Sub()
-                      While Not condition() AndAlso Now < until
-                          Application.DoEvents()
-                          Threading.Thread.Sleep(20)
-                      End While
-                  End Sub)
+        CountMessageBoxes(Sub() TestHelpers.WaitFor(condition))
         Return condition()
-    End Function
-
-    ''' <summary>
-    ''' The program's MainForm default instance (My.Forms.MainForm), which the tool windows and
-    ''' dialogs below work with.
-    ''' </summary>
-    Private Shared Function DefaultMainForm() As MainForm
-        Dim forms As Object = GetType(MainForm).Assembly.GetType("ZMaestroApp.My.MyProject").GetProperty("Forms", BindingFlags.Static Or BindingFlags.NonPublic Or BindingFlags.Public).GetValue(Nothing, Nothing)
-        Return CType(forms.GetType().GetProperty("MainForm").GetValue(forms, Nothing), MainForm)
     End Function
 
     ''' <summary>
@@ -127,7 +66,7 @@ Public Class DialogTests2
     ''' SoundFont, as MainForm opens it when shown.
     ''' </summary>
     Private Shared Function PreviewSynth() As FluidSynthWrapper.Synthesizer
-        Dim fsp = CType(GetType(MainForm).GetField("FluidSynthPlayBack", BindingFlags.Instance Or BindingFlags.NonPublic Or BindingFlags.Public).GetValue(DefaultMainForm()), ZMaestro.Playback.LowLevel.FluidSynthSynthesizer)
+        Dim fsp = CType(GetType(MainForm).GetField("FluidSynthPlayBack", BindingFlags.Instance Or BindingFlags.NonPublic Or BindingFlags.Public).GetValue(TheMainForm()), ZMaestro.Playback.LowLevel.FluidSynthSynthesizer)
         If Not fsp.Engaged Then
             fsp.UseAudioDriver = False
             fsp.Open()
@@ -154,7 +93,7 @@ Public Class DialogTests2
         UseServers()
         Using dlg As New ActivateForm
             Dim status As Control = Find(dlg, "lblStatus")
-            Run(dlg, Sub()
+            ShowAndDo(dlg, Sub()
                          Find(dlg, "txtKey").Text = "ZM-1234-5678"
                          Click(dlg, "btnActivate")
                          Assert.True(WaitFor(Function() status.Text = "This product key could not be activated."), status.Text)
@@ -176,7 +115,7 @@ Public Class DialogTests2
         Settings()("Z_MaestroApp_gallanex_ProductActivation") = "http://127.0.0.1:8583/ProductActivation.asmx"
         Using dlg As New ActivateForm
             Dim status As Control = Find(dlg, "lblStatus")
-            Run(dlg, Sub()
+            ShowAndDo(dlg, Sub()
                          Click(dlg, "btnActivate")
                          Assert.Equal("Please enter your product key.", status.Text)
                          Find(dlg, "txtKey").Text = "ZM-1234-5678"
@@ -204,7 +143,7 @@ Public Class DialogTests2
         AddHandler UpdatesForm.UpdateReady, handler
         Try
             Using dlg As New UpdatesForm
-                Run(dlg, Sub()
+                ShowAndDo(dlg, Sub()
                              Assert.True(WaitFor(Function() found IsNot Nothing))
                              Assert.Equal(New Version(99, 1, 0, 0), found.Version)
                              Assert.True(Find(dlg, "btnInstall").Enabled)
@@ -236,7 +175,7 @@ Public Class DialogTests2
                 Settings()("UpdateUrl") = url
                 Using dlg As New UpdatesForm
                     Dim status As Control = Find(dlg, "lblStatus")
-                    Run(dlg, Sub()
+                    ShowAndDo(dlg, Sub()
                                  Assert.True(WaitFor(Function() status.Text <> "Checking for updates..."))
                                  Assert.False(Find(dlg, "btnInstall").Enabled)
                                  dlg.Close()
@@ -262,7 +201,7 @@ Public Class DialogTests2
         Try
             Using dlg As New OptionsForm
                 CType(Find(dlg, "TabControl1"), TabControl).SelectedIndex = 1
-                Dim res = Run(dlg, Sub()
+                Dim res = ShowAndDo(dlg, Sub()
                                        CType(Find(dlg, "chkAutoUpdate"), CheckBox).Checked = Not oldAuto
                                        CType(Find(dlg, "cboMIDIIn"), ComboBox).SelectedItem = "MIDI In"
                                        CType(Find(dlg, "trkColor"), TrackBar).Value = 60
@@ -274,7 +213,7 @@ Public Class DialogTests2
                 Assert.Equal(0.6, CDbl(s("UIColor")), 6)
                 Assert.Equal(0.6, GalneRia.GraphiteStyle.GraphiteStyle.Variation, 6)
 
-                res = Run(dlg, Sub()
+                res = ShowAndDo(dlg, Sub()
                                    Assert.Equal(Not oldAuto, CType(Find(dlg, "chkAutoUpdate"), CheckBox).Checked)
                                    Assert.Equal("MIDI In", CType(Find(dlg, "cboMIDIIn"), ComboBox).SelectedItem)
                                    CType(Find(dlg, "cboMIDIIn"), ComboBox).SelectedIndex = 0
@@ -306,7 +245,7 @@ Public Class DialogTests2
         Dim count As Integer = list().Count
         Try
             Using dlg As New SpectrumColorsForm
-                Run(dlg, Sub()
+                ShowAndDo(dlg, Sub()
                              CType(Find(dlg, "lstPalettes"), ListBox).SelectedItem = "Fire"
                              Click(dlg, "btnNew")
                              Click(dlg, "btnCancel")
@@ -315,7 +254,7 @@ Public Class DialogTests2
             Assert.Equal(count, list().Count)
 
             Using dlg As New SpectrumColorsForm
-                Run(dlg, Sub()
+                ShowAndDo(dlg, Sub()
                              CType(Find(dlg, "lstPalettes"), ListBox).SelectedItem = "Fire"
                              Click(dlg, "btnNew")
                              Find(dlg, "txtName").Text = "Embers"
@@ -345,7 +284,7 @@ Public Class DialogTests2
         Dim track As New AudioTrack With {.Name = "Vocals"}
         Using dlg As New AudioEffectsForm
             dlg.Track = track
-            Run(dlg, Sub()
+            ShowAndDo(dlg, Sub()
                          Dim cbo = CType(Find(dlg, "cboEffect"), ComboBox)
                          Assert.DoesNotContain("Normalize", cbo.Items.Cast(Of String))
                          cbo.SelectedItem = "Echo"
@@ -368,13 +307,13 @@ Public Class DialogTests2
     ''' </summary>
     <Fact>
     Public Sub DrumConfigFormSetsTheKitOfTheTrack()
-        Dim project = DefaultMainForm().Project
+        Dim project = TheMainForm().Project
         project.SoundFonts.Add("Drums.sf2")
         Try
             Dim track As New MIDIDrumTrack With {.Name = "Beat"}
             Using dlg As New DrumConfigForm
                 dlg.Track = track
-                Run(dlg, Sub()
+                ShowAndDo(dlg, Sub()
                              Dim cbo = CType(Find(dlg, "cboSoundFont"), ComboBox)
                              Assert.Equal({"Default", "Drums.sf2"}, cbo.Items.Cast(Of String))
                              CType(Find(dlg, "numKit"), NumericUpDown).Value = 25
@@ -386,7 +325,7 @@ Public Class DialogTests2
                 Assert.Equal(127, track.InstrumentBank)
                 Assert.Equal("Drums.sf2", track.SoundFont)
 
-                Run(dlg, Sub()
+                ShowAndDo(dlg, Sub()
                              Assert.Equal(25D, CType(Find(dlg, "numKit"), NumericUpDown).Value)
                              CType(Find(dlg, "numKit"), NumericUpDown).Value = 0
                              CType(Find(dlg, "cboSoundFont"), ComboBox).SelectedIndex = 0
@@ -410,7 +349,7 @@ Public Class DialogTests2
         synth.Reset()
         Loudness(synth)
         Using dlg As New PianoForm
-            Run(dlg, Sub()
+            ShowAndDo(dlg, Sub()
                          Dim piano = Find(dlg, "pnoMain")
                          Dim keyPressed = CType(GetType(Piano).GetField("PianoKeyPressedEvent", BindingFlags.Instance Or BindingFlags.NonPublic).GetValue(piano), [Delegate])
                          Assert.True(Loudness(synth) < 100)
@@ -435,7 +374,7 @@ Public Class DialogTests2
         synth.Reset()
         Loudness(synth)
         Using dlg As New DrumSetForm
-            Run(dlg, Sub()
+            ShowAndDo(dlg, Sub()
                          Dim pads = Find(dlg, "flpPads").Controls.Cast(Of Control)()
                          Assert.Equal(ZMaestro.Instruments.Drums.Count, pads.Count)
                          Dim snare = pads.Single(Function(p) CInt(p.Tag) = 38)
@@ -455,18 +394,18 @@ Public Class DialogTests2
     ''' </summary>
     <Fact>
     Public Sub WelcomeFormStartsANewProjectAndStaysOpenWhenOpeningFails()
-        Dim mf = DefaultMainForm()
+        Dim mf = TheMainForm()
         Dim s = Settings()
         Dim oldRecent = s("RecentDocuments")
         s("RecentDocuments") = New Specialized.StringCollection From {"/tmp/zm-missing-old.zmm", "/tmp/zm-missing-new.zmm"}
         Try
             Dim before = mf.Project
             Using dlg As New WelcomeForm
-                Dim res = Run(dlg, Sub()
+                Dim res = ShowAndDo(dlg, Sub()
                                        Dim lst = CType(Find(dlg, "lstRecent"), ListBox)
                                        Assert.Equal({"/tmp/zm-missing-new.zmm", "/tmp/zm-missing-old.zmm"}, lst.Items.Cast(Of String))
                                        lst.SelectedIndex = 0
-                                       Assert.Equal(1, Answering(Sub() Click(dlg, "btnOpenRecent")))
+                                       Assert.Equal(1, CountMessageBoxes(Sub() Click(dlg, "btnOpenRecent")))
                                        Assert.True(dlg.Visible)
                                        Assert.Same(before, mf.Project)
                                        Click(dlg, "btnNew")
@@ -487,7 +426,7 @@ Public Class DialogTests2
     <Fact>
     Public Sub CDImportFormFindsNoDriveHere()
         Using dlg As New CDImportForm
-            Dim res = Run(dlg, Sub()
+            Dim res = ShowAndDo(dlg, Sub()
                                    Assert.Equal("No CD drive was found.", Find(dlg, "lblStatus").Text)
                                    Assert.False(Find(dlg, "btnOK").Enabled)
                                    Click(dlg, "btnCancel")
@@ -502,7 +441,7 @@ Public Class DialogTests2
     <Fact>
     Public Sub AboutBoxShowsVersionAndCredits()
         Using dlg As New AboutBox
-            Run(dlg, Sub()
+            ShowAndDo(dlg, Sub()
                          Assert.Equal("Version " & GetType(MainForm).Assembly.GetName().Version.ToString(), Find(dlg, "lblVersion").Text)
                          Assert.Contains("FluidSynth", Find(dlg, "txtCredits").Text)
                          Assert.Contains("Lesser General Public License", Find(dlg, "txtCredits").Text)

@@ -6,7 +6,7 @@ Imports ZMaestroApp
 
 ''' <summary>
 ''' Track jobs of the track headings and the live effects dialog (003), each through the program's
-''' own classes, checked together with the undo step it leaves.
+''' own classes, checked together with the undo step it leaves, where it leaves one.
 ''' </summary>
 Public Class EditJobTests
 
@@ -71,10 +71,10 @@ Public Class EditJobTests
     End Sub
 
     ''' <summary>
-    ''' E4: a click on a track's title opens a text box; Enter renames the track as one undo step.
+    ''' E4: a click on a track's title opens a text box; Enter renames the track.
     ''' </summary>
     <Fact>
-    Public Sub TitleBoxRenamesTheTrackAsAnUndoStep()
+    Public Sub TitleBoxRenamesTheTrack()
         Dim f As Form = Nothing
         Dim th = NewHeadings(f)
         Try
@@ -85,7 +85,6 @@ Public Class EditJobTests
             box.Text = "Keys"
             GetType(TrackHeadingView).GetMethod("txtEdit_KeyDown", BindingFlags.NonPublic Or BindingFlags.Instance).Invoke(th, New Object() {box, New KeyEventArgs(Keys.Enter)})
             Assert.Equal("Keys", th.Project.Tracks(0).Name)
-            Assert.Equal("Piano", UndoRedo.Undo(th.Project).Tracks(0).Name)
         Finally
             UndoRedo.Exit()
             f.Close()

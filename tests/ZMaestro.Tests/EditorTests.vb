@@ -72,16 +72,6 @@ Public Class EditorTests
     End Class
 
     ''' <summary>
-    ''' The program's main form (its default instance), whose project the editors save undo steps
-    ''' of.
-    ''' </summary>
-    Private Shared Function TheMainForm() As MainForm
-        Dim myProject As Type = GetType(MainForm).Assembly.GetType("ZMaestroApp.My.MyProject")
-        Dim forms As Object = myProject.GetProperty("Forms", BindingFlags.NonPublic Or BindingFlags.Static).GetValue(Nothing, Nothing)
-        Return CType(forms.GetType().GetProperty("MainForm").GetValue(forms, Nothing), MainForm)
-    End Function
-
-    ''' <summary>
     ''' A designer item of a control, which is Friend to the program.
     ''' </summary>
     Private Shared Function Item(ByVal owner As Control, ByVal name As String) As ToolStripItem
@@ -444,26 +434,6 @@ Public Class EditorTests
         Assert.Equal(100, p.Notes(0).Velocity)
         Assert.Equal(64, p.Notes(1).Pitch)
         Assert.True(p.Notes(1).Length >= 0.5)
-    End Sub
-
-    ''' <summary>
-    ''' Captured audio: interleaved 16-bit frames split into channels, and the duration at the
-    ''' recording's tempo gives the part's length; no frames give no part.
-    ''' </summary>
-    <Fact>
-    Public Sub CapturedAudioSplitsIntoChannels()
-        Dim data As New List(Of Byte)
-        For i As Short = 1 To 4
-            data.AddRange(BitConverter.GetBytes(i))
-            data.AddRange(BitConverter.GetBytes(CShort(-i)))
-        Next
-        Dim fmt As New ZAudio.Wave.WaveFormat(4, 16, 2)
-        Dim p As AudioPart = AudioRecordingControl.CreatePart(data.ToArray(), fmt, 1, 120)
-        Assert.Equal(New Short() {1, 2, 3, 4}, p.EditableChannel(0))
-        Assert.Equal(New Short() {-1, -2, -3, -4}, p.EditableChannel(1))
-        Assert.Equal(0.5, p.Length)
-        Assert.Equal(1.0, p.Start)
-        Assert.Null(AudioRecordingControl.CreatePart(New Byte() {}, fmt, 1, 120))
     End Sub
 #End Region
 

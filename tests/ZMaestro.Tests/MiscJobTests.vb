@@ -11,29 +11,9 @@ Imports ZMaestroApp
 ''' </summary>
 Public Class MiscJobTests
 
-    Private Shared Function TheMainForm() As MainForm
-        Dim forms As Object = GetType(MainForm).Assembly.GetType("ZMaestroApp.My.MyProject").GetProperty("Forms", BindingFlags.Static Or BindingFlags.NonPublic).GetValue(Nothing, Nothing)
-        Dim mf = CType(forms.GetType().GetProperty("MainForm").GetValue(forms, Nothing), MainForm)
-        mf.CreateControl()
-        Return mf
-    End Function
-
-    Private Shared Function Member(ByVal mf As MainForm, ByVal name As String) As Object
-        Return GetType(MainForm).GetProperty(name, BindingFlags.Instance Or BindingFlags.NonPublic).GetValue(mf, Nothing)
-    End Function
-
     Private Shared Sub Run(ByVal mf As MainForm, ByVal method As String, ByVal ParamArray args As Object())
         GetType(MainForm).GetMethod(method, BindingFlags.Instance Or BindingFlags.NonPublic).Invoke(mf, args)
     End Sub
-
-    Private Shared Function WaitFor(ByVal condition As Func(Of Boolean)) As Boolean
-        Dim until As Date = Now.AddSeconds(10)
-        While Not condition() AndAlso Now < until
-            Application.DoEvents()
-            Threading.Thread.Sleep(20)
-        End While
-        Return condition()
-    End Function
 
     ''' <summary>
     ''' A WAV file of 3 s of a 440 Hz tone at amplitude 8000, 44.1 kHz 16-bit stereo.
