@@ -285,7 +285,8 @@ Partial Public Class MainForm
     End Sub
 
     Private Sub MainForm_DragDrop(ByVal sender As Object, ByVal e As DragEventArgs) Handles Me.DragDrop, mnuMain.DragDrop, tlsMain.DragDrop, tlsTrack.DragDrop, tlsPart.DragDrop, tlsAudio.DragDrop
-        If DroppedProject(e) IsNot Nothing Then AskOpen(DroppedProject(e))
+        Dim file As String = DroppedProject(e)
+        If file IsNot Nothing Then AskOpen(file)
     End Sub
 
     ''' <summary>
