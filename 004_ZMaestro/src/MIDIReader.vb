@@ -298,10 +298,10 @@ Public Module MIDIReader
 
                         runningStatus = status
                         ' Any message on channel 9 turns the track into a drum track. The new
-                        ' track and part start empty, so notes, name or instrument already stored
-                        ' are dropped; only the part name is copied.
+                        ' track and part start empty, so notes or instrument already stored are
+                        ' dropped; only the track and part names are copied.
                         If channel = 9 AndAlso track.Type <> DOM.TrackPartType.MIDIDrum Then
-                            track = New DOM.MIDIDrumTrack()
+                            track = New DOM.MIDIDrumTrack() With {.Name = track.Name}
                             part = New DOM.MIDIDrumPart(part.Name, 0, 1, 0)
                         End If
                         Dim data1 As Byte = bin.ReadByte

@@ -195,8 +195,8 @@ Public Class CoreTests
                             End Sub
                 Case "Chorus"
                     input = Function(c, i) If(i = st, 10000, 0)
-                    ' Both voices repeat the impulse 40 ms later at -6 dB each.
-                    check = Sub(a, b) Assert.InRange(CInt(b(0)(st + 1763)), 9900, 10100)
+                    ' Each voice repeats the impulse 40 ms after the one before at -6 dB.
+                    check = Sub(a, b) Assert.InRange(CInt(b(0)(st + 3527)), 4950, 5050)
                 Case "Echo"
                     CType(fx, Echo).Delay = 0.25
                     input = Function(c, i) If(i = st, 10000, 0)

@@ -187,9 +187,8 @@ Public Class Level
                 Return frame
             End If
         Next
-        ' Only reached when the magnitude exceeds 1. The result is then a fixed 0.99 whatever the
-        ' sign.
-        Return 0.99
+        ' Only reached when the magnitude exceeds 1. The result is then 0.99 with the sample's sign.
+        Return 0.99 * sign
     End Function
 
     Private _noiseThreshold As Integer = -70

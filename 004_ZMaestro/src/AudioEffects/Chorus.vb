@@ -40,11 +40,11 @@ Public Class Chorus
 					' The dry input sample is queued, not the mixed output, so voices don't feed
 					' back.
 					_chorBuff(c)(e - 1).Enqueue(samp)
-					' Every voice fills to the same count, CLng(_delay / 1000 * SampleRate); 40 ms
-					' at 44100 Hz is 1764 samples. After that, each new sample releases the one
-					' that many samples back. The queues persist between calls, so the channel
-					' count must match InitializeProcessing.
-					If _chorBuff(c)(e - 1).Count = CLng(_delay / 1000 * SampleRate) Then
+					' Voice e fills to e times the delay, CLng(_delay / 1000 * e * SampleRate); 40
+					' ms at 44100 Hz is 1764 samples for voice 1. After that, each new sample
+					' releases the one that many samples back. The queues persist between calls,
+					' so the channel count must match InitializeProcessing.
+					If _chorBuff(c)(e - 1).Count = CLng(_delay / 1000 * e * SampleRate) Then
 						buffer(c)(i) = CInt(buffer(c)(i) + _chorBuff(c)(e - 1).Dequeue * factor)
 					End If
 				Next

@@ -51,9 +51,9 @@ Public Class Echo
 		Dim factor As Double = AudioVisualization.DecibelToFactor(Decay)
 		For c As Integer = 0 To buffer.Length - 1
 			For i As Integer = start To start + len - 1
-				' Nothing is mixed in until the queue holds _delay * SampleRate samples; 1 s at
-				' 44100 Hz is 44100.
-				If _echBuff(c).Count = _delay * SampleRate Then
+				' Nothing is mixed in until the queue holds _delay * SampleRate samples, rounded; 1 s
+				' at 44100 Hz is 44100.
+				If _echBuff(c).Count >= CInt(_delay * SampleRate) Then
 					buffer(c)(i) = CInt(buffer(c)(i) + _echBuff(c).Dequeue * factor)
 				End If
 				' The mixed output is queued, so each echo repeats and is scaled by the factor

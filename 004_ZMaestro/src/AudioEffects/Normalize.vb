@@ -12,9 +12,8 @@ Public Class Normalize
 	''' Amplifies the audio.
 	''' </summary>
 	Public Overrides Sub ProcessBuffers(ByRef buffer As Integer()(), start As Integer, len As Integer, Optional progress As Progress.BackgroundTaskProgress = Nothing)
-		' max is not reset per channel, so a later channel uses the largest peak seen so far.
-		Dim max As Integer
 		For Each chan() As Integer In buffer
+			Dim max As Integer = 0
 			For i As Integer = start To start + len - 1
 				If Math.Abs(chan(i)) > max Then max = Math.Abs(chan(i))
 			Next

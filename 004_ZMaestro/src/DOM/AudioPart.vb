@@ -741,12 +741,12 @@ Public Class AudioPart
     ''' <param name="newRate">The new rate to sample at.</param>
     Public Sub Resample(ByVal newRate As Integer)
         For j = 0 To Format.nChannels - 1
-            ' Nearest-sample rate change with no filtering: 44100 samples at 44100 Hz resampled to
+            ' Sample-and-hold rate change with no filtering: 44100 samples at 44100 Hz resampled to
             ' 22050 give 22050 samples, each taken from source index 2 * i. Format is not changed
             ' here.
             Dim newC(CInt(([EditableChannel](j).Length / Format.nSamplesPerSec * newRate - 1))) As Short
             For i = 0 To newC.Length - 1
-                newC(i) = [ReadOnlyChannel](j)(CInt(i / newRate * Format.nSamplesPerSec))
+                newC(i) = [ReadOnlyChannel](j)(Math.Floor(i / newRate * Format.nSamplesPerSec))
             Next
             ' The old channel is read until this point, so the new array may only be assigned
             ' after the inner loop.

@@ -478,17 +478,17 @@ Namespace DOM
         ''' <remarks></remarks>
         Private Shared Function PreUpdateFile(ByVal doc As System.IO.StreamReader) As System.IO.StreamReader
             Dim line As String
-            Dim iLast As Integer = -1
             Dim s As New System.IO.FileStream(My.Computer.FileSystem.GetTempFileName, System.IO.FileMode.Create, IO.FileAccess.ReadWrite)
             Dim w As New System.IO.StreamWriter(s)
             Do
                 line = doc.ReadLine
+                Dim iLast As Integer = -1
                 If line.IndexOf("<MIDIDrumTrack ", iLast + 1) >= 0 Then
                     iLast = line.IndexOf("<MIDIDrumTrack ", iLast + 1)
                     Dim iStart = iLast
                     Dim iEnd = line.IndexOf(">", iStart)
                     Dim iInstr = line.IndexOf("InstrumentCode=""", iStart, iEnd - iStart)
-                    Dim iInstr2 = line.IndexOf("InstrumentCode=""", iInstr, iEnd - iInstr)
+                    Dim iInstr2 = line.IndexOf("InstrumentCode=""", iInstr + 1, iEnd - iInstr - 1)
                     If iInstr2 <> -1 AndAlso iInstr <> -1 Then
                         line = line.Remove(iInstr2, line.IndexOf("""", iInstr2 + "InstrumentCode=""".Length) - iInstr2 + 1)
                     End If

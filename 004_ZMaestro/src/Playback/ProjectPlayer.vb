@@ -1082,7 +1082,7 @@ Namespace Playback
             ' there are no events.
             Dim delta As Double = 1 / 4 / 16
             For Each channel In channels
-                If channel.Events.Count = 0 Then Continue For
+                If channel.CurrentEvent >= channel.Events.Count Then Continue For
                 Dim evt As MIDIEvent = channel.Events(channel.CurrentEvent)
                 ' Only events ahead of the position count. An event already due gives no zero
                 ' step.
@@ -1107,10 +1107,11 @@ Namespace Playback
                     If evt.Position <= pos Then
                         synth.SendMessage(evt.Message, evt.Data1, evt.Data2, 0)
                     ElseIf evt.Position > pos Then
-                        channel.CurrentEvent = i
                         Exit For
                     End If
                 Next
+                ' Past the last event when all were due, so none is sent again.
+                channel.CurrentEvent = i
                 If channel.Track.Headphones OrElse Not soloRequired Then
                     ' Set after the event loop, so this is the last volume the channel receives at
                     ' this position. Non-solo channels are muted to 0 while a solo is active.

@@ -1,0 +1,118 @@
+Imports System.IO
+Imports Xunit
+Imports ZMaestro
+Imports ZMaestro.DOM
+Imports ZMaestro.AudioEffects
+Imports ZMaestro.Codecs
+
+''' <summary>
+''' Slips of the core library (004) in playback, project files, effects, audio parts and MIDI import,
+''' each on the input that showed it.
+''' </summary>
+Public Class CoreFaultTests
+
+    <Fact>
+    Public Sub ANoteEndingAtThePlayStartIsNotStruckAgain()
+        ' Measures 2-3 hold no notes; the note of measure 1 ends where playback (or a loop) starts.
+        Dim p As New Project
+        p.Tempo = 120
+        Dim mt As New MIDITrack
+        Dim mp As New MIDIPart("A", 0, 1)
+        mp.Notes.Add(New Note(0, 1, 60, 100))
+        mt.Parts.Add(mp)
+        p.Tracks.Add(mt)
+        Using player As New Playback.ProjectPlayer
+            player.DefaultSoundFont = "/usr/share/sounds/sf2/TimGM6mb.sf2"
+            player.SampleRate = 44100
+            player.Project = p
+            player.PlayPosition = 1
+            player.InitForRender()
+            Dim format As New WaveFormat(44100, 16, 2)
+            ' One measure, two seconds.
+            Dim buff(2 * 44100 * format.nBlockAlign - 1) As Byte
+            player.RenderSegment(buff, 0, buff.Length, format, Nothing)
+            player.UninitForRender()
+            Dim peak = 0
+            For i = buff.Length \ 2 To buff.Length - 2 Step 2
+                peak = Math.Max(peak, Math.Abs(CInt(BitConverter.ToInt16(buff, i))))
+            Next
+            Assert.True(peak < 100, "peak " & peak)
+        End Using
+    End Sub
+
+    <Fact>
+    Public Sub DrumKitsSurviveOpeningIncludingOldDuplicateAttributes()
+        Dim p As New Project
+        For Each kit As Byte In {25, 26}
+            Dim dt As New MIDIDrumTrack
+            dt.InstrumentCode = kit
+            p.Tracks.Add(dt)
+        Next
+        Dim m As New MemoryStream
+        p.SaveXML(m, False, False)
+        ' An old file also carries a second, stale InstrumentCode on the second drum track.
+        Dim xml = Text.Encoding.UTF8.GetString(m.ToArray).Replace("InstrumentCode=""26""", "InstrumentCode=""26"" InstrumentCode=""0""")
+        Dim q = Project.OpenXML(New MemoryStream(Text.Encoding.UTF8.GetBytes(xml)), True, False)
+        Assert.Equal({25, 26}, q.Tracks.Select(Function(t) CInt(CType(t, MIDITrack).InstrumentCode)).ToArray)
+    End Sub
+
+    <Fact>
+    Public Sub EchoChorusLevelAndNormalizeGiveTheirSetResult()
+        Dim impulse = Function(len As Integer) As Short()()
+                          Dim b = New Short()() {New Short(len - 1) {}}
+                          b(0)(0) = 10000
+                          Return b
+                      End Function
+        ' The echo sounds once the delay, rounded to samples, has passed.
+        For Each setting In {Tuple.Create(22050, 0.25, 5512), Tuple.Create(44100, 0.07, 3087)}
+            Dim echo As New Echo With {.SampleRate = setting.Item1, .Delay = setting.Item2}
+            Dim b = impulse(setting.Item3 + 10)
+            echo.ProcessBuffers(b, 0, b(0).Length)
+            Assert.InRange(CInt(b(0)(setting.Item3)), 4950, 5050)
+        Next
+        ' Each voice of the chorus comes 40 ms after the one before.
+        Dim chorus As New Chorus With {.SampleRate = 44100, .Extras = 3}
+        Dim c = impulse(6000)
+        chorus.ProcessBuffers(c, 0, c(0).Length)
+        Assert.Equal({1763, 3527, 5291}, Enumerable.Range(1, 5999).Where(Function(x) c(0)(x) <> 0).ToArray)
+        Assert.InRange(CInt(c(0)(5291)), 4950, 5050)
+        ' An overload keeps its sign.
+        Dim level As New Level With {.SampleRate = 44100}
+        Dim l = New Short()() {New Short() {-32768}}
+        level.ProcessBuffers(l, 0, 1)
+        Assert.Equal(-30193S, l(0)(0))
+        ' Each channel is brought to full scale by its own peak.
+        Dim n = New Short()() {New Short() {16384, -100}, New Short() {8192, 100}}
+        Dim norm As New Normalize
+        norm.ProcessBuffers(n, 0, 2)
+        Assert.Equal({32767S, 32767S}, {n(0)(0), n(1)(0)})
+    End Sub
+
+    <Fact>
+    Public Sub AudioOfHalfTheRateIsResampledToTheFullLength()
+        Dim ap As New AudioPart("Paste", 0, 1)
+        ap.Format = New WaveFormat(22050, 16, 1)
+        ap.EditableChannel(0) = New Short() {1, 2, 3, 4}
+        ap.Resample(44100)
+        Assert.Equal(New Short() {1, 1, 2, 2, 3, 3, 4, 4}, ap.ReadOnlyChannel(0).ToArray)
+    End Sub
+
+    <Fact>
+    Public Sub AnImportedDrumTrackKeepsItsName()
+        Dim b As New List(Of Byte)
+        b.AddRange(Text.Encoding.ASCII.GetBytes("MThd"))
+        b.AddRange({0, 0, 0, 6, 0, 1, 0, 1, 0, 4})
+        Dim body As New List(Of Byte) From {0, &HFF, 3, 5}
+        body.AddRange(Text.Encoding.ASCII.GetBytes("Drums"))
+        ' Bass drum on channel 10 for one quarter note, then the end of the track.
+        body.AddRange({0, &H99, 36, 100, 4, &H89, 36, 0, 0, &HFF, &H2F, 0})
+        b.AddRange(Text.Encoding.ASCII.GetBytes("MTrk"))
+        b.AddRange({0, 0, 0, CByte(body.Count)})
+        b.AddRange(body)
+        Dim q = MIDIReader.MIDIToProject(New MemoryStream(b.ToArray))
+        Assert.Equal(TrackPartType.MIDIDrum, q.Tracks(0).Type)
+        Assert.Equal("Drums", q.Tracks(0).Name)
+        Assert.Equal({36}, CType(q.Tracks(0).Parts(0), MIDIPart).Notes.Select(Function(x) x.Pitch).ToArray)
+    End Sub
+
+End Class
