@@ -782,6 +782,8 @@ Public Class AudioEditor
         Dim overlapAmount As Integer = CInt(args.FreqRes * overlapPercent)
 
         For channel As Integer = 0 To args.Channels.Length - 1
+            ' Frames overlap, so they read the channel as it was, not the bands already written.
+            Dim source As Short() = CType(args.Channels(channel).Clone(), Short())
             p.StartEvenFractionedTask(CInt(Math.Floor((args.SampleRange.Length - (-(0.5 - overlapPercent / 2) * real.Length)) / overlapAmount) + 1))
             ' Starting at -0.46 * FreqRes lines up the first frame's central band with sample 0 of
             ' the range. With FreqRes 4096 the first offset is -1884, and frame index 1884 writes
@@ -796,7 +798,7 @@ Public Class AudioEditor
                     If args.SampleRange.Start + i + offset >= args.Channels(channel).Length OrElse args.SampleRange.Start + i + offset < 0 Then
                         real(i) = 0
                     Else
-                        real(i) = args.Channels(channel)(args.SampleRange.Start + i + offset) / Short.MaxValue * ZFFT.WindowFunctions.BlackmanHarris(real.Length, i)
+                        real(i) = source(args.SampleRange.Start + i + offset) / Short.MaxValue * ZFFT.WindowFunctions.BlackmanHarris(real.Length, i)
                     End If
                     imag(i) = 0
                 Next
