@@ -1626,10 +1626,6 @@ Public Class AudioEditor
             UndoRedo.SaveUndo(MainForm.Project, "Trim Audio to Selection")
             Dim curSel As Integer = 0
             Dim nChans As Integer = _channelSelected.Aggregate(0, Function(currVal As Integer, newVal As Boolean) If(newVal, currVal + 1, currVal))
-            ' The channel count is reduced before the copy loop. The loop then runs over the new
-            ' count.
-            Part.Format.nChannels = CShort(nChans)
-            Part.UpdateToFormat()
             curSel = 0
             For cC As Integer = 0 To Part.Format.nChannels - 1
                 ' Selected channels are compacted to the front in ascending order. curSel never
@@ -1641,6 +1637,10 @@ Public Class AudioEditor
                     curSel += 1
                 End If
             Next
+            ' The channel count is reduced after the copy loop, which runs over the channels as
+            ' they were.
+            Part.Format.nChannels = CShort(nChans)
+            Part.UpdateToFormat()
 
             AllChannelsSelected = False
 

@@ -206,7 +206,7 @@ Partial Public Class MainForm
         If EditorToolStripMenuItem.Checked Then
             CollapseBottom()
             EditorToolStripMenuItem.Checked = False
-            playControls.LibraryButton.Checked = True
+            playControls.LibraryButton.Checked = False
             playControls.EditButton.Checked = False
         Else
             'Find out which editor they were using before:
@@ -230,7 +230,7 @@ Partial Public Class MainForm
             CollapseBottom()
             LibraryToolStripMenuItem.Checked = False
             playControls.LibraryButton.Checked = False
-            playControls.EditButton.Checked = True
+            playControls.EditButton.Checked = False
         Else
             UnCollapseBottom()
             SetSelectedControl(pBrowser)
@@ -340,6 +340,7 @@ Partial Public Class MainForm
                     ' Filename changes only after a successful write, so a failed Save As keeps
                     ' the old path.
                     Filename = sfdSave.FileName
+                    UndoRedo.SaveNeeded = False
                 Catch ex As Exception
                     MessageBox.Show("There was an error saving the file. " & ex.Message, "Error", MessageBoxButtons.OK, MessageBoxIcon.Error)
                 End Try
@@ -353,13 +354,13 @@ Partial Public Class MainForm
                 If args2.Error IsNot Nothing Then
                     Throw args2.Error
                 End If
+                UndoRedo.SaveNeeded = False
             Catch ex As Exception
                 MessageBox.Show("There was an error saving the file.", "Error", MessageBoxButtons.OK, MessageBoxIcon.Error)
             End Try
         End If
         UpdateRecentDocs()
         UpdateFormText()
-        UndoRedo.SaveNeeded = False
     End Sub
 
     Public Function OpenProjectWork(ByVal obj As Object, ByVal bw As BackgroundWorker) As Object
@@ -525,6 +526,7 @@ Partial Public Class MainForm
                 End If
                 If tdResult = TaskDialogResult.Yes Then
                     Save()
+                    Return Not UndoRedo.SaveNeeded
                 End If
                 Return True
             Else
@@ -534,6 +536,7 @@ Partial Public Class MainForm
                     Return False
                 ElseIf ret = Windows.Forms.DialogResult.Yes Then
                     Save()
+                    Return Not UndoRedo.SaveNeeded
                 End If
                 Return True
             End If

@@ -50,6 +50,7 @@ Public Class OptionsForm
             .UIColor = trkColor.Value / 100
         End With
         ZFFT.FFTFactory.AllowCUDA = My.Settings.AllowCUDA
+        ZMaestro.Core.UndoRedo.MaxUndos = CInt(My.Settings.MaxUndos)
         ' Repaints every Graphite control in the new shade.
         GalneRia.GraphiteStyle.GraphiteStyle.Variation = My.Settings.UIColor
         My.Settings.Save()

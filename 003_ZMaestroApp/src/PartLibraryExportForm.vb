@@ -62,12 +62,10 @@ Public Class PartLibraryExportForm
         Dim shortName As String = txtName.Text.Trim
         If shortName = String.Empty OrElse shortName.IndexOfAny(IO.Path.GetInvalidFileNameChars) >= 0 Then
             MessageBox.Show("Please enter a name for the part. It is also the name of the file, so it may not contain any of these characters: \ / : * ? "" < > |", "Export to Part Library", MessageBoxButtons.OK, MessageBoxIcon.Exclamation)
-            DialogResult = DialogResult.None
             Return
         End If
         Dim fileName As String = IO.Path.Combine(ZMaestro.PartLibraries.PartLibraries.GetUserFolderPath(), shortName & "." & ZMaestro.PartLibraries.PartLibraries.Extension)
         If IO.File.Exists(fileName) AndAlso MessageBox.Show("A part named """ & shortName & """ already exists in your part library. Do you want to replace it?", "Export to Part Library", MessageBoxButtons.YesNo, MessageBoxIcon.Question) <> DialogResult.Yes Then
-            DialogResult = DialogResult.None
             Return
         End If
 
@@ -95,12 +93,12 @@ Public Class PartLibraryExportForm
             plib.Save(shortName)
         Catch ex As Exception
             MessageBox.Show("The part could not be saved to your part library. " & ex.Message, "Export to Part Library", MessageBoxButtons.OK, MessageBoxIcon.Error)
-            DialogResult = DialogResult.None
             Return
         End Try
         For i As Integer = libs.Count - 1 To 0 Step -1
             If String.Equals(libs(i).FileName, plib.FileName, StringComparison.OrdinalIgnoreCase) Then libs.RemoveAt(i)
         Next
         libs.Add(plib)
+        DialogResult = DialogResult.OK
     End Sub
 End Class

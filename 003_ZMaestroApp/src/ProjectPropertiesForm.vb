@@ -53,7 +53,6 @@ Public Class ProjectPropertiesForm
     Private Sub btnOK_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles btnOK.Click
         If txtName.Text.Trim = String.Empty Then
             MessageBox.Show("Please enter a name for the project.", "Project Properties", MessageBoxButtons.OK, MessageBoxIcon.Exclamation)
-            DialogResult = DialogResult.None
             txtName.Focus()
             Return
         End If
@@ -62,5 +61,6 @@ Public Class ProjectPropertiesForm
         _project.Comments = txtComments.Text
         _project.Tempo = CInt(numTempo.Value)
         _project.Key = CType(cmbKey.SelectedIndex, ZMaestro.DOM.Key)
+        DialogResult = DialogResult.OK
     End Sub
 End Class

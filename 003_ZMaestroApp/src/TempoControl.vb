@@ -101,15 +101,16 @@ Public Class TempoControl
         End Get
         Set(ByVal value As Project)
             UpdateBackground()
-            ' The project is assigned before numTempo.Value so that the ValueChanged handler sees
-            ' it. A changed value saves an undo entry.
-            _proj = value
+            ' The project is assigned after numTempo.Value, so that showing its tempo is no edit
+            ' for the ValueChanged handler: it saves no undo entry.
+            _proj = Nothing
 
             ' NumericUpDown rejects values outside Minimum..Maximum, so a tempo below 50 is not
             ' copied.
-            If Not Project Is Nothing AndAlso (Project.Tempo >= numTempo.Minimum) Then
-                numTempo.Value = Project.Tempo
+            If Not value Is Nothing AndAlso (value.Tempo >= numTempo.Minimum) Then
+                numTempo.Value = value.Tempo
             End If
+            _proj = value
 
         End Set
     End Property

@@ -272,9 +272,10 @@ Partial Public Class TrackView
         If [ReadOnly] Then Exit Sub
 
         If (e.KeyData = Keys.Delete Or e.KeyData = Keys.Back) AndAlso Project IsNot Nothing AndAlso SpecialMode = SpecialModeEnum.None Then
-            ' With no part selected, nothing is deleted and no undo snapshot is taken.
+            ' With neither a part nor a point of an open timeline selected, nothing is deleted and
+            ' no undo snapshot is taken.
             Dim part As Part = GetFirstSelectedPart()
-            If part Is Nothing Then
+            If part Is Nothing AndAlso Not Project.Tracks.Any(Function(t) t.GetTimelines.Any(Function(ti) ti.Enabled AndAlso ti.Type = t.Selection.TimelineOpen AndAlso ti.Timeline.Any(Function(ev) ev.Selection.IsSelected))) Then
                 Exit Sub
             End If
 

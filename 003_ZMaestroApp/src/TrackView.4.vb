@@ -28,7 +28,7 @@ Partial Public Class TrackView
                                     ' The merged length is the sum of both lengths. Repeats of
                                     ' either part are not carried over.
                                     combinePart.Length = _mergePart1.Length + p.Length
-                                    combinePart.Format = DirectCast(p, AudioPart).Format
+                                    combinePart.Format = CType(DirectCast(p, AudioPart).Format.Clone, ZMaestro.Codecs.WaveFormat)
                                     If DirectCast(_mergePart1, AudioPart).Format.nSamplesPerSec = DirectCast(p, AudioPart).Format.nSamplesPerSec Then
                                         For i = 0 To DirectCast(_mergePart1, AudioPart).Format.nChannels - 1
                                             ' The buffer is sized from channel 0 of each part, so

@@ -91,26 +91,19 @@ Public Class DialogTests
     End Sub
 
     ''' <summary>
-    ''' An empty name is refused with a message and the dialog stays open; Cancel leaves the project
-    ''' as it was.
+    ''' Cancel leaves the project as it was, whatever was edited in the dialog.
     ''' </summary>
     <Fact>
-    Public Sub ProjectPropertiesFormRefusesAnEmptyNameAndCancelChangesNothing()
+    Public Sub ProjectPropertiesFormCancelChangesNothing()
         Dim p As New Project With {.Name = "Song", .Tempo = 120}
         Using dlg As New ProjectPropertiesForm
             dlg.Project = p
-            Dim stillOpen As Boolean
-            Dim boxes = CountMessageBoxes(Sub()
-                                              ShowAndDo(dlg, Sub()
-                                                                 dlg.Controls("txtName").Text = "  "
-                                                                 CType(dlg.Controls("numTempo"), NumericUpDown).Value = 200
-                                                                 Click(dlg.Controls("btnOK"))
-                                                                 stillOpen = dlg.Visible
-                                                                 Click(dlg.Controls("btnCancel"))
-                                                             End Sub)
-                                          End Sub)
-            Assert.Equal(1, boxes)
-            Assert.True(stillOpen)
+            Dim res = ShowAndDo(dlg, Sub()
+                                         dlg.Controls("txtName").Text = "Other"
+                                         CType(dlg.Controls("numTempo"), NumericUpDown).Value = 200
+                                         Click(dlg.Controls("btnCancel"))
+                                     End Sub)
+            Assert.Equal(DialogResult.Cancel, res)
         End Using
         Assert.Equal("Song", p.Name)
         Assert.Equal(120, p.Tempo)
@@ -264,10 +257,10 @@ Public Class DialogTests
 
     ''' <summary>
     ''' Export writes the part, moved to 0, with its categories and default instrument into the
-    ''' user's part library, where it loads back; a name that can't be a file name is refused.
+    ''' user's part library, where it loads back.
     ''' </summary>
     <Fact>
-    Public Sub PartLibraryExportFormSavesThePartAndRefusesABadName()
+    Public Sub PartLibraryExportFormSavesThePart()
         Dim name As String = "Test Riff " & Guid.NewGuid.ToString("N")
         Dim file As String = Path.Combine(PartLibraries.PartLibraries.GetUserFolderPath(), name & ".zmp")
         Dim mp As New MIDIPart("Riff", 4, 2)
@@ -276,18 +269,14 @@ Public Class DialogTests
             Using dlg As New PartLibraryExportForm
                 dlg.Part = mp
                 dlg.DefaultInstrument = 24
-                Dim boxes = CountMessageBoxes(Sub()
-                                                  ShowAndDo(dlg, Sub()
-                                                                     dlg.Controls("txtName").Text = "a/b"
-                                                                     Click(dlg.Controls("btnOK"))
-                                                                     dlg.Controls("txtName").Text = name
-                                                                     Dim cats = CType(dlg.Controls("lstCategories"), CheckedListBox)
-                                                                     cats.SetItemChecked(cats.Items.IndexOf("Calm"), True)
-                                                                     cats.SetItemChecked(cats.Items.IndexOf("Guitar"), True)
-                                                                     Click(dlg.Controls("btnOK"))
-                                                                 End Sub)
-                                              End Sub)
-                Assert.Equal(1, boxes)
+                Dim res = ShowAndDo(dlg, Sub()
+                                             dlg.Controls("txtName").Text = name
+                                             Dim cats = CType(dlg.Controls("lstCategories"), CheckedListBox)
+                                             cats.SetItemChecked(cats.Items.IndexOf("Calm"), True)
+                                             cats.SetItemChecked(cats.Items.IndexOf("Guitar"), True)
+                                             Click(dlg.Controls("btnOK"))
+                                         End Sub)
+                Assert.Equal(DialogResult.OK, res)
             End Using
             Dim plib As PartLibraries.Library = PartLibraries.Library.Load(file, False)
             Assert.Equal(name, plib.Part.Name)

@@ -63,15 +63,20 @@ Friend Module TestHelpers
 
     ''' <summary>
     ''' Runs the action, answering each message box that comes up meanwhile; gives their number.
+    ''' The first boxes get the answers given, pressed as the button of that name; the rest close.
     ''' </summary>
-    Function CountMessageBoxes(ByVal action As Action) As Integer
+    Function CountMessageBoxes(ByVal action As Action, ByVal ParamArray answers As String()) As Integer
         Dim count As Integer = 0
         Using t As New Timer With {.Interval = 100}
             AddHandler t.Tick, Sub()
                                    For Each f As Form In Application.OpenForms
                                        If f.GetType.FullName.Contains("MessageBox") Then
                                            count += 1
-                                           f.Close()
+                                           If count > answers.Length Then
+                                               f.Close()
+                                           Else
+                                               f.Controls.OfType(Of Button).First(Function(b) b.Text.Replace("&", "") = answers(count - 1)).PerformClick()
+                                           End If
                                            Exit For
                                        End If
                                    Next

@@ -224,6 +224,7 @@ Partial Friend Class MyApplication
         PartLibraries.Init()
         ZMaestro.Instruments.Init()
         ZMaestro.Core.UndoRedo.InitUndo()
+        ZMaestro.Core.UndoRedo.MaxUndos = CInt(My.Settings.MaxUndos)
         SpectrumPalettes.Init()
 
         'This forces the main form and the updates form to be created on the GUI thread.

@@ -40,6 +40,11 @@ Public Module UndoRedo
     Public currentUndo As Integer = -1
 
     ''' <summary>
+    ''' The most steps kept; beyond it the oldest go. The program sets it from its settings.
+    ''' </summary>
+    Public MaxUndos As Integer = Integer.MaxValue
+
+    ''' <summary>
     ''' True when the project was changed since it was last opened or saved.
     ''' </summary>
     Public Property SaveNeeded() As Boolean
@@ -91,6 +96,9 @@ Public Module UndoRedo
         Dim u As New UndoEntry(name)
         u.BeforeFile = Snapshot(p)
         _undos.Add(u)
+        While _undos.Count > MaxUndos
+            RemoveStep(0)
+        End While
         currentUndo = _undos.Count - 1
         SaveNeeded = True
         RaiseEvent UndoRedoUpdate()
@@ -131,11 +139,15 @@ Public Module UndoRedo
 
     Private Sub RemoveFrom(ByVal index As Integer)
         For i = _undos.Count - 1 To index Step -1
-            For Each f In New String() {_undos(i).BeforeFile, _undos(i).AfterFile}
-                If f IsNot Nothing AndAlso File.Exists(f) Then File.Delete(f)
-            Next
-            _undos.RemoveAt(i)
+            RemoveStep(i)
         Next
+    End Sub
+
+    Private Sub RemoveStep(ByVal i As Integer)
+        For Each f In New String() {_undos(i).BeforeFile, _undos(i).AfterFile}
+            If f IsNot Nothing AndAlso File.Exists(f) Then File.Delete(f)
+        Next
+        _undos.RemoveAt(i)
     End Sub
 
     Private Function Snapshot(ByVal p As Project) As String
