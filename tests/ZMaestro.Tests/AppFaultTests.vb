@@ -289,7 +289,9 @@ Public Class AppFaultTests
         CountMessageBoxes(Sub()
                               For Each ap In {first, second}
                                   Dim r = ap.Selection.Rect
-                                  Run(tv, "OnMouseDown", New MouseEventArgs(MouseButtons.Left, 1, r.X + 2 + tv.AutoScrollPosition.X, r.Y + 2 + tv.AutoScrollPosition.Y, 0))
+                                  Dim click As New MouseEventArgs(MouseButtons.Left, 1, r.X + 2 + tv.AutoScrollPosition.X, r.Y + 2 + tv.AutoScrollPosition.Y, 0)
+                                  Run(tv, "OnMouseDown", click)
+                                  Run(tv, "OnMouseUp", click)
                               Next
                           End Sub)
         Assert.Equal(TrackView.SpecialModeEnum.None, tv.SpecialMode)
