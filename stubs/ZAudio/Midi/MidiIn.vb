@@ -1,7 +1,7 @@
 ' Plain stand-in for ZAudio's MidiIn (a MIDI input device): there is no MIDI port here, so it lists
 ' one device that, once started, sends the messages of the MIDI file named by the environment
-' variable ZMAESTRO_MIDI_IN (read with NAudio's MidiFile) at real-time pace, over and over until
-' stopped; nothing when no file is named.
+' variable ZMAESTRO_MIDI_IN (read with NAudio's MidiFile) once, at real-time pace, unless stopped
+' first; nothing when no file is named.
 Imports NAudio.Midi
 
 Namespace ZAudio.Midi
@@ -72,17 +72,14 @@ Namespace ZAudio.Midi
 
         Private Sub Run(ByVal token As Object)
             Dim messages = ReadMessages()
-            ' The file is played over and over while the device runs, like a player at the keys.
-            Do
-                Dim clock = Diagnostics.Stopwatch.StartNew()
-                For Each m In messages
-                    Do While _token Is token AndAlso clock.Elapsed.TotalMilliseconds < m.Key
-                        Threading.Thread.Sleep(CInt(Math.Min(Math.Max(m.Key - clock.Elapsed.TotalMilliseconds, 1), 10)))
-                    Loop
-                    If _token IsNot token Then Exit For
-                    RaiseEvent MessageReceived(Me, New MidiInMessageEventArgs(m.Value, CInt(clock.ElapsedMilliseconds)))
-                Next
-            Loop While _token Is token AndAlso messages.Count > 0
+            Dim clock = Diagnostics.Stopwatch.StartNew()
+            For Each m In messages
+                Do While _token Is token AndAlso clock.Elapsed.TotalMilliseconds < m.Key
+                    Threading.Thread.Sleep(CInt(Math.Min(Math.Max(m.Key - clock.Elapsed.TotalMilliseconds, 1), 10)))
+                Loop
+                If _token IsNot token Then Exit For
+                RaiseEvent MessageReceived(Me, New MidiInMessageEventArgs(m.Value, CInt(clock.ElapsedMilliseconds)))
+            Next
         End Sub
 
     End Class
