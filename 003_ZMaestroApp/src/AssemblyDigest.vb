@@ -18,8 +18,8 @@ Public Module AssemblyDigest
     End Enum
 
     ''' <summary>
-    ''' The maker's RSA public key (RSAKeyValue XML). The first commit does not hold it, and none is
-    ''' made here, so no activation verifies.
+    ''' The maker's RSA public key (RSAKeyValue XML). No key ships with the program, so no activation
+    ''' verifies.
     ''' </summary>
     Private Const MakerPublicKey As String = ""
 
