@@ -19,9 +19,6 @@ Namespace FluidSynthWrapper
         <DllImport(FluidLib, CallingConvention:=CallingConvention.Cdecl)>
         Function fluid_settings_setnum(ByVal settings As IntPtr, <MarshalAs(UnmanagedType.LPStr)> ByVal name As String, ByVal val As Double) As Integer
         End Function
-        <DllImport(FluidLib, CallingConvention:=CallingConvention.Cdecl)>
-        Function fluid_settings_setstr(ByVal settings As IntPtr, <MarshalAs(UnmanagedType.LPStr)> ByVal name As String, <MarshalAs(UnmanagedType.LPStr)> ByVal str As String) As Integer
-        End Function
 
         <DllImport(FluidLib, CallingConvention:=CallingConvention.Cdecl)>
         Function new_fluid_synth(ByVal settings As IntPtr) As IntPtr

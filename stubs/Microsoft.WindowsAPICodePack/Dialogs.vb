@@ -5,40 +5,21 @@ Namespace Microsoft.WindowsAPICodePack.Dialogs
 
     Public Enum TaskDialogResult
         None = &H0
-        Ok = &H1
         Yes = &H2
         No = &H4
         Cancel = &H8
-        Retry = &H10
-        Close = &H20
-        CustomButtonClicked = &H100
     End Enum
 
-    Public MustInherit Class TaskDialogControl
-        Public Property Name As String
-    End Class
-
     Public Class TaskDialogButton
-        Inherits TaskDialogControl
-
         Public Event Click As EventHandler
 
         Public Sub New(name As String, text As String)
-            Me.Name = name
-            Me.Text = text
         End Sub
 
-        Public Property Text As String
         Public Property [Default] As Boolean
-
-        Friend Sub PerformClick()
-            RaiseEvent Click(Me, EventArgs.Empty)
-        End Sub
     End Class
 
     Public Class TaskDialog
-        Implements IDisposable
-
         Private _result As TaskDialogResult = TaskDialogResult.None
 
         Public Shared ReadOnly Property IsPlatformSupported As Boolean
@@ -51,7 +32,7 @@ Namespace Microsoft.WindowsAPICodePack.Dialogs
         Public Property Caption As String
         Public Property Cancelable As Boolean
         Public Property OwnerWindowHandle As IntPtr
-        Public ReadOnly Property Controls As New System.Collections.ObjectModel.Collection(Of TaskDialogControl)
+        Public ReadOnly Property Controls As New System.Collections.ObjectModel.Collection(Of TaskDialogButton)
 
         ''' <summary>
         ''' No dialog can be shown here: returns the result given to Close, or None.
@@ -62,9 +43,6 @@ Namespace Microsoft.WindowsAPICodePack.Dialogs
 
         Public Sub Close(result As TaskDialogResult)
             _result = result
-        End Sub
-
-        Public Sub Dispose() Implements IDisposable.Dispose
         End Sub
     End Class
 

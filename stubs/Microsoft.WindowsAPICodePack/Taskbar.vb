@@ -1,6 +1,6 @@
 ' Plain stand-in for the Windows taskbar jump list of the Windows API Code Pack
 ' (Microsoft.WindowsAPICodePack.Taskbar). There is no Windows taskbar here: IsPlatformSupported
-' is False and Refresh hands the list to no shell. Only the members the program calls.
+' is False, and no shell takes the list. Only the members the program calls.
 Imports Microsoft.WindowsAPICodePack.Shell
 
 Namespace Microsoft.WindowsAPICodePack.Taskbar
@@ -13,36 +13,23 @@ Namespace Microsoft.WindowsAPICodePack.Taskbar
         End Property
     End Class
 
-    Public MustInherit Class JumpListTask
-    End Class
-
     Public Class JumpListLink
-        Inherits JumpListTask
-
         Public Sub New(pathValue As String, titleValue As String)
-            Path = pathValue
-            Title = titleValue
         End Sub
 
-        Public Property Path As String
-        Public Property Title As String
         Public Property Arguments As String
         Public Property IconReference As IconReference
     End Class
 
     Public Class JumpList
-        Private ReadOnly _userTasks As New List(Of JumpListTask)
-
         Public Shared Function CreateJumpList() As JumpList
             Return New JumpList
         End Function
 
         Public Sub ClearAllUserTasks()
-            _userTasks.Clear()
         End Sub
 
-        Public Sub AddUserTasks(ParamArray tasks As JumpListTask())
-            _userTasks.AddRange(tasks)
+        Public Sub AddUserTasks(ParamArray tasks As JumpListLink())
         End Sub
 
         ''' <summary>

@@ -16,15 +16,6 @@ Namespace SlimDX
 
 End Namespace
 
-Namespace SlimDX.Direct2D
-End Namespace
-
-Namespace SlimDX.DXGI
-End Namespace
-
-Namespace SlimDX.Windows
-End Namespace
-
 Namespace SlimDX.Direct3D9
 
     ''' <summary>
@@ -91,12 +82,8 @@ Namespace SlimDX.Direct3D9
     End Class
 
     Public Structure VertexElement
-        Public Stream As Short
         Public Offset As Short
-        Public Type As DeclarationType
-        Public Method As DeclarationMethod
         Public Usage As DeclarationUsage
-        Public UsageIndex As Byte
 
         ''' <summary>
         ''' Marks the end of a vertex declaration.
@@ -104,20 +91,13 @@ Namespace SlimDX.Direct3D9
         Public Shared ReadOnly VertexDeclarationEnd As New VertexElement(255, 0, DeclarationType.Unused, DeclarationMethod.Default, DeclarationUsage.Position, 0)
 
         Public Sub New(ByVal stream As Short, ByVal offset As Short, ByVal type As DeclarationType, ByVal method As DeclarationMethod, ByVal usage As DeclarationUsage, ByVal usageIndex As Byte)
-            Me.Stream = stream
             Me.Offset = offset
-            Me.Type = type
-            Me.Method = method
             Me.Usage = usage
-            Me.UsageIndex = usageIndex
         End Sub
     End Structure
 
     Public Enum DeclarationType
-        Float1 = 0
-        Float2 = 1
         Float3 = 2
-        Float4 = 3
         Color = 4
         Unused = 17
     End Enum
@@ -132,10 +112,7 @@ Namespace SlimDX.Direct3D9
     End Enum
 
     Public Enum PrimitiveType
-        PointList = 1
         LineList = 2
-        LineStrip = 3
-        TriangleList = 4
     End Enum
 
 End Namespace

@@ -66,14 +66,6 @@ Namespace ZSpeed
             Return _items.Remove(item)
         End Function
 
-        Public Sub RemoveAt(ByVal index As Integer)
-            _items.RemoveAt(index)
-        End Sub
-
-        Public Function IndexOf(ByVal item As T) As Integer
-            Return _items.IndexOf(item)
-        End Function
-
         Public Function Contains(ByVal item As T) As Boolean Implements ICollection(Of T).Contains
             Return _items.Contains(item)
         End Function

@@ -11,7 +11,6 @@ Namespace ZAudio.CoreAudioApi
 
     Public Enum AudioClientShareMode
         [Shared]
-        Exclusive
     End Enum
 
 End Namespace

@@ -39,10 +39,6 @@ Namespace ZAudio.Midi
             _token = Nothing
         End Sub
 
-        Public Sub Close()
-            [Stop]()
-        End Sub
-
         Public Sub Dispose() Implements IDisposable.Dispose
             [Stop]()
         End Sub

@@ -19,7 +19,6 @@ Namespace ZAudio.Utils
 
         Public Event UpdateProgress(ByVal progress As Double, ByRef cancel As Boolean)
 
-        Private ReadOnly _lambda As Lambda
         Private ReadOnly _quality As Quality
         Private ReadOnly _sampleRate As Integer
 
@@ -27,7 +26,6 @@ Namespace ZAudio.Utils
         Public Property TimeFactor As Double = 1
 
         Public Sub New(ByVal lambda As Lambda, ByVal quality As Quality, ByVal sampleRate As Integer)
-            _lambda = lambda
             _quality = quality
             _sampleRate = sampleRate
         End Sub

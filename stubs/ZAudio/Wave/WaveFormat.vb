@@ -64,10 +64,6 @@ Namespace ZAudio.Wave
             End Get
         End Property
 
-        Public Overrides Function ToString() As String
-            Return String.Format("{0} Hz, {1} bit, {2} channels", SampleRate, BitsPerSample, Channels)
-        End Function
-
     End Class
 
 End Namespace

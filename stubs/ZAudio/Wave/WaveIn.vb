@@ -5,10 +5,6 @@ Namespace ZAudio.Wave
     Public Class WaveIn
         Inherits CaptureStandIn
 
-        Public Sub New()
-            Me.New(WaveCallbackInfo.FunctionCallback())
-        End Sub
-
         Public Sub New(ByVal callbackInfo As WaveCallbackInfo)
         End Sub
 
