@@ -3,4 +3,4 @@
 set -e
 apt-get update -qq
 DEBIAN_FRONTEND=noninteractive apt-get install -y -qq mono-complete libgdiplus xvfb xauth \
-  libfluidsynth3 timgm6mb-soundfont >/dev/null
+  libfluidsynth3 timgm6mb-soundfont xdg-utils >/dev/null
