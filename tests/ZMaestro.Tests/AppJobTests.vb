@@ -8,11 +8,15 @@ Imports ZMaestroApp
 ''' <summary>
 ''' Jobs of the program's main window (003 MainForm) that no dialog or editor test reaches: the
 ''' media keys, saving and opening a project, and the audio export, each through MainForm's own
-''' members.
+''' handlers.
 ''' </summary>
 Public Class AppJobTests
 
     Private Const SoundFontFile As String = "/usr/share/sounds/sf2/TimGM6mb.sf2"
+
+    Private Shared Sub Run(ByVal mf As MainForm, ByVal menuHandler As String)
+        GetType(MainForm).GetMethod(menuHandler, BindingFlags.Instance Or BindingFlags.NonPublic).Invoke(mf, New Object() {Nothing, EventArgs.Empty})
+    End Sub
 
     ''' <summary>
     ''' The default project with a part of three notes on its track, from measure 0 to 1.
@@ -51,56 +55,76 @@ Public Class AppJobTests
     End Sub
 
     ''' <summary>
-    ''' A5, A3: Save writes the project to its file and lists it among the recent documents; Open
-    ''' brings the notes back as the current project, named after the file.
+    ''' A5, A3: File › Save of a project never saved asks for a file, writes the project there,
+    ''' named after it, and lists it among the recent documents; File › Open brings its instrument,
+    ''' drum and audio tracks back as the current project.
     ''' </summary>
     <Fact>
     Public Sub SavedProjectOpensAgainAndIsListedAsRecent()
         Dim mf = TheMainForm()
         Dim file = Path.Combine(Path.GetTempPath, Guid.NewGuid.ToString & ".zmm")
-        mf.Project = ProjectWithNotes(mf)
-        mf.Filename = file
+        Dim p = ProjectWithNotes(mf)
+        Dim beat As New MIDIDrumPart("Beat", 0, 1)
+        beat.Notes.Add(New Note(0, 0.0625, 36, 100))
+        beat.Notes.Add(New Note(0.25, 0.0625, 38, 100))
+        Dim take As New AudioPart("Take", 0, 1)
+        take.EditableChannel(0) = New Short() {100, -200, 300, -400}
+        take.EditableChannel(1) = New Short() {-5, 6, -7, 8}
+        p.Tracks.Add(New MIDIDrumTrack)
+        p.Tracks(1).Parts.Add(beat)
+        p.Tracks.Add(New AudioTrack)
+        p.Tracks(2).Parts.Add(take)
+        mf.Project = p
+        mf.Filename = ""
         Try
-            mf.Save()
-            Assert.True(IO.File.Exists(file))
+            Assert.Equal(0, AnswerDialogs(Sub() Run(mf, "SaveToolStripMenuItem_Click"), ChooseFile(file)))
+            Assert.Equal(Path.GetFileNameWithoutExtension(file), p.Name)
             Dim recent = CType(Member(mf, "RecentDocumentsToolStripMenuItem"), ToolStripMenuItem).DropDownItems(0)
             Assert.Equal(file, CStr(recent.Tag))
             mf.Project = mf.GetDefaultProject()
-            Assert.True(mf.Open(file))
+            Assert.Equal(0, AnswerDialogs(Sub() Run(mf, "OpenToolStripMenuItem_Click"), ChooseFile(file)))
             Assert.Equal(file, mf.Filename)
-            Assert.Equal({60, 64, 67}, CType(mf.Project.Tracks(0).Parts(0), MIDIPart).Notes.Select(Function(n) n.Pitch).ToArray)
+            Dim q = mf.Project
+            Assert.Equal({TrackPartType.MIDI, TrackPartType.MIDIDrum, TrackPartType.Audio}, q.Tracks.Select(Function(t) t.Type).ToArray)
+            Assert.Equal({60, 64, 67}, CType(q.Tracks(0).Parts(0), MIDIPart).Notes.Select(Function(n) n.Pitch).ToArray)
+            Assert.Equal({36, 38}, CType(q.Tracks(1).Parts(0), MIDIPart).Notes.Select(Function(n) n.Pitch).ToArray)
+            Dim ap = CType(q.Tracks(2).Parts(0), AudioPart)
+            Assert.Equal(44100, ap.Format.nSamplesPerSec)
+            Assert.Equal(New Short() {100, -200, 300, -400}, ap.ReadOnlyChannel(0).ToArray)
+            Assert.Equal(New Short() {-5, 6, -7, 8}, ap.ReadOnlyChannel(1).ToArray)
         Finally
             IO.File.Delete(file)
+            mf.Filename = ""
         End Try
     End Sub
 
     ''' <summary>
-    ''' B6: the audio export renders the notes through the SoundFont into a WAV file as long as the
-    ''' song plus the extra seconds, with sound where the notes are.
+    ''' B6: File › Export › Audio asks for a file, then for the options; the notes are rendered
+    ''' through the SoundFont into a WAV file at the rate chosen, as long as the song plus the
+    ''' extra seconds chosen, with sound where the notes are.
     ''' </summary>
     <Fact>
-    Public Sub AudioExportWritesTheRenderedSongToWav()
+    Public Sub ExportToAudioWritesTheSongWithTheChosenOptions()
         Dim mf = TheMainForm()
         mf.Project = ProjectWithNotes(mf)
-        Dim player = CType(Member(mf, "player"), ProjectPlayer)
-        player.DefaultSoundFont = SoundFontFile
+        CType(Member(mf, "player"), ProjectPlayer).DefaultSoundFont = SoundFontFile
         Dim file = Path.Combine(Path.GetTempPath, Guid.NewGuid.ToString & ".wav")
-        Dim argsType = GetType(MainForm).GetNestedType("ExportAudioArgs", BindingFlags.NonPublic)
-        Dim args = Activator.CreateInstance(argsType, True)
-        Dim values As New Dictionary(Of String, Object) From {{"Filename", file}, {"Project", mf.Project}, {"Player", player}, {"SampleRate", 22050}, {"ExtraSeconds", 1.0},
-            {"Config", ZMaestro.Codecs.CodecManager.EncoderFromFilename(file).GetBasicConfig(New ZMaestro.Codecs.WaveFormat(22050, 16, 2))}}
-        For Each v In values
-            argsType.GetField(v.Key).SetValue(args, v.Value)
-        Next
         Try
-            Dim work = GetType(MainForm).GetMethod("ExportAudioWork", BindingFlags.Instance Or BindingFlags.NonPublic)
-            work.Invoke(mf, New Object() {args, New ComponentModel.BackgroundWorker With {.WorkerReportsProgress = True}})
+            Dim boxes = AnswerDialogs(Sub() Run(mf, "ExportToAudioToolStripMenuItem_Click"),
+                                      ChooseFile(file),
+                                      Sub(dlg)
+                                          CType(dlg.Controls.Find("cmbRate", True).Single(), ComboBox).SelectedItem = "48000"
+                                          CType(dlg.Controls("numExtraSeconds"), NumericUpDown).Value = 1
+                                          CType(dlg.Controls("btnOK"), Button).PerformClick()
+                                      End Sub)
+            Assert.Equal(0, boxes)
             Dim bytes = IO.File.ReadAllBytes(file)
+            Assert.Equal(48000, BitConverter.ToInt32(bytes, 24))
             Dim data = Text.Encoding.ASCII.GetString(bytes).IndexOf("data") + 8
             ' 2 s (one measure at 120) and 1 s more, 16-bit stereo.
-            Assert.Equal(3 * 22050 * 4, BitConverter.ToInt32(bytes, data - 4))
+            Assert.Equal(3 * 48000 * 4, BitConverter.ToInt32(bytes, data - 4))
             Dim peak = 0
-            For i = data To data + 22050 * 4 - 2 Step 2
+            For i = data To data + 48000 * 4 - 2 Step 2
                 peak = Math.Max(peak, Math.Abs(CInt(BitConverter.ToInt16(bytes, i))))
             Next
             Assert.True(peak > 1000, "peak " & peak)

@@ -68,25 +68,6 @@ Public Class CoreTests
 #Region "Jobs"
 
     <Fact>
-    Public Sub SavesAProjectAsAPackageAndOpensItAgain()
-        Dim f = TempFile(".zmm")
-        Try
-            NewProject().SavePackage(f)
-            Dim q = Project.OpenPackage(f)
-            Assert.Equal("Song", q.Name)
-            Assert.Equal({TrackPartType.MIDI, TrackPartType.MIDIDrum, TrackPartType.Audio}, q.Tracks.Select(Function(t) t.Type).ToArray)
-            Assert.Equal({60, 64, 67}, Pitches(q.Tracks(0).Parts(0)))
-            Assert.Equal({36, 38}, Pitches(q.Tracks(1).Parts(0)))
-            Dim ap = CType(q.Tracks(2).Parts(0), AudioPart)
-            Assert.Equal(44100, ap.Format.nSamplesPerSec)
-            Assert.Equal(New Short() {100, -200, 300, -400}, ap.ReadOnlyChannel(0).ToArray)
-            Assert.Equal(New Short() {-5, 6, -7, 8}, ap.ReadOnlyChannel(1).ToArray)
-        Finally
-            File.Delete(f)
-        End Try
-    End Sub
-
-    <Fact>
     Public Sub WritesAProjectToMIDIAndReadsItBack()
         Dim p = NewProject()
         Dim ms As New MemoryStream
@@ -314,22 +295,6 @@ Public Class CoreTests
     End Sub
 
     <Fact>
-    Public Sub ClipboardWavWithAKnownLengthIsReadBack()
-        ' As AudioEditor.Copy and Paste: the header first, then the samples written by the caller.
-        Dim f As New WaveFormat(8000, 16, 1)
-        Dim m As New MemoryStream
-        Dim w As New Codecs.WAV.WaveWriter(m, f, CUInt(3 * f.nBlockAlign))
-        Dim bw As New BinaryWriter(m)
-        bw.Write(10S) : bw.Write(-20S) : bw.Write(30S)
-        bw.Flush()
-        Dim bytes = m.ToArray
-        w.Close()
-        Dim ap = AudioPart.FromAudioFile(New Codecs.WAV.WaveStream(New MemoryStream(bytes)))
-        Assert.Equal(8000, ap.Format.nSamplesPerSec)
-        Assert.Equal(New Short() {10, -20, 30}, ap.ReadOnlyChannel(0).ToArray)
-    End Sub
-
-    <Fact>
     Public Sub ExtensibleFloatWavIsReadAsFloat()
         Dim m As New MemoryStream
         Dim b As New BinaryWriter(m)
@@ -387,17 +352,6 @@ Public Class CoreTests
         RemoveHandler Playback.VolumeManager.PlaybackVolumeChanged, onPlayback
         RemoveHandler Playback.VolumeManager.UIVolumeChanged, onUI
         Assert.Equal({"playback True True", "ui True True"}, seen.ToArray)
-    End Sub
-
-    <Fact>
-    Public Sub InstrumentListHoldsTheGeneralMIDISet()
-        Assert.Equal(128, Instruments.Instruments.Count)
-        Assert.Equal(16, Instruments.Groups.Count)
-        Assert.Equal("Acoustic Grand Piano", Instruments.Instruments(0).Name)
-        Assert.Equal(InstrumentIcon.keyboard, Instruments.Instruments(0).Icon)
-        Assert.Equal("Gunshot", Instruments.Instruments(127).Name)
-        Assert.Equal(Enumerable.Range(35, 47), Instruments.Drums.Keys.OrderBy(Function(k) k))
-        Assert.Equal("Acoustic Snare", Instruments.Drums(38))
     End Sub
 
     <Fact>

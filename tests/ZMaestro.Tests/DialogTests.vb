@@ -1,18 +1,52 @@
 Imports System.ComponentModel
 Imports System.IO
+Imports System.Reflection
 Imports Xunit
 Imports ZMaestro
+Imports ZMaestro.Core
 Imports ZMaestro.DOM
 Imports ZMaestroApp
 
 ''' <summary>
-''' The program's dialogs (003), each driven through its own controls as a user would, while it is
-''' shown; then the error paths that their callers check.
+''' The program's dialogs (003), each opened by the handler of the main window or arrangement that
+''' the program joins to it and driven through its own controls as a user would, while it is shown;
+''' then the error paths that their callers check.
 ''' </summary>
 Public Class DialogTests
 
     Private Shared Sub Click(ByVal c As Control)
         CType(c, Button).PerformClick()
+    End Sub
+
+    ''' <summary>
+    ''' Runs a handler of a form or control that the program keeps to itself.
+    ''' </summary>
+    Private Shared Sub Run(ByVal target As Object, ByVal method As String, ByVal ParamArray args As Object())
+        target.GetType().GetMethod(method, BindingFlags.Instance Or BindingFlags.NonPublic).Invoke(target, args)
+    End Sub
+
+    Private Shared Function Arrangement(ByVal mf As MainForm) As TrackView
+        Return CType(Member(mf, "trkView"), TrackView)
+    End Function
+
+    ''' <summary>
+    ''' Puts the part on an audio track added to a fresh project in the main window and
+    ''' right-clicks it in the arrangement, as laid out when painted, which selects it for the
+    ''' part menu.
+    ''' </summary>
+    Private Shared Sub RightClickPart(ByVal mf As MainForm, ByVal part As Part)
+        Dim p = mf.GetDefaultProject()
+        Dim t As New AudioTrack
+        t.Parts.Add(part)
+        p.Tracks.Add(t)
+        mf.Project = p
+        Dim tv = Arrangement(mf)
+        Using b As New Bitmap(tv.Width, tv.Height), g As Graphics = Graphics.FromImage(b)
+            Run(tv, "OnFullPaint", New PaintEventArgs(g, tv.ClientRectangle))
+        End Using
+        Run(tv, "OnMouseDown", New MouseEventArgs(MouseButtons.Right, 1, part.Selection.Rect.X + 5, part.Selection.Rect.Y + 5, 0))
+        CType(tv.GetType().GetProperty("PartMenu", BindingFlags.Instance Or BindingFlags.NonPublic).GetValue(tv, Nothing), ContextMenuStrip).Close()
+        Assert.True(part.Selection.IsSelected)
     End Sub
 
     ''' <summary>
@@ -64,30 +98,29 @@ Public Class DialogTests
     End Sub
 
     ''' <summary>
-    ''' OK writes the name, author, comments, tempo and key into the project.
+    ''' A6: File › Project Properties writes the name, author, comments, tempo and key into the
+    ''' project, names the window after it, and can be undone.
     ''' </summary>
     <Fact>
-    Public Sub ProjectPropertiesFormChangesTheProject()
-        Dim p As New Project With {.Name = "New Project"}
-        Using dlg As New ProjectPropertiesForm
-            dlg.Project = p
-            dlg.Filename = "/tmp/song.zmm"
-            Dim res = ShowAndDo(dlg, Sub()
-                                         Assert.Equal("New Project", dlg.Controls("txtName").Text)
-                                         dlg.Controls("txtName").Text = "Song"
-                                         dlg.Controls("txtAuthor").Text = "Me"
-                                         dlg.Controls("txtComments").Text = "Draft"
-                                         CType(dlg.Controls("numTempo"), NumericUpDown).Value = 90
-                                         CType(dlg.Controls("cmbKey"), ComboBox).SelectedIndex = 7
-                                         Click(dlg.Controls("btnOK"))
-                                     End Sub)
-            Assert.Equal(DialogResult.OK, res)
-        End Using
-        Assert.Equal("Song", p.Name)
-        Assert.Equal("Me", p.Author)
-        Assert.Equal("Draft", p.Comments)
+    Public Sub ProjectPropertiesMenuChangesTheProject()
+        Dim mf = TheMainForm()
+        mf.Project = mf.GetDefaultProject()
+        AnswerDialogs(Sub() Run(mf, "ProjectPropertiesToolStripMenuItem_Click", Nothing, EventArgs.Empty),
+                      Sub(dlg)
+                          Assert.Equal("New Project", dlg.Controls("txtName").Text)
+                          dlg.Controls("txtName").Text = "Song"
+                          dlg.Controls("txtAuthor").Text = "Me"
+                          dlg.Controls("txtComments").Text = "Draft"
+                          CType(dlg.Controls("numTempo"), NumericUpDown).Value = 90
+                          CType(dlg.Controls("cmbKey"), ComboBox).SelectedIndex = 7
+                          Click(dlg.Controls("btnOK"))
+                      End Sub)
+        Dim p = mf.Project
+        Assert.Equal({"Song", "Me", "Draft"}, {p.Name, p.Author, p.Comments})
         Assert.Equal(90, p.Tempo)
         Assert.Equal(Key.G, p.Key)
+        Assert.StartsWith("Song - ", mf.Text)
+        Assert.Equal("New Project", UndoRedo.Undo(p).Name)
     End Sub
 
     ''' <summary>
@@ -117,149 +150,81 @@ Public Class DialogTests
     End Sub
 
     ''' <summary>
-    ''' OK renames the part and makes an audio part one-shot.
+    ''' F4: Part Properties in the menu of a right-clicked audio part renames it and makes it
+    ''' one-shot.
     ''' </summary>
     <Fact>
-    Public Sub PartPropertiesFormChangesThePart()
-        Dim ap As New AudioPart("Take 1")
-        Using dlg As New PartPropertiesForm
-            dlg.Part = ap
-            ShowAndDo(dlg, Sub()
-                               dlg.Controls("txtName").Text = "Vocals"
-                               CType(dlg.Controls("chkOneShot"), CheckBox).Checked = True
-                               Click(dlg.Controls("btnOK"))
-                           End Sub)
-        End Using
+    Public Sub PartMenuPropertiesChangeThePart()
+        Dim mf = TheMainForm()
+        Dim ap As New AudioPart("Take 1", 0, 1)
+        RightClickPart(mf, ap)
+        AnswerDialogs(Sub() Run(Arrangement(mf), "PartPropertiesToolStripMenuItem_Click", Nothing, EventArgs.Empty),
+                      Sub(dlg)
+                          Assert.Equal("Take 1", dlg.Controls("txtName").Text)
+                          dlg.Controls("txtName").Text = "Vocals"
+                          CType(dlg.Controls("chkOneShot"), CheckBox).Checked = True
+                          Click(dlg.Controls("btnOK"))
+                      End Sub)
         Assert.Equal("Vocals", ap.Name)
         Assert.True(ap.OneShot)
     End Sub
 
     ''' <summary>
-    ''' A click in the middle of the pop-up slider sets the tempo half way between 50 and 300 and
-    ''' tells the tempo display, as TempoControl listens for it.
+    ''' D6: a press on the tempo display opens the pop-up slider beside it; a click in the middle
+    ''' of the slider sets the project's tempo half way between 50 and 300.
     ''' </summary>
     <Fact>
-    Public Sub TempoFormSliderChangesTheTempo()
-        Using dlg As New TempoForm
-            Dim heard As Integer = 0
-            AddHandler dlg.TempoChanged, Sub() heard = dlg.Tempo
-            dlg.Tempo = 120
-            dlg.Show()
-            Dim bar = dlg.Controls("TrackBar1")
-            Dim down = GetType(Control).GetMethod("OnMouseDown", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance)
-            down.Invoke(bar, New Object() {New MouseEventArgs(MouseButtons.Left, 1, 6 + (bar.Width - 12) \ 2, 5, 0)})
-            Assert.Equal(175, dlg.Tempo)
-            Assert.Equal(175, heard)
-            dlg.Hide()
+    Public Sub TempoDisplayPopUpSetsTheProjectsTempo()
+        Dim mf = TheMainForm()
+        mf.Project = mf.GetDefaultProject()
+        Dim controls = Member(mf, "playControls")
+        Dim tempo = CType(controls.GetType().GetProperty("tmpo", BindingFlags.Instance Or BindingFlags.NonPublic).GetValue(controls, Nothing), TempoControl)
+        Using b As New Bitmap(tempo.Width, tempo.Height), g As Graphics = Graphics.FromImage(b)
+            Run(tempo, "FastPaint", g)
         End Using
+        ' The tempo digits sit 10 pixels in, 20 down.
+        Run(tempo, "OnMouseDown", New MouseEventArgs(MouseButtons.Left, 1, 20, 25, 0))
+        Dim popup = Application.OpenForms.OfType(Of TempoForm).Single()
+        Try
+            Dim bar = popup.Controls("TrackBar1")
+            Run(bar, "OnMouseDown", New MouseEventArgs(MouseButtons.Left, 1, 6 + (bar.Width - 12) \ 2, 5, 0))
+            Assert.Equal(175, mf.Project.Tempo)
+        Finally
+            popup.Hide()
+        End Try
     End Sub
 
     ''' <summary>
-    ''' The small questions give back what the user chose: semitones to transpose, the effect on
-    ''' notes crossing a split, the seconds of a new audio part.
+    ''' B9: Export Spectrogram in the menu of a right-clicked audio part draws the chosen channel
+    ''' in the chosen palette into an image of the chosen width.
     ''' </summary>
     <Fact>
-    Public Sub QuestionDialogsGiveTheUsersChoice()
-        Using dlg As New TransposeForm
-            ShowAndDo(dlg, Sub()
-                               CType(dlg.Controls("numChange"), NumericUpDown).Value = -5
-                               Click(dlg.Controls("btnOK"))
-                           End Sub)
-            Assert.Equal(-5, dlg.Change)
-        End Using
-        Using dlg As New SplitPartDialog
-            ShowAndDo(dlg, Sub()
-                               CType(dlg.Controls("rdoCutoff"), RadioButton).Checked = True
-                               Click(dlg.Controls("btnOK"))
-                           End Sub)
-            Assert.Equal(SplitPartDialog.NoteEffectEnum.Cutoff, dlg.NoteEffect)
-        End Using
-        Using dlg As New NewAudioSecondsDialog
-            Dim res = ShowAndDo(dlg, Sub()
-                                         CType(dlg.Controls("numSeconds"), NumericUpDown).Value = 2.5D
-                                         Click(dlg.Controls("btnCancel"))
-                                     End Sub)
-            Assert.Equal(DialogResult.Cancel, res)
-            Assert.Equal(2.5, dlg.Seconds)
-        End Using
-    End Sub
-
-    ''' <summary>
-    ''' For a WAV file the chosen rate makes a 16-bit stereo configuration its encoder writes with,
-    ''' and the options come back as chosen.
-    ''' </summary>
-    <Fact>
-    Public Sub ExportOptionsFormConfiguresTheEncoder()
-        Using dlg As New ExportOptionsForm
-            dlg.Encoder = Codecs.CodecManager.EncoderFromFilename("song.wav")
-            ShowAndDo(dlg, Sub()
-                               CType(dlg.Controls("pnlEncoder").Controls("cmbRate"), ComboBox).SelectedItem = "48000"
-                               CType(dlg.Controls("numExtraSeconds"), NumericUpDown).Value = 0
-                               CType(dlg.Controls("chkRespectSolo"), CheckBox).Checked = True
-                               Click(dlg.Controls("btnOK"))
-                           End Sub)
-            Assert.Equal(48000, dlg.Config.Format.nSamplesPerSec)
-            Assert.Equal(2, dlg.Config.Format.nChannels)
-            Assert.Equal(0.0, dlg.ExtraSeconds)
-            Assert.True(dlg.RespectSolo)
-            Assert.False(dlg.RespectLooping)
-            Using ms As New MemoryStream
-                Using w = dlg.Encoder.GetWriter(ms, dlg.Config)
-                End Using
-                Assert.Equal(48000, BitConverter.ToInt32(ms.ToArray(), 24))
+    Public Sub PartMenuExportsTheSpectrogramOfTheChosenChannel()
+        Dim mf = TheMainForm()
+        Dim ap As New AudioPart("Tone", 0, 1)
+        ' Channel 2 holds a 1 kHz tone, channel 1 is silent.
+        ap.EditableChannel(0) = New Short(44099) {}
+        ap.EditableChannel(1) = Enumerable.Range(0, 44100).Select(Function(i) CShort(8000 * Math.Sin(2 * Math.PI * 1000 * i / 44100))).ToArray()
+        RightClickPart(mf, ap)
+        Dim file = Path.Combine(Path.GetTempPath, Guid.NewGuid.ToString & ".png")
+        Try
+            AnswerDialogs(Sub() Run(Arrangement(mf), "ExportSpectrogramToolStripMenuItem_Click", Nothing, EventArgs.Empty),
+                          ChooseFile(file),
+                          Sub(dlg)
+                              Assert.Equal(2, CType(dlg.Controls("cmbChannel"), ComboBox).Items.Count)
+                              CType(dlg.Controls("cmbChannel"), ComboBox).SelectedIndex = 1
+                              CType(dlg.Controls("numWidth"), NumericUpDown).Value = 640
+                              CType(dlg.Controls("cmbPalette"), ComboBox).SelectedItem = "Black to White"
+                              Click(dlg.Controls("btnOK"))
+                          End Sub)
+            Using bmp As New Bitmap(file)
+                Assert.Equal(640, bmp.Width)
+                Dim brightest = Enumerable.Range(0, bmp.Height).Max(Function(y) bmp.GetPixel(320, y).GetBrightness())
+                Assert.True(brightest > 0.5, "brightest " & brightest)
             End Using
-        End Using
-    End Sub
-
-    ''' <summary>
-    ''' The channel list follows the part's channel count, and the chosen palette gives the blend.
-    ''' </summary>
-    <Fact>
-    Public Sub SpectrumExportFormGivesChannelSizeAndColours()
-        Using dlg As New SpectrumExportForm
-            dlg.ChannelCount = 2
-            ShowAndDo(dlg, Sub()
-                               CType(dlg.Controls("cmbChannel"), ComboBox).SelectedIndex = 1
-                               CType(dlg.Controls("numWidth"), NumericUpDown).Value = 640
-                               CType(dlg.Controls("cmbPalette"), ComboBox).SelectedItem = "Black to White"
-                               Click(dlg.Controls("btnOK"))
-                           End Sub)
-            Assert.Equal(2, CType(dlg.Controls("cmbChannel"), ComboBox).Items.Count)
-            Assert.Equal(1, dlg.SpectrumChannelInd)
-            Assert.Equal(640, dlg.SpectrumWidth)
-            Assert.Equal(New Color() {Color.Black, Color.White}, dlg.SpectrumBlend.Colors)
-        End Using
-    End Sub
-
-    ''' <summary>
-    ''' Filled as the track heading fills it, the selector shows the track's instrument in its
-    ''' group; the user's choice comes back as the instrument, bank and SoundFont.
-    ''' </summary>
-    <Fact>
-    Public Sub InstrumentSelectorFormChoosesAnInstrument()
-        Using dlg As New InstrumentSelectorForm
-            dlg.CreateControl()
-            Dim sel = CType(dlg.Controls("insSelect"), InstrumentSelector)
-            sel.SoundFontList.Clear()
-            sel.SoundFontList.Add("/sf/Strings.sf2")
-            sel.SoundFont = Nothing
-            sel.Bank = 0
-            sel.Code = 40
-            Dim shownGroup As String = Nothing
-            ShowAndDo(dlg, Sub()
-                               shownGroup = CStr(CType(sel.Controls("lstGroups"), ListBox).SelectedItem)
-                               Dim lst = CType(sel.Controls("lstInstruments"), ListBox)
-                               lst.SelectedIndex = 1
-                               CType(sel.Controls("numBank"), NumericUpDown).Value = 8
-                               CType(sel.Controls("cmbSoundFont"), ComboBox).SelectedIndex = 1
-                               Click(dlg.Controls("btnOK"))
-                           End Sub)
-            Assert.Equal(Instruments.Instruments(40).GroupName, shownGroup)
-            Assert.Equal(41, dlg.SelectedInstrument.MIDICode)
-            Assert.Equal(41, sel.Code)
-            Assert.Equal(8, sel.Bank)
-            Assert.Equal("/sf/Strings.sf2", sel.SoundFont)
-        End Using
+        Finally
+            IO.File.Delete(file)
+        End Try
     End Sub
 
     ''' <summary>

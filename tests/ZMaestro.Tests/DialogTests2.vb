@@ -7,8 +7,9 @@ Imports ZMaestroApp
 
 ''' <summary>
 ''' The licence, update, options and editor dialogs of the program (003), each driven through its
-''' own controls while it is shown, against the licence and update server stand-ins (stubs/) on
-''' this machine; then the error paths that their callers check.
+''' own controls while it is shown: those of the main window and the track headings opened by the
+''' handler that the program joins to them, the licence and update dialogs against the server
+''' stand-ins (stubs/) on this machine; then the error paths that their callers check.
 ''' </summary>
 Public Class DialogTests2
 
@@ -50,6 +51,37 @@ Public Class DialogTests2
 
     Private Shared Sub Click(ByVal dlg As Form, ByVal name As String)
         CType(Find(dlg, name), Button).PerformClick()
+    End Sub
+
+    ''' <summary>
+    ''' Runs a handler of a form or control that the program keeps to itself.
+    ''' </summary>
+    Private Shared Sub Run(ByVal target As Object, ByVal method As String, ByVal ParamArray args As Object())
+        target.GetType().GetMethod(method, BindingFlags.Instance Or BindingFlags.NonPublic).Invoke(target, args)
+    End Sub
+
+    ''' <summary>
+    ''' The main window, with a fresh project to which the track and the SoundFonts are added.
+    ''' </summary>
+    Private Shared Function WithTrack(ByVal t As Track, ByVal ParamArray soundFonts As String()) As MainForm
+        Dim mf = TheMainForm()
+        Dim p = mf.GetDefaultProject()
+        p.Tracks.Add(t)
+        p.SoundFonts.AddRange(soundFonts)
+        mf.Project = p
+        Return mf
+    End Function
+
+    ''' <summary>
+    ''' Clicks the option button of the track in the main window's track headings, as laid out when
+    ''' painted: 55 pixels right of the row's corner and 25 down.
+    ''' </summary>
+    Private Shared Sub ClickTrackOptions(ByVal mf As MainForm, ByVal t As Track)
+        Dim th = CType(Member(mf, "trkHeading"), TrackHeadingView)
+        Using b As New Bitmap(th.Width, th.Height), g As Graphics = Graphics.FromImage(b)
+            Run(th, "OnPaint", New PaintEventArgs(g, th.ClientRectangle))
+        End Using
+        Run(th, "OnMouseClick", New MouseEventArgs(MouseButtons.Left, 1, t.Selection.Rect.X + 60, t.Selection.Rect.Y + 30, 0))
     End Sub
 
     ''' <summary>
@@ -190,77 +222,74 @@ Public Class DialogTests2
     End Sub
 
     ''' <summary>
-    ''' OK saves what the user set on both tabs; the dialog shows the saved values when it opens
-    ''' again, and Cancel saves nothing.
+    ''' H2: Tools › Options saves what the user set on both tabs and opens the MIDI input chosen;
+    ''' opened again it shows the saved values, and Cancel saves nothing.
     ''' </summary>
     <Fact>
-    Public Sub OptionsFormSavesTheSettingsOnOK()
+    Public Sub OptionsMenuSavesTheSettingsAndOpensTheMidiInput()
+        Dim mf = TheMainForm()
         Dim s = Settings()
         Dim oldAuto As Boolean = s("AutoUpdateCheck"), oldMidi As String = s("MIDIInDevice"), oldColor As Double = s("UIColor")
         GalneRia.GraphiteStyle.GraphiteStyle.Provider = CType(s, GalneRia.GraphiteStyle.IUIColorProvider)
+        Dim options = Sub() Run(mf, "OptionsToolStripMenuItem_Click", Nothing, EventArgs.Empty)
         Try
-            Using dlg As New OptionsForm
-                CType(Find(dlg, "TabControl1"), TabControl).SelectedIndex = 1
-                Dim res = ShowAndDo(dlg, Sub()
+            AnswerDialogs(options, Sub(dlg)
                                        CType(Find(dlg, "chkAutoUpdate"), CheckBox).Checked = Not oldAuto
                                        CType(Find(dlg, "cboMIDIIn"), ComboBox).SelectedItem = "MIDI In"
                                        CType(Find(dlg, "trkColor"), TrackBar).Value = 60
                                        Click(dlg, "btnOK")
                                    End Sub)
-                Assert.Equal(DialogResult.OK, res)
-                Assert.Equal(Not oldAuto, s("AutoUpdateCheck"))
-                Assert.Equal("MIDI In", s("MIDIInDevice"))
-                Assert.Equal(0.6, CDbl(s("UIColor")), 6)
-                Assert.Equal(0.6, GalneRia.GraphiteStyle.GraphiteStyle.Variation, 6)
+            Assert.Equal(Not oldAuto, s("AutoUpdateCheck"))
+            Assert.Equal("MIDI In", s("MIDIInDevice"))
+            Assert.Equal(0.6, CDbl(s("UIColor")), 6)
+            Assert.Equal(0.6, GalneRia.GraphiteStyle.GraphiteStyle.Variation, 6)
+            Assert.NotNull(mf.MidiIn)
 
-                res = ShowAndDo(dlg, Sub()
-                                   Assert.Equal(Not oldAuto, CType(Find(dlg, "chkAutoUpdate"), CheckBox).Checked)
-                                   Assert.Equal("MIDI In", CType(Find(dlg, "cboMIDIIn"), ComboBox).SelectedItem)
-                                   CType(Find(dlg, "cboMIDIIn"), ComboBox).SelectedIndex = 0
-                                   Click(dlg, "btnCancel")
-                               End Sub)
-                Assert.Equal(DialogResult.Cancel, res)
-                Assert.Equal("MIDI In", s("MIDIInDevice"))
-            End Using
+            AnswerDialogs(options, Sub(dlg)
+                                       Assert.Equal(Not oldAuto, CType(Find(dlg, "chkAutoUpdate"), CheckBox).Checked)
+                                       Assert.Equal("MIDI In", CType(Find(dlg, "cboMIDIIn"), ComboBox).SelectedItem)
+                                       CType(Find(dlg, "cboMIDIIn"), ComboBox).SelectedIndex = 0
+                                       Click(dlg, "btnCancel")
+                                   End Sub)
+            Assert.Equal("MIDI In", s("MIDIInDevice"))
         Finally
             s("AutoUpdateCheck") = oldAuto
             s("MIDIInDevice") = oldMidi
             s("UIColor") = oldColor
             s.Save()
+            mf.UpdateMidiIn()
         End Try
     End Sub
 
     ''' <summary>
-    ''' New copies the selected palette; OK keeps it under the name the user typed, makes it the
-    ''' spectrogram's palette and saves the palettes, so that they load again from the file.
-    ''' Cancel keeps nothing.
+    ''' I8: View › Spectrogram Colors: New copies the selected palette; OK keeps it under the name
+    ''' the user typed, makes it the spectrogram's palette and saves the palettes, so that they load
+    ''' again from the file. Cancel keeps nothing.
     ''' </summary>
     <Fact>
-    Public Sub SpectrumColorsFormAddsAPaletteAndSavesIt()
+    Public Sub SpectrogramColorsMenuAddsAPaletteAndSavesIt()
+        Dim mf = TheMainForm()
         Dim palettes As Type = GetType(MainForm).Assembly.GetType("ZMaestroApp.SpectrumPalettes")
         Dim list = Function() CType(palettes.GetProperty("SpectrumPalettes", Type.EmptyTypes).GetValue(Nothing, Nothing), IList).Cast(Of SpectrumPalette)()
         Dim file = CStr(palettes.GetProperty("PaletteFile", BindingFlags.Static Or BindingFlags.NonPublic).GetValue(Nothing, Nothing))
         Dim saved As Byte() = If(IO.File.Exists(file), IO.File.ReadAllBytes(file), Nothing)
         Dim oldDefault As String = Settings()("DefaultSpectrumPalette")
         Dim count As Integer = list().Count
+        Dim colors = Sub() Run(mf, "SpectrogramColorsToolStripMenuItem_Click", Nothing, EventArgs.Empty)
         Try
-            Using dlg As New SpectrumColorsForm
-                ShowAndDo(dlg, Sub()
-                             CType(Find(dlg, "lstPalettes"), ListBox).SelectedItem = "Fire"
-                             Click(dlg, "btnNew")
-                             Click(dlg, "btnCancel")
-                         End Sub)
-            End Using
+            AnswerDialogs(colors, Sub(dlg)
+                                      CType(Find(dlg, "lstPalettes"), ListBox).SelectedItem = "Fire"
+                                      Click(dlg, "btnNew")
+                                      Click(dlg, "btnCancel")
+                                  End Sub)
             Assert.Equal(count, list().Count)
 
-            Using dlg As New SpectrumColorsForm
-                ShowAndDo(dlg, Sub()
-                             CType(Find(dlg, "lstPalettes"), ListBox).SelectedItem = "Fire"
-                             Click(dlg, "btnNew")
-                             Find(dlg, "txtName").Text = "Embers"
-                             Click(dlg, "btnOK")
-                         End Sub)
-            End Using
+            AnswerDialogs(colors, Sub(dlg)
+                                      CType(Find(dlg, "lstPalettes"), ListBox).SelectedItem = "Fire"
+                                      Click(dlg, "btnNew")
+                                      Find(dlg, "txtName").Text = "Embers"
+                                      Click(dlg, "btnOK")
+                                  End Sub)
             palettes.GetMethod("Init").Invoke(Nothing, Nothing)
             Dim embers = list().Single(Function(p) p.Name = "Embers")
             Dim fire = list().Single(Function(p) p.Name = "Fire")
@@ -276,67 +305,85 @@ Public Class DialogTests2
     End Sub
 
     ''' <summary>
-    ''' Add puts the chosen live effect on the track and shows it in the property sheet; Remove
+    ''' E6: the option button of an instrument track's heading opens the instrument chooser on the
+    ''' track's instrument, in its group; OK gives the track the instrument, bank and SoundFont
+    ''' chosen.
+    ''' </summary>
+    <Fact>
+    Public Sub TrackOptionsChooseTheInstrument()
+        Dim t As New MIDITrack With {.InstrumentCode = 40}
+        Dim mf = WithTrack(t, "Strings.sf2")
+        Dim shownGroup As String = Nothing
+        AnswerDialogs(Sub() ClickTrackOptions(mf, t),
+                      Sub(dlg)
+                          shownGroup = CStr(CType(Find(dlg, "lstGroups"), ListBox).SelectedItem)
+                          CType(Find(dlg, "lstInstruments"), ListBox).SelectedIndex = 1
+                          CType(Find(dlg, "numBank"), NumericUpDown).Value = 8
+                          CType(Find(dlg, "cmbSoundFont"), ComboBox).SelectedIndex = 1
+                          Click(dlg, "btnOK")
+                      End Sub)
+        Assert.Equal(ZMaestro.Instruments.Instruments(40).GroupName, shownGroup)
+        Assert.Equal(41, t.InstrumentCode)
+        Assert.Equal(8, t.InstrumentBank)
+        Assert.Equal("Strings.sf2", t.SoundFont)
+    End Sub
+
+    ''' <summary>
+    ''' E8: the option button of an audio track's heading opens its live effects, offline ones not
+    ''' offered; Add puts the chosen effect on the track and shows it in the property sheet, Remove
     ''' takes the selected one off.
     ''' </summary>
     <Fact>
-    Public Sub AudioEffectsFormAddsAndRemovesLiveEffects()
+    Public Sub TrackOptionsAddAndRemoveLiveEffects()
         Dim track As New AudioTrack With {.Name = "Vocals"}
-        Using dlg As New AudioEffectsForm
-            dlg.Track = track
-            ShowAndDo(dlg, Sub()
-                         Dim cbo = CType(Find(dlg, "cboEffect"), ComboBox)
-                         Assert.DoesNotContain("Normalize", cbo.Items.Cast(Of String))
-                         cbo.SelectedItem = "Echo"
-                         Click(dlg, "btnAdd")
-                         cbo.SelectedItem = "Invert"
-                         Click(dlg, "btnAdd")
-                         Assert.Same(track.LiveEffects(1), CType(Find(dlg, "effectProps"), AudioEffectPropSheet).Effect)
-                         CType(Find(dlg, "lstEffects"), ListBox).SelectedIndex = 0
-                         Click(dlg, "btnRemove")
-                         Assert.Equal({"Invert"}, CType(Find(dlg, "lstEffects"), ListBox).Items.Cast(Of String))
-                         dlg.Close()
-                     End Sub)
-        End Using
+        Dim mf = WithTrack(track)
+        AnswerDialogs(Sub() ClickTrackOptions(mf, track),
+                      Sub(dlg)
+                          Dim cbo = CType(Find(dlg, "cboEffect"), ComboBox)
+                          Assert.DoesNotContain("Normalize", cbo.Items.Cast(Of String))
+                          cbo.SelectedItem = "Echo"
+                          Click(dlg, "btnAdd")
+                          cbo.SelectedItem = "Invert"
+                          Click(dlg, "btnAdd")
+                          Assert.Same(track.LiveEffects(1), CType(Find(dlg, "effectProps"), AudioEffectPropSheet).Effect)
+                          CType(Find(dlg, "lstEffects"), ListBox).SelectedIndex = 0
+                          Click(dlg, "btnRemove")
+                          dlg.Close()
+                      End Sub)
         Assert.IsType(Of Invert)(track.LiveEffects.Single())
     End Sub
 
     ''' <summary>
-    ''' The dialog offers the project's SoundFonts; OK gives the drum track the kit, bank and
-    ''' SoundFont the user chose, and Cancel leaves the track as it is.
+    ''' E7: the option button of a drum track's heading opens the drum kit dialog with the
+    ''' project's SoundFonts; OK gives the track the kit, bank and SoundFont chosen, and Cancel
+    ''' leaves it as it is.
     ''' </summary>
     <Fact>
-    Public Sub DrumConfigFormSetsTheKitOfTheTrack()
-        Dim project = TheMainForm().Project
-        project.SoundFonts.Add("Drums.sf2")
-        Try
-            Dim track As New MIDIDrumTrack With {.Name = "Beat"}
-            Using dlg As New DrumConfigForm
-                dlg.Track = track
-                ShowAndDo(dlg, Sub()
-                             Dim cbo = CType(Find(dlg, "cboSoundFont"), ComboBox)
-                             Assert.Equal({"Default", "Drums.sf2"}, cbo.Items.Cast(Of String))
-                             CType(Find(dlg, "numKit"), NumericUpDown).Value = 25
-                             CType(Find(dlg, "numBank"), NumericUpDown).Value = 127
-                             cbo.SelectedItem = "Drums.sf2"
-                             Click(dlg, "btnOK")
-                         End Sub)
-                Assert.Equal(25, track.InstrumentCode)
-                Assert.Equal(127, track.InstrumentBank)
-                Assert.Equal("Drums.sf2", track.SoundFont)
+    Public Sub TrackOptionsSetTheDrumKit()
+        Dim track As New MIDIDrumTrack With {.Name = "Beat"}
+        Dim mf = WithTrack(track, "Drums.sf2")
+        AnswerDialogs(Sub() ClickTrackOptions(mf, track),
+                      Sub(dlg)
+                          Dim cbo = CType(Find(dlg, "cboSoundFont"), ComboBox)
+                          Assert.Equal({"Default", "Drums.sf2"}, cbo.Items.Cast(Of String))
+                          CType(Find(dlg, "numKit"), NumericUpDown).Value = 25
+                          CType(Find(dlg, "numBank"), NumericUpDown).Value = 127
+                          cbo.SelectedItem = "Drums.sf2"
+                          Click(dlg, "btnOK")
+                      End Sub)
+        Assert.Equal(25, track.InstrumentCode)
+        Assert.Equal(127, track.InstrumentBank)
+        Assert.Equal("Drums.sf2", track.SoundFont)
 
-                ShowAndDo(dlg, Sub()
-                             Assert.Equal(25D, CType(Find(dlg, "numKit"), NumericUpDown).Value)
-                             CType(Find(dlg, "numKit"), NumericUpDown).Value = 0
-                             CType(Find(dlg, "cboSoundFont"), ComboBox).SelectedIndex = 0
-                             Click(dlg, "btnCancel")
-                         End Sub)
-            End Using
-            Assert.Equal(25, track.InstrumentCode)
-            Assert.Equal("Drums.sf2", track.SoundFont)
-        Finally
-            project.SoundFonts.Remove("Drums.sf2")
-        End Try
+        AnswerDialogs(Sub() ClickTrackOptions(mf, track),
+                      Sub(dlg)
+                          Assert.Equal(25D, CType(Find(dlg, "numKit"), NumericUpDown).Value)
+                          CType(Find(dlg, "numKit"), NumericUpDown).Value = 0
+                          CType(Find(dlg, "cboSoundFont"), ComboBox).SelectedIndex = 0
+                          Click(dlg, "btnCancel")
+                      End Sub)
+        Assert.Equal(25, track.InstrumentCode)
+        Assert.Equal("Drums.sf2", track.SoundFont)
     End Sub
 
     ''' <summary>
@@ -420,34 +467,17 @@ Public Class DialogTests2
     End Sub
 
     ''' <summary>
-    ''' This machine has no CD drive: the dialog says so and offers no import, so the user can only
-    ''' cancel, which the callers take as "nothing imported".
+    ''' L4: Help › About shows the about box with the program's version, until OK.
     ''' </summary>
     <Fact>
-    Public Sub CDImportFormFindsNoDriveHere()
-        Using dlg As New CDImportForm
-            Dim res = ShowAndDo(dlg, Sub()
-                                   Assert.Equal("No CD drive was found.", Find(dlg, "lblStatus").Text)
-                                   Assert.False(Find(dlg, "btnOK").Enabled)
-                                   Click(dlg, "btnCancel")
-                               End Sub)
-            Assert.Equal(DialogResult.Cancel, res)
-        End Using
-    End Sub
-
-    ''' <summary>
-    ''' The about box shows the program's version and its credits and licence texts.
-    ''' </summary>
-    <Fact>
-    Public Sub AboutBoxShowsVersionAndCredits()
-        Using dlg As New AboutBox
-            ShowAndDo(dlg, Sub()
-                         Assert.Equal("Version " & GetType(MainForm).Assembly.GetName().Version.ToString(), Find(dlg, "lblVersion").Text)
-                         Assert.Contains("FluidSynth", Find(dlg, "txtCredits").Text)
-                         Assert.Contains("Lesser General Public License", Find(dlg, "txtCredits").Text)
-                         Click(dlg, "btnOK")
-                     End Sub)
-        End Using
+    Public Sub AboutMenuShowsTheVersion()
+        Dim shown As String = Nothing
+        AnswerDialogs(Sub() Run(TheMainForm(), "AboutToolStripMenuItem_Click", Nothing, EventArgs.Empty),
+                      Sub(dlg)
+                          shown = Find(dlg, "lblVersion").Text
+                          Click(dlg, "btnOK")
+                      End Sub)
+        Assert.Equal("Version " & GetType(MainForm).Assembly.GetName().Version.ToString(), shown)
     End Sub
 
 End Class

@@ -82,4 +82,53 @@ Friend Module TestHelpers
         Return count
     End Function
 
+    ''' <summary>
+    ''' Runs the action, a handler that opens dialogs, and answers each dialog that comes on screen
+    ''' meanwhile, in turn, by what the user does in it; progress is left to run, and message boxes
+    ''' are answered and counted. A failed assertion closes its dialog and is thrown from here, as
+    ''' is a dialog too many or one that never came. Gives the number of message boxes.
+    ''' </summary>
+    Function AnswerDialogs(ByVal action As Action, ByVal ParamArray users As Action(Of Form)()) As Integer
+        Dim failure As Exception = Nothing
+        Dim answered As New List(Of Form)
+        Dim boxes As Integer = 0
+        Using t As New Timer With {.Interval = 50}
+            AddHandler t.Tick, Sub()
+                                   Dim dlg = Application.OpenForms.Cast(Of Form).FirstOrDefault(Function(f) f.Visible AndAlso (f.Modal OrElse f.GetType.FullName.Contains("MessageBox")) AndAlso Not TypeOf f Is ProgressForm AndAlso Not answered.Contains(f))
+                                   If dlg Is Nothing Then Exit Sub
+                                   answered.Add(dlg)
+                                   Try
+                                       If dlg.GetType.FullName.Contains("MessageBox") Then
+                                           boxes += 1
+                                           dlg.Close()
+                                       ElseIf answered.Count - boxes > users.Length Then
+                                           Throw New InvalidOperationException("An unexpected dialog came: " & dlg.Text)
+                                       Else
+                                           users(answered.Count - boxes - 1)(dlg)
+                                       End If
+                                   Catch ex As Exception
+                                       If failure Is Nothing Then failure = ex
+                                       dlg.Close()
+                                   End Try
+                               End Sub
+            t.Start()
+            action()
+        End Using
+        If failure IsNot Nothing Then Runtime.ExceptionServices.ExceptionDispatchInfo.Capture(failure).Throw()
+        If answered.Count - boxes < users.Length Then Throw New InvalidOperationException(answered.Count - boxes & " of " & users.Length & " dialogs came")
+        Return boxes
+    End Function
+
+    ''' <summary>
+    ''' The answer to a file dialog (Mono's): the file name typed in and Open or Save pressed.
+    ''' </summary>
+    Function ChooseFile(ByVal file As String) As Action(Of Form)
+        Return Sub(dlg)
+                   Dim fd As Object = dlg.GetType().GetField("owner", BindingFlags.Instance Or BindingFlags.NonPublic).GetValue(dlg)
+                   Dim field = Function(name As String) CType(GetType(FileDialog).GetField(name, BindingFlags.Instance Or BindingFlags.NonPublic).GetValue(fd), Control)
+                   field("fileNameComboBox").Text = file
+                   CType(field("openSaveButton"), Button).PerformClick()
+               End Sub
+    End Function
+
 End Module
