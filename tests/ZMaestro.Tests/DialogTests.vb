@@ -190,7 +190,7 @@ Public Class DialogTests
             Run(bar, "OnMouseDown", New MouseEventArgs(MouseButtons.Left, 1, 6 + (bar.Width - 12) \ 2, 5, 0))
             Assert.Equal(175, mf.Project.Tempo)
         Finally
-            popup.Hide()
+            Run(popup, "ClosePopup")
         End Try
     End Sub
 

@@ -92,8 +92,15 @@ Friend Module TestHelpers
         Dim failure As Exception = Nothing
         Dim answered As New List(Of Form)
         Dim boxes As Integer = 0
+        Dim due As New Dictionary(Of Form, Date)
         Using t As New Timer With {.Interval = 50}
             AddHandler t.Tick, Sub()
+                                   ' A dialog that its answer left open fails after ten seconds.
+                                   For Each late In due.Where(Function(d) d.Key.Visible AndAlso Now > d.Value).Select(Function(d) d.Key).ToList()
+                                       due.Remove(late)
+                                       If failure Is Nothing Then failure = New InvalidOperationException("The dialog stayed open: " & late.Text & ", " & late.DialogResult.ToString)
+                                       late.Close()
+                                   Next
                                    Dim dlg = Application.OpenForms.Cast(Of Form).FirstOrDefault(Function(f) f.Visible AndAlso (f.Modal OrElse f.GetType.FullName.Contains("MessageBox")) AndAlso Not TypeOf f Is ProgressForm AndAlso Not answered.Contains(f))
                                    If dlg Is Nothing Then Exit Sub
                                    answered.Add(dlg)
@@ -105,6 +112,7 @@ Friend Module TestHelpers
                                            Throw New InvalidOperationException("An unexpected dialog came: " & dlg.Text)
                                        Else
                                            users(answered.Count - boxes - 1)(dlg)
+                                           due(dlg) = Now.AddSeconds(10)
                                        End If
                                    Catch ex As Exception
                                        If failure Is Nothing Then failure = ex
