@@ -144,7 +144,7 @@ Public Class EditorTests
             tv.Move(210, 20)
             tv.Up(210, 20)
             Assert.Equal(2.0, part.Start)
-            Assert.Equal(undos + 1, UndoRedo.Undos.Count)
+            Assert.Equal(Math.Min(undos + 1, UndoRedo.MaxUndos), UndoRedo.Undos.Count)
             Dim before As Project = UndoRedo.Undo(tv.Project)
             Assert.Equal(1.0, before.Tracks(0).Parts(0).Start)
         Finally

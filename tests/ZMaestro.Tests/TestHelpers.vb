@@ -8,9 +8,11 @@ Imports ZMaestroApp
 Friend Module TestHelpers
 
     ''' <summary>
-    ''' The program's main form, its default instance (My.Forms.MainForm), with its controls made.
+    ''' The program's main form, its default instance (My.Forms.MainForm), with its controls made. As
+    ''' in the program, background workers report back through the message loop.
     ''' </summary>
     Function TheMainForm() As MainForm
+        Threading.SynchronizationContext.SetSynchronizationContext(New WindowsFormsSynchronizationContext())
         Dim forms As Object = GetType(MainForm).Assembly.GetType("ZMaestroApp.My.MyProject").GetProperty("Forms", BindingFlags.Static Or BindingFlags.NonPublic).GetValue(Nothing, Nothing)
         Dim mf = CType(forms.GetType().GetProperty("MainForm").GetValue(forms, Nothing), MainForm)
         mf.CreateControl()
