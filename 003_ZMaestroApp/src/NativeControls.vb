@@ -70,11 +70,17 @@ Module NativeControls
     End Sub
 
     ''' <summary>
-    ''' Starts the process; a failure is shown to the user instead of being thrown.
+    ''' Starts the process; a failure is shown to the user instead of being thrown. Elsewhere than
+    ''' on Windows a shell launch of a file or folder goes to xdg-open itself, which Mono's shell
+    ''' launch finds but does not run.
     ''' </summary>
     Public Sub StartProcess(ByVal info As ProcessStartInfo)
         Try
-            Process.Start(info)
+            If info.UseShellExecute AndAlso Not IsWindows AndAlso info.Arguments = "" Then
+                Process.Start("xdg-open", """" & info.FileName & """")
+            Else
+                Process.Start(info)
+            End If
         Catch ex As Exception
             MessageBox.Show("Could not open """ & info.FileName & """. " & ex.Message, "Error", MessageBoxButtons.OK, MessageBoxIcon.Error)
         End Try

@@ -95,4 +95,29 @@ Public Class MiscJobTests
         End Try
     End Sub
 
+    ''' <summary>
+    ''' Help › Sample Projects hands the Samples folder beside the program, with its sample project,
+    ''' to the shell's opener (here a script in its place that writes down what it was given).
+    ''' </summary>
+    <Fact>
+    Public Sub SampleProjectsMenuOpensTheSamplesFolder()
+        Dim mf = TheMainForm()
+        Dim bin = Directory.CreateDirectory(Path.Combine(Path.GetTempPath, Guid.NewGuid.ToString)).FullName
+        Dim opener = Path.Combine(bin, "xdg-open"), given = Path.Combine(bin, "given")
+        IO.File.WriteAllText(opener, "#!/bin/sh" & vbLf & "echo ""$1"" > """ & given & """" & vbLf)
+        Process.Start("chmod", "+x """ & opener & """").WaitForExit()
+        Dim oldPath = Environment.GetEnvironmentVariable("PATH")
+        Environment.SetEnvironmentVariable("PATH", bin & ":" & oldPath)
+        Try
+            Run(mf, "SampleProjectsToolStripMenuItem_Click", Nothing, EventArgs.Empty)
+            Assert.True(WaitFor(Function() IO.File.Exists(given) AndAlso IO.File.ReadAllText(given) <> ""))
+            Dim folder = IO.File.ReadAllText(given).Trim()
+            Assert.Equal("Samples", Path.GetFileName(folder))
+            Assert.NotEmpty(Directory.GetFiles(folder, "*.zmm"))
+        Finally
+            Environment.SetEnvironmentVariable("PATH", oldPath)
+            Directory.Delete(bin, True)
+        End Try
+    End Sub
+
 End Class
