@@ -65,13 +65,31 @@ Friend Module TestHelpers
     ''' Runs the action, answering each message box that comes up meanwhile; gives their number.
     ''' </summary>
     Function CountMessageBoxes(ByVal action As Action) As Integer
+        Return Answering(action, DialogResult.None)
+    End Function
+
+    ''' <summary>
+    ''' Runs the action as the user answering what it asks meanwhile: each message box with the
+    ''' button (or closing it, where it has none such), each file dialog by typing the file name
+    ''' and pressing Open or Save. Gives the number of message boxes.
+    ''' </summary>
+    Function Answering(ByVal action As Action, ByVal button As DialogResult, Optional ByVal file As String = Nothing) As Integer
         Dim count As Integer = 0
         Using t As New Timer With {.Interval = 100}
             AddHandler t.Tick, Sub()
                                    For Each f As Form In Application.OpenForms
+                                       If Not f.Visible Then Continue For
+                                       ' Mono's own file dialog: the dialog behind the form, its name box and its Open/Save button.
+                                       Dim owner = f.GetType.GetField("owner", BindingFlags.Instance Or BindingFlags.NonPublic)
                                        If f.GetType.FullName.Contains("MessageBox") Then
                                            count += 1
-                                           f.Close()
+                                           Dim answer = f.Controls.OfType(Of Button).FirstOrDefault(Function(b) b.Text = button.ToString)
+                                           If answer Is Nothing Then f.Close() Else answer.PerformClick()
+                                           Exit For
+                                       ElseIf file IsNot Nothing AndAlso owner IsNot Nothing AndAlso TypeOf owner.GetValue(f) Is FileDialog Then
+                                           Dim dlg = owner.GetValue(f)
+                                           CType(GetType(FileDialog).GetField("fileNameComboBox", BindingFlags.Instance Or BindingFlags.NonPublic).GetValue(dlg), ComboBox).Text = file
+                                           GetType(FileDialog).GetMethod("OnClickOpenSaveButton", BindingFlags.Instance Or BindingFlags.NonPublic).Invoke(dlg, New Object() {Nothing, EventArgs.Empty})
                                            Exit For
                                        End If
                                    Next
