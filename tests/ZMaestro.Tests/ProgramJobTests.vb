@@ -378,7 +378,7 @@ Public Class ProgramJobTests
 
     ''' <summary>
     ''' C1: /task activate (the jump list's Buy Pro task) starts the program again with /activate,
-    ''' which opens the activation form, and ends without a main window.
+    ''' for the activation form, and ends at once, without a main window.
     ''' </summary>
     <Fact>
     Public Sub TaskActivateRestartsTheProgramToActivate()
@@ -386,7 +386,9 @@ Public Class ProgramJobTests
         Dim info As New ProcessStartInfo("mono", """" & New Uri(GetType(MainForm).Assembly.CodeBase).LocalPath & """ /task activate") With {.UseShellExecute = False}
         info.EnvironmentVariables("ZMAESTRO_TEST_MARK") = mark
         Using first = Process.Start(info)
-            Assert.True(first.WaitForExit(60000))
+            Dim ended = first.WaitForExit(30000)
+            If Not ended Then first.Kill()
+            Assert.True(ended)
             Assert.Equal(0, first.ExitCode)
         End Using
         ' The program started again inherits the mark.
