@@ -68,17 +68,36 @@ Friend Module TestHelpers
     ''' The first boxes get the answers given, pressed as the button of that name; the rest close.
     ''' </summary>
     Function CountMessageBoxes(ByVal action As Action, ByVal ParamArray answers As String()) As Integer
+        Return Answering(action, Function(n) If(n <= answers.Length, answers(n - 1), Nothing), Nothing)
+    End Function
+
+    ''' <summary>
+    ''' Runs the action as the user answering what it asks meanwhile: each message box with the
+    ''' button (or closing it, where it has none such), each file dialog with the file (ChooseFile).
+    ''' Gives the number of message boxes.
+    ''' </summary>
+    Function Answering(ByVal action As Action, ByVal button As DialogResult, Optional ByVal file As String = Nothing) As Integer
+        Return Answering(action, Function(n) button.ToString, file)
+    End Function
+
+    ''' <summary>
+    ''' Answers message box n (from 1) with the button named answer(n), or closes it where there is
+    ''' none such; a file dialog gets the file, where one is given.
+    ''' </summary>
+    Private Function Answering(ByVal action As Action, ByVal answer As Func(Of Integer, String), ByVal file As String) As Integer
         Dim count As Integer = 0
         Using t As New Timer With {.Interval = 100}
             AddHandler t.Tick, Sub()
                                    For Each f As Form In Application.OpenForms
+                                       If Not f.Visible Then Continue For
+                                       Dim owner = f.GetType.GetField("owner", BindingFlags.Instance Or BindingFlags.NonPublic)
                                        If f.GetType.FullName.Contains("MessageBox") Then
                                            count += 1
-                                           If count > answers.Length Then
-                                               f.Close()
-                                           Else
-                                               f.Controls.OfType(Of Button).First(Function(b) b.Text.Replace("&", "") = answers(count - 1)).PerformClick()
-                                           End If
+                                           Dim pressed = f.Controls.OfType(Of Button).FirstOrDefault(Function(b) b.Text.Replace("&", "") = answer(count))
+                                           If pressed Is Nothing Then f.Close() Else pressed.PerformClick()
+                                           Exit For
+                                       ElseIf file IsNot Nothing AndAlso owner IsNot Nothing AndAlso TypeOf owner.GetValue(f) Is FileDialog Then
+                                           ChooseFile(file)(f)
                                            Exit For
                                        End If
                                    Next
