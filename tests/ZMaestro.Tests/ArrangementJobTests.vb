@@ -1,0 +1,307 @@
+Imports System.IO
+Imports System.Reflection
+Imports Xunit
+Imports ZMaestro.Core
+Imports ZMaestro.DOM
+Imports ZMaestro.Playback
+Imports ZMaestroApp
+
+''' <summary>
+''' Jobs of the arrangement and the main window (003 MainForm, TrackView, TrackHeadingView and the
+''' play strip): playing, looping and soloing, track and part editing, the view, zoom and time
+''' display, the Edit menu, the part library file and the error report; each through the handler
+''' the program joins it to, on the main form the tests share.
+''' </summary>
+Public Class ArrangementJobTests
+
+    Private Const SoundFontFile As String = "/usr/share/sounds/sf2/TimGM6mb.sf2"
+
+#Region "Helpers"
+    ''' <summary>
+    ''' Runs a Private or Protected method of the control, its form or its base classes.
+    ''' </summary>
+    Private Shared Function Run(ByVal target As Object, ByVal method As String, ByVal ParamArray args As Object()) As Object
+        Dim t As Type = target.GetType()
+        Dim m As MethodInfo = Nothing
+        While m Is Nothing AndAlso t IsNot Nothing
+            m = t.GetMethods(BindingFlags.Instance Or BindingFlags.NonPublic Or BindingFlags.Public Or BindingFlags.DeclaredOnly).FirstOrDefault(Function(x) x.Name = method AndAlso x.GetParameters().Length = args.Length)
+            t = t.BaseType
+        End While
+        Return m.Invoke(target, args)
+    End Function
+
+    ''' <summary>
+    ''' A designer item or control of the owner, which is Friend to the program.
+    ''' </summary>
+    Private Shared Function Item(Of T)(ByVal owner As Object, ByVal name As String) As T
+        Return CType(owner.GetType().GetProperty(name, BindingFlags.NonPublic Or BindingFlags.Public Or BindingFlags.Instance).GetValue(owner, Nothing), T)
+    End Function
+
+    ''' <summary>
+    ''' A press and release of the mouse button at x, y on the control; with moveTo, a drag there.
+    ''' </summary>
+    Private Shared Sub Press(ByVal c As Control, ByVal x As Integer, ByVal y As Integer, Optional ByVal button As MouseButtons = MouseButtons.Left, Optional ByVal moveTo As Integer = -1)
+        Run(c, "OnMouseDown", New MouseEventArgs(button, 1, x, y, 0))
+        If moveTo >= 0 Then
+            x = moveTo
+            Run(c, "OnMouseMove", New MouseEventArgs(button, 0, x, y, 0))
+        End If
+        Run(c, "OnMouseUp", New MouseEventArgs(button, 1, x, y, 0))
+        Run(c, "OnMouseClick", New MouseEventArgs(button, 1, x, y, 0))
+    End Sub
+
+    ''' <summary>
+    ''' Paints the control once, which lays out the rectangles its mouse handling tests.
+    ''' </summary>
+    Private Shared Sub PaintNow(ByVal c As Control, Optional ByVal method As String = "OnPaint")
+        Using b As New Bitmap(Math.Max(1, c.Width), Math.Max(1, c.Height)), g As Graphics = Graphics.FromImage(b)
+            Run(c, method, New PaintEventArgs(g, New Rectangle(0, 0, b.Width, b.Height)))
+        End Using
+    End Sub
+
+    ''' <summary>
+    ''' Runs the handler; when it shows the dialog, runs what the user does in it. A failed
+    ''' assertion closes the dialog and is thrown from here.
+    ''' </summary>
+    Private Shared Sub WhileShown(ByVal dlg As Form, ByVal user As Action, ByVal handler As Action)
+        Dim failure As Exception = Nothing
+        Dim onShow As EventHandler = Nothing
+        onShow = Sub(s, e)
+                     If Not dlg.Visible Then Exit Sub
+                     RemoveHandler dlg.VisibleChanged, onShow
+                     dlg.BeginInvoke(New MethodInvoker(Sub()
+                                                           Try
+                                                               user()
+                                                           Catch ex As Exception
+                                                               failure = ex
+                                                               dlg.Close()
+                                                           End Try
+                                                       End Sub))
+                 End Sub
+        AddHandler dlg.VisibleChanged, onShow
+        Try
+            handler()
+        Finally
+            RemoveHandler dlg.VisibleChanged, onShow
+        End Try
+        If failure IsNot Nothing Then Runtime.ExceptionServices.ExceptionDispatchInfo.Capture(failure).Throw()
+    End Sub
+
+    ''' <summary>
+    ''' A default instance of the program's My.Forms.
+    ''' </summary>
+    Private Shared Function DefaultForm(Of T As Form)() As T
+        Dim forms As Object = GetType(MainForm).Assembly.GetType("ZMaestroApp.My.MyProject").GetProperty("Forms", BindingFlags.Static Or BindingFlags.NonPublic).GetValue(Nothing, Nothing)
+        Return CType(forms.GetType().GetProperty(GetType(T).Name).GetValue(forms, Nothing), T)
+    End Function
+
+    ''' <summary>
+    ''' The main form with a fresh project of one instrument track holding the given parts, its
+    ''' arrangement painted.
+    ''' </summary>
+    Private Shared Function FormWithParts(ByVal ParamArray parts As Part()) As MainForm
+        Dim mf = TheMainForm()
+        Dim p = mf.GetDefaultProject()
+        For Each part In parts
+            p.Tracks(0).Parts.Add(part)
+        Next
+        mf.Project = p
+        UndoRedo.ClearUndos()
+        PaintNow(Arrangement(mf), "OnFullPaint")
+        Return mf
+    End Function
+
+    Private Shared Function Arrangement(ByVal mf As MainForm) As TrackView
+        Return CType(Member(mf, "trkView"), TrackView)
+    End Function
+
+    ''' <summary>
+    ''' The middle of the part in the arrangement, in the view's coordinates.
+    ''' </summary>
+    Private Shared Function Middle(ByVal tv As TrackView, ByVal p As Part) As Point
+        Dim r As Rectangle = p.Selection.Rect
+        Return New Point(r.X + r.Width \ 2 + tv.AutoScrollPosition.X, r.Y + r.Height \ 2 + tv.AutoScrollPosition.Y)
+    End Function
+
+    Private Shared Function Riff(ByVal name As String, ByVal start As Double, ParamArray pitches As Integer()) As MIDIPart
+        Dim part As New MIDIPart(name, start, 1)
+        For i = 0 To pitches.Length - 1
+            part.Notes.Add(New Note(i / 4, 0.25, pitches(i), 100))
+        Next
+        Return part
+    End Function
+
+    Private Shared Function Pitches(ByVal p As Part) As Integer()
+        Return CType(p, MIDIPart).Notes.Select(Function(n) n.Pitch).ToArray
+    End Function
+#End Region
+
+
+#Region "Playing"
+    ''' <summary>
+    ''' D1: a click on the time slider moves the play position there, in the player and the views.
+    ''' </summary>
+    <Fact>
+    Public Sub TimeSliderClickSeeksThePlayPosition()
+        Dim mf = FormWithParts()
+        Dim ts = CType(Member(mf, "timSlider"), TimeSlider)
+        Press(ts, ts.LeftBlank + ts.ScrolledOffset + CInt(3 * ts.UnitSize), 5)
+        Assert.Equal(3.0, CType(Member(mf, "player"), ProjectPlayer).PlayPosition)
+        Assert.Equal(3.0, Arrangement(mf).CurrentPosition)
+    End Sub
+
+    ''' <summary>
+    ''' D2: the Loop button turns the project's loop on and off; a drag of the loop's end on the
+    ''' time slider sets its length.
+    ''' </summary>
+    <Fact>
+    Public Sub LoopButtonAndSliderEdgeSetTheLoopSection()
+        Dim mf = FormWithParts()
+        mf.Project.LoopStart = 1
+        mf.Project.LoopLength = 1
+        Dim loopButton = Item(Of ControlButton)(Member(mf, "playControls"), "LoopButton")
+        Dim ts = CType(Member(mf, "timSlider"), TimeSlider)
+        loopButton.Checked = False
+        Run(loopButton, "OnClick", EventArgs.Empty)
+        Assert.True(mf.Project.LoopEnabled)
+        Dim x = Function(measures As Double) ts.LeftBlank + ts.ScrolledOffset + CInt(measures * ts.UnitSize)
+        Press(ts, x(2) - 2, 5, moveTo:=x(4))
+        Assert.Equal(1.0, mf.Project.LoopStart)
+        Assert.Equal(3.0, mf.Project.LoopLength)
+        Run(loopButton, "OnClick", EventArgs.Empty)
+        Assert.False(mf.Project.LoopEnabled)
+    End Sub
+
+    ''' <summary>
+    ''' D4: Play Parts loops the span of the selected parts, solos their tracks and plays from its
+    ''' start.
+    ''' </summary>
+    <Fact>
+    Public Sub PlayPartsLoopsTheSelectedPartsAndSolosTheirTracks()
+        Dim a = Riff("A", 2, 60, 64)
+        Dim mf = FormWithParts(a)
+        Dim drums As New MIDIDrumTrack
+        drums.Parts.Add(New MIDIDrumPart("Beat", 0, 4))
+        mf.Project.Tracks.Add(drums)
+        a.Selection.IsSelected = True
+        Dim player = CType(Member(mf, "player"), ProjectPlayer)
+        player.DefaultSoundFont = SoundFontFile
+        Try
+            Item(Of ToolStripItem)(mf, "PlayPartsToolStripMenuItem").PerformClick()
+            Assert.True(player.Playing)
+            Assert.True(player.PlayPosition >= 2.0)
+        Finally
+            mf.StopPlayback()
+        End Try
+        Assert.True(mf.Project.LoopEnabled)
+        Assert.Equal(2.0, mf.Project.LoopStart)
+        Assert.Equal(1.0, mf.Project.LoopLength)
+        Assert.True(mf.Project.Tracks(0).Headphones)
+        Assert.False(drums.Headphones)
+    End Sub
+
+    ''' <summary>
+    ''' E9: the headphones button in a track's heading solos the track, and a second click ends it.
+    ''' </summary>
+    <Fact>
+    Public Sub HeadphonesButtonSolosTheTrack()
+        Dim mf = FormWithParts()
+        Dim th = CType(Member(mf, "trkHeading"), TrackHeadingView)
+        PaintNow(th)
+        Dim t As Track = mf.Project.Tracks(0)
+        ' The headphones button is the second of the row 25 pixels down, from x 75.
+        Dim r As Rectangle = t.Selection.Rect
+        Press(th, r.X + 80, r.Y + 30)
+        Assert.True(t.Headphones)
+        Press(th, r.X + 80, r.Y + 30)
+        Assert.False(t.Headphones)
+    End Sub
+#End Region
+
+#Region "Tracks"
+    ''' <summary>
+    ''' E1, E2, E3: the track tool bar adds a drum track, selected alone, moves it up and down, and
+    ''' deletes it.
+    ''' </summary>
+    <Fact>
+    Public Sub TrackToolBarAddsMovesAndDeletesTracks()
+        Dim mf = FormWithParts()
+        Dim first As Track = mf.Project.Tracks(0)
+        Dim newTrack = Item(Of ToolStripDropDownItem)(mf, "NewTrackToolStripButton")
+        Dim drumItem = newTrack.DropDownItems.Cast(Of ToolStripItem).First(Function(i) i.Name.Contains("Drum"))
+        Run(mf, "NewTrackToolStripButton_DropDownItemClicked", newTrack, New ToolStripItemClickedEventArgs(drumItem))
+        Assert.Equal(2, mf.Project.Tracks.Count)
+        Dim drums As Track = mf.Project.Tracks(1)
+        Assert.IsType(Of MIDIDrumTrack)(drums)
+        Assert.True(drums.Selection.IsSelected)
+        Assert.False(first.Selection.IsSelected)
+        Item(Of ToolStripItem)(mf, "MoveUpTrackToolStripButton").PerformClick()
+        Assert.Same(drums, mf.Project.Tracks(0))
+        Item(Of ToolStripItem)(mf, "MoveDownTrackToolStripButton").PerformClick()
+        Assert.Same(drums, mf.Project.Tracks(1))
+        Item(Of ToolStripItem)(mf, "DeleteTrackToolStripButton").PerformClick()
+        Assert.Same(first, mf.Project.Tracks.Single())
+    End Sub
+
+    ''' <summary>
+    ''' E5: Copy Track in a heading's menu puts the track on the clipboard, and Paste Track in the
+    ''' project menu adds a copy of it; Cut Track takes the track out.
+    ''' </summary>
+    <Fact>
+    Public Sub HeadingMenuCopiesAndCutsTracksThatPasteTrackAddsBack()
+        Dim mf = FormWithParts(Riff("A", 0, 60))
+        Dim th = CType(Member(mf, "trkHeading"), TrackHeadingView)
+        PaintNow(th)
+        Dim t As Track = mf.Project.Tracks(0)
+        Dim trackMenu = Item(Of ContextMenuStrip)(th, "TrackMenu")
+        Dim onTrack = Sub(tk As Track, itemName As String)
+                          Dim r As Rectangle = tk.Selection.Rect
+                          Run(th, "OnMouseDown", New MouseEventArgs(MouseButtons.Right, 1, r.X + 10, r.Y + 10, 0))
+                          Item(Of ToolStripItem)(th, itemName).PerformClick()
+                          trackMenu.Close()
+                      End Sub
+        onTrack(t, "CopyToolStripMenuItem")
+        ' A right-click below the tracks opens the project menu.
+        Press(th, 10, t.Selection.Rect.Bottom + 20, MouseButtons.Right)
+        Dim pasteTrack = Item(Of ToolStripItem)(mf, "PasteTrackToolStripMenuItem")
+        Assert.True(pasteTrack.Enabled)
+        pasteTrack.PerformClick()
+        Item(Of ContextMenuStrip)(mf, "ProjectMenu").Close()
+        Assert.Equal(2, mf.Project.Tracks.Count)
+        Dim copy As Track = mf.Project.Tracks(1)
+        Assert.NotSame(t, copy)
+        Assert.Equal("A", copy.Parts.Single().Name)
+        PaintNow(th)
+        onTrack(copy, "CutTrackToolStripMenuItem")
+        Assert.Same(t, mf.Project.Tracks.Single())
+    End Sub
+
+    ''' <summary>
+    ''' E11: File › Project Instruments lists the SoundFonts of the user's folder; one added there
+    ''' and confirmed becomes one of the project's.
+    ''' </summary>
+    <Fact>
+    Public Sub ProjectInstrumentsDialogAddsASoundFont()
+        Dim mf = FormWithParts()
+        Dim name = Guid.NewGuid.ToString & ".sf2"
+        Dim file = ZMaestro.SoundFonts.GetUserFolderPath() & name
+        Directory.CreateDirectory(ZMaestro.SoundFonts.GetUserFolderPath())
+        IO.File.Copy(SoundFontFile, file)
+        Dim dlg = DefaultForm(Of SoundFontForm)()
+        Try
+            WhileShown(dlg, Sub()
+                                Dim tree = Item(Of TreeView)(dlg, "trvAvailable")
+                                tree.SelectedNode = tree.Nodes.Find("nodCurrUser", False).Single().Nodes.Cast(Of TreeNode).Single(Function(n) n.Text = name)
+                                Run(Item(Of ControlButton)(dlg, "btnAdd"), "OnClick", EventArgs.Empty)
+                                Item(Of Button)(dlg, "btnOK").PerformClick()
+                            End Sub,
+                       Sub() Item(Of ToolStripItem)(mf, "ProjectInstrumentsToolStripMenuItem").PerformClick())
+        Finally
+            IO.File.Delete(file)
+        End Try
+        Assert.Equal({name}, mf.Project.SoundFonts.Cast(Of String).ToArray)
+        Assert.Equal("Change Project Soundfonts", UndoRedo.Undos.Last.Name)
+    End Sub
+#End Region
+
+End Class
