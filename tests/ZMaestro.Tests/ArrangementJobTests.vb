@@ -304,4 +304,132 @@ Public Class ArrangementJobTests
     End Sub
 #End Region
 
+
+#Region "Parts"
+    ''' <summary>
+    ''' Right-clicks the part and clicks the item of the part menu.
+    ''' </summary>
+    Private Shared Sub PartMenu(ByVal tv As TrackView, ByVal p As Part, ByVal itemName As String)
+        Dim m As Point = Middle(tv, p)
+        Run(tv, "OnMouseDown", New MouseEventArgs(MouseButtons.Right, 1, m.X, m.Y, 0))
+        Item(Of ContextMenuStrip)(tv, "PartMenu").Close()
+        Item(Of ToolStripItem)(tv, itemName).PerformClick()
+        Run(tv, "OnMouseUp", New MouseEventArgs(MouseButtons.Right, 1, m.X, m.Y, 0))
+    End Sub
+
+    ''' <summary>
+    ''' Right-clicks the first track at the measure and clicks the item of the track menu.
+    ''' </summary>
+    Private Shared Sub TrackMenu(ByVal tv As TrackView, ByVal measure As Double, ByVal itemName As String)
+        Dim x As Integer = CInt(measure * tv.MeasureSize) + 1 + tv.AutoScrollPosition.X
+        Dim y As Integer = tv.Project.Tracks(0).Parts(0).Selection.Rect.Y + 10 + tv.AutoScrollPosition.Y
+        Run(tv, "OnMouseDown", New MouseEventArgs(MouseButtons.Right, 1, x, y, 0))
+        Item(Of ContextMenuStrip)(tv, "TrackMenu").Close()
+        Item(Of ToolStripItem)(tv, itemName).PerformClick()
+        Run(tv, "OnMouseUp", New MouseEventArgs(MouseButtons.Right, 1, x, y, 0))
+    End Sub
+
+    ''' <summary>
+    ''' F8: the part menu cuts, copies and deletes a part; the track menu pastes the part cut or
+    ''' copied where the track was clicked.
+    ''' </summary>
+    <Fact>
+    Public Sub PartMenuCutsCopiesAndDeletesAndTrackMenuPastes()
+        Dim a = Riff("A", 0, 60)
+        Dim b = Riff("B", 1, 67)
+        Dim mf = FormWithParts(a, b)
+        Dim tv = Arrangement(mf)
+        Dim parts = mf.Project.Tracks(0).Parts
+        PartMenu(tv, a, "CutToolStripMenuItem")
+        Assert.DoesNotContain(a, parts)
+        TrackMenu(tv, 2, "PasteToolStripMenuItem")
+        Dim pasted As Part = parts.Single(Function(p) p.Name = "A")
+        Assert.Equal(2.0, pasted.Start)
+        Assert.Equal({60}, Pitches(pasted))
+        PaintNow(tv, "OnFullPaint")
+        PartMenu(tv, b, "CopyToolStripMenuItem")
+        TrackMenu(tv, 3, "PasteToolStripMenuItem")
+        Assert.Equal({1.0, 3.0}, parts.Where(Function(p) p.Name = "B").Select(Function(p) p.Start).OrderBy(Function(s) s).ToArray)
+        PaintNow(tv, "OnFullPaint")
+        ' The pasted copy is selected with B; a click on empty space clears the selection.
+        Press(tv, CInt(5 * tv.MeasureSize) + tv.AutoScrollPosition.X, Middle(tv, b).Y)
+        PartMenu(tv, b, "DeleteToolStripMenuItem")
+        Assert.DoesNotContain(b, parts)
+        Assert.Equal(2, parts.Count)
+    End Sub
+
+    ''' <summary>
+    ''' F5: Transpose in the part menu moves the notes of the part by the semitones chosen in the
+    ''' dialog, as one undo step.
+    ''' </summary>
+    <Fact>
+    Public Sub TransposeMovesThePartsNotes()
+        Dim a = Riff("A", 0, 60, 64)
+        Dim mf = FormWithParts(a)
+        Dim dlg = DefaultForm(Of TransposeForm)()
+        WhileShown(dlg, Sub()
+                            Item(Of NumericUpDown)(dlg, "numChange").Value = 5
+                            Item(Of Button)(dlg, "btnOK").PerformClick()
+                        End Sub,
+                   Sub() PartMenu(Arrangement(mf), a, "TransposeToolStripMenuItem"))
+        Assert.Equal({65, 69}, Pitches(a))
+        Assert.Equal({60, 64}, Pitches(UndoRedo.Undo(mf.Project).Tracks(0).Parts(0)))
+    End Sub
+
+    ''' <summary>
+    ''' F7: Update in the part menu reloads an audio part's samples from its file.
+    ''' </summary>
+    <Fact>
+    Public Sub UpdateReloadsAnAudioPartFromItsFile()
+        Dim mf = TheMainForm()
+        Dim p = mf.GetDefaultProject()
+        p.Tracks.Clear()
+        Dim t As New AudioTrack
+        Dim take As New AudioPart("Take", 0, 1) With {.OneShot = True}
+        take.EditableChannel(0) = New Short() {0, 0, 0, 0}
+        take.EditableChannel(1) = New Short() {0, 0, 0, 0}
+        t.Parts.Add(take)
+        p.Tracks.Add(t)
+        mf.Project = p
+        PaintNow(Arrangement(mf), "OnFullPaint")
+        Dim file = Path.Combine(Path.GetTempPath, Guid.NewGuid.ToString & ".wav")
+        Using w = ZMaestro.Codecs.CodecManager.EncoderFromFilename(file).GetWriter(New FileStream(file, FileMode.Create), New ZMaestro.Codecs.WaveFormat(take.Format.nSamplesPerSec, 16, 2))
+            Dim samples As Short() = {100, -100, 200, -200, 300, -300}
+            Dim b(samples.Length * 2 - 1) As Byte
+            Buffer.BlockCopy(samples, 0, b, 0, b.Length)
+            w.Write(b)
+        End Using
+        take.OriginalFile = file
+        Try
+            PartMenu(Arrangement(mf), take, "UpdateToolStripMenuItem")
+        Finally
+            IO.File.Delete(file)
+        End Try
+        Assert.Equal(New Short() {100, 200, 300}, take.ReadOnlyChannel(0).ToArray)
+        Assert.Equal(New Short() {-100, -200, -300}, take.ReadOnlyChannel(1).ToArray)
+    End Sub
+
+    ''' <summary>
+    ''' F10: in merge mode, a click on one part and then on another puts one part holding the notes
+    ''' of both, the second's after the first's, on the clipboard, and merge mode ends.
+    ''' </summary>
+    <Fact>
+    Public Sub MergeModeJoinsTwoClickedPartsOnTheClipboard()
+        Dim a = Riff("A", 0, 60, 62)
+        Dim b = Riff("B", 2, 67)
+        Dim mf = FormWithParts(a, b)
+        Dim tv = Arrangement(mf)
+        Item(Of ToolStripItem)(mf, "MergePartsToolStripButton").PerformClick()
+        Assert.Equal(TrackView.SpecialModeEnum.MergeParts, tv.SpecialMode)
+        Press(tv, Middle(tv, a).X, Middle(tv, a).Y)
+        Assert.Equal(1, CountMessageBoxes(Sub() Press(tv, Middle(tv, b).X, Middle(tv, b).Y)))
+        Assert.Equal(TrackView.SpecialModeEnum.None, tv.SpecialMode)
+        Dim merged = CType(Clipboard.GetData("Z-MaestroPart"), MIDIPart)
+        Assert.Equal(2.0, merged.Length)
+        Assert.Equal({60, 62, 67}, Pitches(merged))
+        Assert.Equal(1.0, merged.Notes(2).Start)
+        Assert.Equal(2, mf.Project.Tracks(0).Parts.Count)
+    End Sub
+#End Region
+
 End Class
