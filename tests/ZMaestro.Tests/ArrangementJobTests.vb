@@ -432,4 +432,195 @@ Public Class ArrangementJobTests
     End Sub
 #End Region
 
+
+#Region "View"
+    ''' <summary>
+    ''' Whether the control is the one shown among its siblings. The tests never show the main
+    ''' form, so Visible is False throughout; this reads the control's own flag (Mono's).
+    ''' </summary>
+    Private Shared Function Shown(ByVal c As Control) As Boolean
+        Return CBool(GetType(Control).GetField("is_visible", BindingFlags.Instance Or BindingFlags.NonPublic).GetValue(c))
+    End Function
+
+    ''' <summary>
+    ''' J1: View › Library shows the part browser in the bottom panel and a second click collapses
+    ''' the panel; View › Editor opens it again at its height with the editor; a double-click on
+    ''' the play strip collapses it.
+    ''' </summary>
+    <Fact>
+    Public Sub ViewMenuShowsLibraryOrEditorAndCollapsesTheBottomPanel()
+        Dim mf = FormWithParts()
+        Dim bottom = Item(Of Panel)(mf, "BottomPanel")
+        Dim browser = Item(Of Control)(mf, "pBrowser")
+        Dim editors = Item(Of Control)(mf, "RollEditorContainer1")
+        Dim library = Item(Of ToolStripMenuItem)(mf, "LibraryToolStripMenuItem")
+        Dim editor = Item(Of ToolStripMenuItem)(mf, "EditorToolStripMenuItem")
+        Dim height As Integer = bottom.Height
+        Assert.True(height > 0)
+        library.PerformClick()
+        Assert.Equal(height, bottom.Height)
+        Assert.True(Shown(browser))
+        Assert.False(Shown(editors))
+        library.PerformClick()
+        Assert.Equal(0, bottom.Height)
+        editor.PerformClick()
+        Assert.Equal(height, bottom.Height)
+        Assert.True(Shown(editors))
+        Assert.False(Shown(browser))
+        Run(Member(mf, "playControls"), "OnMouseDoubleClick", New MouseEventArgs(MouseButtons.Left, 2, 5, 5, 0))
+        Assert.Equal(0, bottom.Height)
+        editor.PerformClick()
+        Assert.Equal(height, bottom.Height)
+    End Sub
+
+    ''' <summary>
+    ''' J2: a click on the zoom bar sets the arrangement's measure width, and the time slider
+    ''' follows.
+    ''' </summary>
+    <Fact>
+    Public Sub ZoomBarScalesTheArrangement()
+        Dim mf = FormWithParts()
+        Dim zoom = CType(Member(mf, "zomBar"), ZoomTrackBar)
+        Dim tv = Arrangement(mf)
+        Dim before As Integer = tv.MeasureSize
+        Dim target As Integer = If(before > 150, 60, 200)
+        ' The bar's track starts 19 pixels in and is 26 pixels narrower than the bar.
+        Dim x As Integer = 19 + CInt((target - zoom.Minimum) / (zoom.Maximum - zoom.Minimum) * (zoom.Width - 26))
+        Try
+            Press(zoom, x, 5)
+            Assert.InRange(tv.MeasureSize, target - 3, target + 3)
+            Assert.Equal(zoom.Value, tv.MeasureSize)
+            Assert.Equal(CDbl(tv.MeasureSize), CType(Member(mf, "timSlider"), TimeSlider).UnitSize)
+        Finally
+            zoom.Value = before
+            Run(mf, "zomBar_ValueChanged", zoom, EventArgs.Empty)
+        End Try
+    End Sub
+
+    ''' <summary>
+    ''' J3: a click on the time readout of the play strip switches it from measures to seconds and
+    ''' back.
+    ''' </summary>
+    <Fact>
+    Public Sub TimeReadoutSwitchesBetweenMeasuresAndSeconds()
+        Dim mf = FormWithParts()
+        Dim readout = Item(Of TempoControl)(Member(mf, "playControls"), "tmpo")
+        readout.Mode = TempoControl.TimeDisplayMode.Measures
+        mf.SetPosition(2)
+        Assert.Equal("03.0000", readout.TimeText)
+        ' The time readout spans x 93 to 198.
+        Press(readout, 120, 5)
+        Assert.Equal(TempoControl.TimeDisplayMode.Seconds, readout.Mode)
+        Assert.Equal(4.0.ToString("00.0000"), readout.TimeText)
+        Press(readout, 120, 5)
+        Assert.Equal(TempoControl.TimeDisplayMode.Measures, readout.Mode)
+    End Sub
+#End Region
+
+#Region "Edit menu"
+    ''' <summary>
+    ''' K2: with the arrangement focused, Edit › Copy and Edit › Paste put a copy of the selected
+    ''' part at the play position in its track, and the Cut tool button takes a part out; the
+    ''' Edit menu enables each as it opens.
+    ''' </summary>
+    <Fact>
+    Public Sub EditMenuCopiesPastesAndCutsParts()
+        Dim a = Riff("A", 0, 60, 62)
+        Dim mf = FormWithParts(a)
+        Dim tv = Arrangement(mf)
+        Dim parts = mf.Project.Tracks(0).Parts
+        Dim openEdit = Sub() Run(mf, "EditToolStripMenuItem_DropDownOpening", Nothing, EventArgs.Empty)
+        Press(tv, Middle(tv, a).X, Middle(tv, a).Y)
+        UIEvents.FocusedControl = UIEvents.ControlFocusedEnum.TrackView
+        openEdit()
+        Item(Of ToolStripItem)(mf, "CopyToolStripMenuItem").PerformClick()
+        mf.SetPosition(2)
+        openEdit()
+        Item(Of ToolStripItem)(mf, "PasteToolStripMenuItem").PerformClick()
+        Dim copy As Part = parts.Single(Function(p) p IsNot a)
+        Assert.Equal(2.0, copy.Start)
+        Assert.Equal({60, 62}, Pitches(copy))
+        a.Selection.IsSelected = False
+        openEdit()
+        Item(Of ToolStripItem)(mf, "CutToolStripButton").PerformClick()
+        Assert.Same(a, parts.Single())
+        UIEvents.FocusedControl = UIEvents.ControlFocusedEnum.None
+    End Sub
+#End Region
+
+#Region "Application"
+    ''' <summary>
+    ''' F12: a part library file given on the command line is copied into the user's part library
+    ''' folder once the user agrees.
+    ''' </summary>
+    <Fact>
+    Public Sub CommandLinePartLibraryIsCopiedToTheUserLibrary()
+        Dim mf = FormWithParts()
+        Dim name = Guid.NewGuid.ToString & ".zmp"
+        Dim source = Path.Combine(Path.GetTempPath, name)
+        Dim target = Path.Combine(ZMaestro.PartLibraries.PartLibraries.GetUserFolderPath(), name)
+        IO.File.WriteAllText(source, "part library")
+        Dim app As Object = GetType(MainForm).Assembly.GetType("ZMaestroApp.My.MyProject").GetProperty("Application", BindingFlags.Static Or BindingFlags.NonPublic).GetValue(Nothing, Nothing)
+        Dim commandLine = app.GetType().GetProperty("InternalCommandLine", BindingFlags.Instance Or BindingFlags.NonPublic)
+        Try
+            commandLine.SetValue(app, New ObjectModel.ReadOnlyCollection(Of String)({source}), Nothing)
+            Assert.Equal(1, AnswerMessageBoxes("Yes", Sub() Run(mf, "MainForm_Shown", mf, EventArgs.Empty)))
+            Assert.Equal("part library", IO.File.ReadAllText(target))
+        Finally
+            commandLine.SetValue(app, New ObjectModel.ReadOnlyCollection(Of String)(New String() {}), Nothing)
+            IO.File.Delete(source)
+            IO.File.Delete(target)
+        End Try
+    End Sub
+
+    ''' <summary>
+    ''' Runs the action, answering each message box that comes up meanwhile with the button of the
+    ''' text; gives their number.
+    ''' </summary>
+    Private Shared Function AnswerMessageBoxes(ByVal answer As String, ByVal action As Action) As Integer
+        Dim count As Integer = 0
+        Using t As New Timer With {.Interval = 100}
+            AddHandler t.Tick, Sub()
+                                   For Each f As Form In Application.OpenForms
+                                       If f.GetType.FullName.Contains("MessageBox") Then
+                                           count += 1
+                                           Dim b = FindButton(f, answer)
+                                           b.PerformClick()
+                                           Exit For
+                                       End If
+                                   Next
+                               End Sub
+            t.Start()
+            action()
+        End Using
+        Return count
+    End Function
+
+    Private Shared Function FindButton(ByVal c As Control, ByVal text As String) As Button
+        For Each child As Control In c.Controls
+            If TypeOf child Is Button AndAlso child.Text.Replace("&", "") = text Then Return CType(child, Button)
+            Dim found = FindButton(child, text)
+            If found IsNot Nothing Then Return found
+        Next
+        Return Nothing
+    End Function
+
+    ''' <summary>
+    ''' L6: an unhandled exception is written to the application's log and reported; answering Yes
+    ''' keeps the program running.
+    ''' </summary>
+    <Fact>
+    Public Sub UnhandledExceptionIsLoggedAndTheUserMayContinue()
+        TheMainForm()
+        Dim app As Object = GetType(MainForm).Assembly.GetType("ZMaestroApp.My.MyProject").GetProperty("Application", BindingFlags.Static Or BindingFlags.NonPublic).GetValue(Nothing, Nothing)
+        Dim message = "Test failure " & Guid.NewGuid.ToString
+        Dim args As New ApplicationServices.UnhandledExceptionEventArgs(True, New InvalidOperationException(message))
+        Assert.Equal(1, AnswerMessageBoxes("Yes", Sub() Run(app, "OnUnhandledException", args)))
+        Assert.False(args.ExitApplication)
+        Dim log As Logging.Log = CType(app.GetType().GetProperty("Log").GetValue(app, Nothing), Logging.Log)
+        log.DefaultFileLogWriter.Flush()
+        Assert.Contains(message, IO.File.ReadAllText(log.DefaultFileLogWriter.FullLogFileName))
+    End Sub
+#End Region
+
 End Class
