@@ -6,11 +6,14 @@ Partial Public Class MainForm
     Inherits GraphiteForm
 
     ''' <summary>
-    ''' Plays the project from the position shown on the time slider. Does nothing while playing.
+    ''' Plays the project from the position shown on the time slider, with the soloed tracks alone
+    ''' when there are any (the audio export sets the player's solo to its own option). Does
+    ''' nothing while playing.
     ''' </summary>
     Public Sub StartPlayback()
         If Project Is Nothing OrElse player.Playing Then Exit Sub
         player.Project = Project
+        player.AllowTrackSolo = True
         player.PlayPosition = timSlider.CurrentPosition
         player.Play()
         playControls.PlayButton.Checked = True

@@ -195,6 +195,7 @@ Partial Public Class MainForm
                 'Starts playback.
                 player.Project = Project
                 player.PlayPosition = s
+                player.AllowTrackSolo = True
                 player.Play()
                 playControls.PlayButton.Checked = True
             End If

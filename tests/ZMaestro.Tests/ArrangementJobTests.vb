@@ -13,8 +13,20 @@ Imports ZMaestroApp
 ''' the program joins it to, on the main form the tests share.
 ''' </summary>
 Public Class ArrangementJobTests
+    Implements IDisposable
 
     Private Const SoundFontFile As String = "/usr/share/sounds/sf2/TimGM6mb.sf2"
+
+    ''' <summary>
+    ''' After each test the shared main form gets a fresh project at the start.
+    ''' </summary>
+    Public Sub Dispose() Implements IDisposable.Dispose
+        Dim mf = TheMainForm()
+        mf.StopPlayback()
+        mf.Project = mf.GetDefaultProject()
+        mf.SetPosition(0)
+        UndoRedo.ClearUndos()
+    End Sub
 
 #Region "Helpers"
     ''' <summary>
@@ -173,48 +185,72 @@ Public Class ArrangementJobTests
     End Sub
 
     ''' <summary>
-    ''' D4: Play Parts loops the span of the selected parts, solos their tracks and plays from its
-    ''' start.
+    ''' Runs what starts playback and gives the loudest output level until the play position has
+    ''' moved on a quarter measure; then stops.
     ''' </summary>
-    <Fact>
-    Public Sub PlayPartsLoopsTheSelectedPartsAndSolosTheirTracks()
-        Dim a = Riff("A", 2, 60, 64)
-        Dim mf = FormWithParts(a)
-        Dim drums As New MIDIDrumTrack
-        drums.Parts.Add(New MIDIDrumPart("Beat", 0, 4))
-        mf.Project.Tracks.Add(drums)
-        a.Selection.IsSelected = True
+    Private Shared Function PeakWhilePlaying(ByVal mf As MainForm, ByVal play As Action) As Single
         Dim player = CType(Member(mf, "player"), ProjectPlayer)
         player.DefaultSoundFont = SoundFontFile
+        Dim peak As Single = 0
         Try
-            Item(Of ToolStripItem)(mf, "PlayPartsToolStripMenuItem").PerformClick()
+            play()
             Assert.True(player.Playing)
-            Assert.True(player.PlayPosition >= 2.0)
+            Dim start As Double = player.PlayPosition
+            Assert.True(WaitFor(Function()
+                                    peak = Math.Max(peak, player.Level(0))
+                                    Return player.PlayPosition > start + 0.25
+                                End Function))
         Finally
             mf.StopPlayback()
         End Try
+        Return peak
+    End Function
+
+    ''' <summary>
+    ''' D4: Play Parts loops the span of the selected parts and plays it with their tracks alone.
+    ''' </summary>
+    <Fact>
+    Public Sub PlayPartsLoopsTheSelectedPartsAndSolosTheirTracks()
+        Dim quiet As New MIDIPart("Quiet", 2, 1)
+        Dim mf = FormWithParts(quiet)
+        Dim loud As New MIDITrack
+        loud.Parts.Add(Riff("Loud", 2, 60, 64, 67, 72))
+        mf.Project.Tracks.Add(loud)
+        quiet.Selection.IsSelected = True
+        Dim peak = PeakWhilePlaying(mf, Sub() Item(Of ToolStripItem)(mf, "PlayPartsToolStripMenuItem").PerformClick())
         Assert.True(mf.Project.LoopEnabled)
         Assert.Equal(2.0, mf.Project.LoopStart)
         Assert.Equal(1.0, mf.Project.LoopLength)
         Assert.True(mf.Project.Tracks(0).Headphones)
-        Assert.False(drums.Headphones)
+        Assert.False(loud.Headphones)
+        Assert.True(peak < 0.001, "peak " & peak)
     End Sub
 
     ''' <summary>
-    ''' E9: the headphones button in a track's heading solos the track, and a second click ends it.
+    ''' E9: the headphones button in a track's heading solos the track, so that playback leaves the
+    ''' others out; a second click ends the solo.
     ''' </summary>
     <Fact>
     Public Sub HeadphonesButtonSolosTheTrack()
-        Dim mf = FormWithParts()
+        Dim mf = FormWithParts(Riff("Loud", 0, 60, 64, 67, 72))
+        Dim quiet As New MIDITrack
+        mf.Project.Tracks.Add(quiet)
         Dim th = CType(Member(mf, "trkHeading"), TrackHeadingView)
         PaintNow(th)
-        Dim t As Track = mf.Project.Tracks(0)
         ' The headphones button is the second of the row 25 pixels down, from x 75.
-        Dim r As Rectangle = t.Selection.Rect
+        Dim r As Rectangle = quiet.Selection.Rect
         Press(th, r.X + 80, r.Y + 30)
-        Assert.True(t.Headphones)
+        Assert.True(quiet.Headphones)
+        Dim play = Sub()
+                       mf.SetPosition(0)
+                       Run(mf, "playControls_PlayClicked")
+                   End Sub
+        Dim peak = PeakWhilePlaying(mf, play)
+        Assert.True(peak < 0.001, "solo peak " & peak)
         Press(th, r.X + 80, r.Y + 30)
-        Assert.False(t.Headphones)
+        Assert.False(quiet.Headphones)
+        peak = PeakWhilePlaying(mf, play)
+        Assert.True(peak > 0.01, "peak " & peak)
     End Sub
 #End Region
 
@@ -562,11 +598,18 @@ Public Class ArrangementJobTests
         IO.File.WriteAllText(source, "part library")
         Dim app As Object = GetType(MainForm).Assembly.GetType("ZMaestroApp.My.MyProject").GetProperty("Application", BindingFlags.Static Or BindingFlags.NonPublic).GetValue(Nothing, Nothing)
         Dim commandLine = app.GetType().GetProperty("InternalCommandLine", BindingFlags.Instance Or BindingFlags.NonPublic)
+        ' The window's Shown handler also starts the preview synthesizer with its audio output on
+        ' a pool thread; the tests that sound it render it themselves, so it is closed once started.
+        Dim preview = CType(GetType(MainForm).GetField("FluidSynthPlayBack", BindingFlags.Instance Or BindingFlags.NonPublic).GetValue(mf), LowLevel.FluidSynthSynthesizer)
+        Dim defaultSoundFont = CStr(GetType(MainForm).GetField("defSF", BindingFlags.Instance Or BindingFlags.NonPublic).GetValue(mf))
+        preview.Close()
         Try
             commandLine.SetValue(app, New ObjectModel.ReadOnlyCollection(Of String)({source}), Nothing)
             Assert.Equal(1, AnswerMessageBoxes("Yes", Sub() Run(mf, "MainForm_Shown", mf, EventArgs.Empty)))
             Assert.Equal("part library", IO.File.ReadAllText(target))
         Finally
+            WaitFor(Function() preview.Engaged AndAlso (Not IO.File.Exists(defaultSoundFont) OrElse preview.Synthesizer.SoundFontCount > 0))
+            preview.Close()
             commandLine.SetValue(app, New ObjectModel.ReadOnlyCollection(Of String)(New String() {}), Nothing)
             IO.File.Delete(source)
             IO.File.Delete(target)
