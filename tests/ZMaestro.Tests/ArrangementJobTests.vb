@@ -26,6 +26,7 @@ Public Class ArrangementJobTests
         mf.Project = mf.GetDefaultProject()
         mf.SetPosition(0)
         UndoRedo.ClearUndos()
+        UIEvents.FocusedControl = UIEvents.ControlFocusedEnum.None
     End Sub
 
 #Region "Helpers"
@@ -100,6 +101,13 @@ Public Class ArrangementJobTests
     End Sub
 
     ''' <summary>
+    ''' The program's My.Application.
+    ''' </summary>
+    Private Shared Function TheApplication() As Object
+        Return GetType(MainForm).Assembly.GetType("ZMaestroApp.My.MyProject").GetProperty("Application", BindingFlags.Static Or BindingFlags.NonPublic).GetValue(Nothing, Nothing)
+    End Function
+
+    ''' <summary>
     ''' A default instance of the program's My.Forms.
     ''' </summary>
     Private Shared Function DefaultForm(Of T As Form)() As T
@@ -147,7 +155,6 @@ Public Class ArrangementJobTests
         Return CType(p, MIDIPart).Notes.Select(Function(n) n.Pitch).ToArray
     End Function
 #End Region
-
 
 #Region "Playing"
     ''' <summary>
@@ -340,7 +347,6 @@ Public Class ArrangementJobTests
     End Sub
 #End Region
 
-
 #Region "Parts"
     ''' <summary>
     ''' Right-clicks the part and clicks the item of the part menu.
@@ -468,7 +474,6 @@ Public Class ArrangementJobTests
     End Sub
 #End Region
 
-
 #Region "View"
     ''' <summary>
     ''' Whether the control is the one shown among its siblings. The tests never show the main
@@ -567,7 +572,7 @@ Public Class ArrangementJobTests
         Dim parts = mf.Project.Tracks(0).Parts
         Dim openEdit = Sub() Run(mf, "EditToolStripMenuItem_DropDownOpening", Nothing, EventArgs.Empty)
         Press(tv, Middle(tv, a).X, Middle(tv, a).Y)
-        UIEvents.FocusedControl = UIEvents.ControlFocusedEnum.TrackView
+        Run(tv, "OnGotFocus", EventArgs.Empty)
         openEdit()
         Item(Of ToolStripItem)(mf, "CopyToolStripMenuItem").PerformClick()
         mf.SetPosition(2)
@@ -580,7 +585,6 @@ Public Class ArrangementJobTests
         openEdit()
         Item(Of ToolStripItem)(mf, "CutToolStripButton").PerformClick()
         Assert.Same(a, parts.Single())
-        UIEvents.FocusedControl = UIEvents.ControlFocusedEnum.None
     End Sub
 #End Region
 
@@ -595,8 +599,10 @@ Public Class ArrangementJobTests
         Dim name = Guid.NewGuid.ToString & ".zmp"
         Dim source = Path.Combine(Path.GetTempPath, name)
         Dim target = Path.Combine(ZMaestro.PartLibraries.PartLibraries.GetUserFolderPath(), name)
+        ' Start-up makes the folder.
+        Directory.CreateDirectory(ZMaestro.PartLibraries.PartLibraries.GetUserFolderPath())
         IO.File.WriteAllText(source, "part library")
-        Dim app As Object = GetType(MainForm).Assembly.GetType("ZMaestroApp.My.MyProject").GetProperty("Application", BindingFlags.Static Or BindingFlags.NonPublic).GetValue(Nothing, Nothing)
+        Dim app As Object = TheApplication()
         Dim commandLine = app.GetType().GetProperty("InternalCommandLine", BindingFlags.Instance Or BindingFlags.NonPublic)
         ' The window's Shown handler also starts the preview synthesizer with its audio output on
         ' a pool thread; the tests that sound it render it themselves, so it is closed once started.
@@ -626,9 +632,12 @@ Public Class ArrangementJobTests
             AddHandler t.Tick, Sub()
                                    For Each f As Form In Application.OpenForms
                                        If f.GetType.FullName.Contains("MessageBox") Then
-                                           count += 1
+                                           ' A box whose buttons are not made yet is answered at the next tick.
                                            Dim b = FindButton(f, answer)
-                                           b.PerformClick()
+                                           If b IsNot Nothing Then
+                                               count += 1
+                                               b.PerformClick()
+                                           End If
                                            Exit For
                                        End If
                                    Next
@@ -655,7 +664,7 @@ Public Class ArrangementJobTests
     <Fact>
     Public Sub UnhandledExceptionIsLoggedAndTheUserMayContinue()
         TheMainForm()
-        Dim app As Object = GetType(MainForm).Assembly.GetType("ZMaestroApp.My.MyProject").GetProperty("Application", BindingFlags.Static Or BindingFlags.NonPublic).GetValue(Nothing, Nothing)
+        Dim app As Object = TheApplication()
         Dim message = "Test failure " & Guid.NewGuid.ToString
         Dim args As New ApplicationServices.UnhandledExceptionEventArgs(True, New InvalidOperationException(message))
         Assert.Equal(1, AnswerMessageBoxes("Yes", Sub() Run(app, "OnUnhandledException", args)))
