@@ -158,7 +158,7 @@ Public Class ArrangementJobTests
 
 #Region "Playing"
     ''' <summary>
-    ''' D1: a click on the time slider moves the play position there, in the player and the views.
+    ''' D2: a click on the time slider moves the play position there, in the player and the views.
     ''' </summary>
     <Fact>
     Public Sub TimeSliderClickSeeksThePlayPosition()
@@ -170,7 +170,7 @@ Public Class ArrangementJobTests
     End Sub
 
     ''' <summary>
-    ''' D2: the Loop button turns the project's loop on and off; a drag of the loop's end on the
+    ''' D3: the Loop button turns the project's loop on and off; a drag of the loop's end on the
     ''' time slider sets its length.
     ''' </summary>
     <Fact>
@@ -234,7 +234,7 @@ Public Class ArrangementJobTests
     End Sub
 
     ''' <summary>
-    ''' E9: the headphones button in a track's heading solos the track, so that playback leaves the
+    ''' D5: the headphones button in a track's heading solos the track, so that playback leaves the
     ''' others out; a second click ends the solo.
     ''' </summary>
     <Fact>
@@ -585,6 +585,39 @@ Public Class ArrangementJobTests
         openEdit()
         Item(Of ToolStripItem)(mf, "CutToolStripButton").PerformClick()
         Assert.Same(a, parts.Single())
+    End Sub
+
+    ''' <summary>
+    ''' K2: with the audio editor focused on a selected audio part, Edit › Select All and Edit ›
+    ''' Copy take its samples, and Edit › Paste inserts them at the caret.
+    ''' </summary>
+    <Fact>
+    Public Sub EditMenuCopiesAndPastesAudioInTheAudioEditor()
+        Dim mf = TheMainForm()
+        Dim p = mf.GetDefaultProject()
+        p.Tracks.Clear()
+        Dim t As New AudioTrack
+        Dim take As New AudioPart("Take", 0, 1) With {.OneShot = True}
+        take.EditableChannel(0) = New Short() {1, 2, 3, 4}
+        take.EditableChannel(1) = New Short() {-1, -2, -3, -4}
+        t.Parts.Add(take)
+        p.Tracks.Add(t)
+        mf.Project = p
+        Dim tv = Arrangement(mf)
+        PaintNow(tv, "OnFullPaint")
+        Press(tv, Middle(tv, take).X, Middle(tv, take).Y)
+        ' The arrangement reports its selection as it paints.
+        PaintNow(tv, "OnFullPaint")
+        Dim editor = Item(Of AudioEditor)(Member(mf, "audEditor"), "audEdit")
+        Assert.Same(take, editor.Part)
+        Run(editor, "OnGotFocus", EventArgs.Empty)
+        Item(Of ToolStripItem)(mf, "SelectAllToolStripMenuItem").PerformClick()
+        Run(mf, "EditToolStripMenuItem_DropDownOpening", Nothing, EventArgs.Empty)
+        Item(Of ToolStripItem)(mf, "CopyToolStripMenuItem").PerformClick()
+        Run(mf, "EditToolStripMenuItem_DropDownOpening", Nothing, EventArgs.Empty)
+        Item(Of ToolStripItem)(mf, "PasteToolStripMenuItem").PerformClick()
+        Assert.Equal(New Short() {1, 2, 3, 4, 1, 2, 3, 4}, take.ReadOnlyChannel(0).ToArray)
+        Assert.Equal(New Short() {-1, -2, -3, -4, -1, -2, -3, -4}, take.ReadOnlyChannel(1).ToArray)
     End Sub
 #End Region
 
