@@ -143,6 +143,24 @@ Public Class ArrangementJobTests
         Return New Point(r.X + r.Width \ 2 + tv.AutoScrollPosition.X, r.Y + r.Height \ 2 + tv.AutoScrollPosition.Y)
     End Function
 
+    ''' <summary>
+    ''' Gives the main form a project of one audio track holding a stereo part of the samples,
+    ''' played as recorded (one-shot), its arrangement painted.
+    ''' </summary>
+    Private Shared Function AudioTake(ByVal left As Short(), ByVal right As Short()) As AudioPart
+        Dim mf = TheMainForm()
+        Dim p As New Project
+        Dim t As New AudioTrack
+        Dim take As New AudioPart("Take", 0, 1) With {.OneShot = True}
+        take.EditableChannel(0) = left
+        take.EditableChannel(1) = right
+        t.Parts.Add(take)
+        p.Tracks.Add(t)
+        mf.Project = p
+        PaintNow(Arrangement(mf), "OnFullPaint")
+        Return take
+    End Function
+
     Private Shared Function Riff(ByVal name As String, ByVal start As Double, ParamArray pitches As Integer()) As MIDIPart
         Dim part As New MIDIPart(name, start, 1)
         For i = 0 To pitches.Length - 1
@@ -423,17 +441,8 @@ Public Class ArrangementJobTests
     ''' </summary>
     <Fact>
     Public Sub UpdateReloadsAnAudioPartFromItsFile()
+        Dim take = AudioTake({0, 0, 0, 0}, {0, 0, 0, 0})
         Dim mf = TheMainForm()
-        Dim p = mf.GetDefaultProject()
-        p.Tracks.Clear()
-        Dim t As New AudioTrack
-        Dim take As New AudioPart("Take", 0, 1) With {.OneShot = True}
-        take.EditableChannel(0) = New Short() {0, 0, 0, 0}
-        take.EditableChannel(1) = New Short() {0, 0, 0, 0}
-        t.Parts.Add(take)
-        p.Tracks.Add(t)
-        mf.Project = p
-        PaintNow(Arrangement(mf), "OnFullPaint")
         Dim file = Path.Combine(Path.GetTempPath, Guid.NewGuid.ToString & ".wav")
         Using w = ZMaestro.Codecs.CodecManager.EncoderFromFilename(file).GetWriter(New FileStream(file, FileMode.Create), New ZMaestro.Codecs.WaveFormat(take.Format.nSamplesPerSec, 16, 2))
             Dim samples As Short() = {100, -100, 200, -200, 300, -300}
@@ -593,18 +602,9 @@ Public Class ArrangementJobTests
     ''' </summary>
     <Fact>
     Public Sub EditMenuCopiesAndPastesAudioInTheAudioEditor()
+        Dim take = AudioTake({1, 2, 3, 4}, {-1, -2, -3, -4})
         Dim mf = TheMainForm()
-        Dim p = mf.GetDefaultProject()
-        p.Tracks.Clear()
-        Dim t As New AudioTrack
-        Dim take As New AudioPart("Take", 0, 1) With {.OneShot = True}
-        take.EditableChannel(0) = New Short() {1, 2, 3, 4}
-        take.EditableChannel(1) = New Short() {-1, -2, -3, -4}
-        t.Parts.Add(take)
-        p.Tracks.Add(t)
-        mf.Project = p
         Dim tv = Arrangement(mf)
-        PaintNow(tv, "OnFullPaint")
         Press(tv, Middle(tv, take).X, Middle(tv, take).Y)
         ' The arrangement reports its selection as it paints.
         PaintNow(tv, "OnFullPaint")
