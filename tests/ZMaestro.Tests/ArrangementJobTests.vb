@@ -161,7 +161,10 @@ Public Class ArrangementJobTests
         Return take
     End Function
 
-    Private Shared Function Riff(ByVal name As String, ByVal start As Double, ParamArray pitches As Integer()) As MIDIPart
+    ''' <summary>
+    ''' A one-measure instrument part with a quarter-measure note of each pitch in turn.
+    ''' </summary>
+    Private Shared Function Riff(ByVal name As String, ByVal start As Double, ByVal ParamArray pitches As Integer()) As MIDIPart
         Dim part As New MIDIPart(name, start, 1)
         For i = 0 To pitches.Length - 1
             part.Notes.Add(New Note(i / 4, 0.25, pitches(i), 100))
