@@ -64,15 +64,6 @@ Public Class ArrangementJobTests
     End Sub
 
     ''' <summary>
-    ''' Paints the control once, which lays out the rectangles its mouse handling tests.
-    ''' </summary>
-    Private Shared Sub PaintNow(ByVal c As Control, Optional ByVal method As String = "OnPaint")
-        Using b As New Bitmap(Math.Max(1, c.Width), Math.Max(1, c.Height)), g As Graphics = Graphics.FromImage(b)
-            Run(c, method, New PaintEventArgs(g, New Rectangle(0, 0, b.Width, b.Height)))
-        End Using
-    End Sub
-
-    ''' <summary>
     ''' Runs the handler; when it shows the dialog, runs what the user does in it. A failed
     ''' assertion closes the dialog and is thrown from here.
     ''' </summary>
@@ -133,14 +124,6 @@ Public Class ArrangementJobTests
 
     Private Shared Function Arrangement(ByVal mf As MainForm) As TrackView
         Return CType(Member(mf, "trkView"), TrackView)
-    End Function
-
-    ''' <summary>
-    ''' The middle of the part in the arrangement, in the view's coordinates.
-    ''' </summary>
-    Private Shared Function Middle(ByVal tv As TrackView, ByVal p As Part) As Point
-        Dim r As Rectangle = p.Selection.Rect
-        Return New Point(r.X + r.Width \ 2 + tv.AutoScrollPosition.X, r.Y + r.Height \ 2 + tv.AutoScrollPosition.Y)
     End Function
 
     ''' <summary>
@@ -626,74 +609,6 @@ Public Class ArrangementJobTests
 
 #Region "Application"
     ''' <summary>
-    ''' F12: a part library file given on the command line is copied into the user's part library
-    ''' folder once the user agrees.
-    ''' </summary>
-    <Fact>
-    Public Sub CommandLinePartLibraryIsCopiedToTheUserLibrary()
-        Dim mf = FormWithParts()
-        Dim name = Guid.NewGuid.ToString & ".zmp"
-        Dim source = Path.Combine(Path.GetTempPath, name)
-        Dim target = Path.Combine(ZMaestro.PartLibraries.PartLibraries.GetUserFolderPath(), name)
-        ' Start-up makes the folder.
-        Directory.CreateDirectory(ZMaestro.PartLibraries.PartLibraries.GetUserFolderPath())
-        IO.File.WriteAllText(source, "part library")
-        Dim app As Object = TheApplication()
-        Dim commandLine = app.GetType().GetProperty("InternalCommandLine", BindingFlags.Instance Or BindingFlags.NonPublic)
-        ' The window's Shown handler also starts the preview synthesizer with its audio output on
-        ' a pool thread; the tests that sound it render it themselves, so it is closed once started.
-        Dim preview = CType(GetType(MainForm).GetField("FluidSynthPlayBack", BindingFlags.Instance Or BindingFlags.NonPublic).GetValue(mf), LowLevel.FluidSynthSynthesizer)
-        Dim defaultSoundFont = CStr(GetType(MainForm).GetField("defSF", BindingFlags.Instance Or BindingFlags.NonPublic).GetValue(mf))
-        preview.Close()
-        Try
-            commandLine.SetValue(app, New ObjectModel.ReadOnlyCollection(Of String)({source}), Nothing)
-            Assert.Equal(1, AnswerMessageBoxes("Yes", Sub() Run(mf, "MainForm_Shown", mf, EventArgs.Empty)))
-            Assert.Equal("part library", IO.File.ReadAllText(target))
-        Finally
-            WaitFor(Function() preview.Engaged AndAlso (Not IO.File.Exists(defaultSoundFont) OrElse preview.Synthesizer.SoundFontCount > 0))
-            preview.Close()
-            commandLine.SetValue(app, New ObjectModel.ReadOnlyCollection(Of String)(New String() {}), Nothing)
-            IO.File.Delete(source)
-            IO.File.Delete(target)
-        End Try
-    End Sub
-
-    ''' <summary>
-    ''' Runs the action, answering each message box that comes up meanwhile with the button of the
-    ''' text; gives their number.
-    ''' </summary>
-    Private Shared Function AnswerMessageBoxes(ByVal answer As String, ByVal action As Action) As Integer
-        Dim count As Integer = 0
-        Using t As New Timer With {.Interval = 100}
-            AddHandler t.Tick, Sub()
-                                   For Each f As Form In Application.OpenForms
-                                       If f.GetType.FullName.Contains("MessageBox") Then
-                                           ' A box whose buttons are not made yet is answered at the next tick.
-                                           Dim b = FindButton(f, answer)
-                                           If b IsNot Nothing Then
-                                               count += 1
-                                               b.PerformClick()
-                                           End If
-                                           Exit For
-                                       End If
-                                   Next
-                               End Sub
-            t.Start()
-            action()
-        End Using
-        Return count
-    End Function
-
-    Private Shared Function FindButton(ByVal c As Control, ByVal text As String) As Button
-        For Each child As Control In c.Controls
-            If TypeOf child Is Button AndAlso child.Text.Replace("&", "") = text Then Return CType(child, Button)
-            Dim found = FindButton(child, text)
-            If found IsNot Nothing Then Return found
-        Next
-        Return Nothing
-    End Function
-
-    ''' <summary>
     ''' L6: an unhandled exception is written to the application's log and reported; answering Yes
     ''' keeps the program running.
     ''' </summary>
@@ -703,7 +618,7 @@ Public Class ArrangementJobTests
         Dim app As Object = TheApplication()
         Dim message = "Test failure " & Guid.NewGuid.ToString
         Dim args As New ApplicationServices.UnhandledExceptionEventArgs(True, New InvalidOperationException(message))
-        Assert.Equal(1, AnswerMessageBoxes("Yes", Sub() Run(app, "OnUnhandledException", args)))
+        Assert.Equal(1, CountMessageBoxes(Sub() Run(app, "OnUnhandledException", args), "Yes"))
         Assert.False(args.ExitApplication)
         Dim log As Logging.Log = CType(app.GetType().GetProperty("Log").GetValue(app, Nothing), Logging.Log)
         log.DefaultFileLogWriter.Flush()

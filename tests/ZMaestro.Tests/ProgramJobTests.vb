@@ -57,6 +57,19 @@ Public Class ProgramJobTests
     End Function
 
     ''' <summary>
+    ''' Right-clicks the arrangement, painted first, where the function of it says, which opens the
+    ''' menu of that name as for the user (closed again here); gives the arrangement.
+    ''' </summary>
+    Private Shared Function RightClick(ByVal mf As MainForm, ByVal at As Func(Of TrackView, Point), ByVal menu As String) As TrackView
+        Dim trkView = CType(Member(mf, "trkView"), TrackView)
+        PaintNow(trkView, "OnFullPaint")
+        Dim p = at(trkView)
+        GetType(TrackView).GetMethod("OnMouseDown", BindingFlags.Instance Or BindingFlags.NonPublic).Invoke(trkView, New Object() {New MouseEventArgs(MouseButtons.Right, 1, p.X, p.Y, 0)})
+        CType(trkView.GetType.GetProperty(menu, BindingFlags.Instance Or BindingFlags.NonPublic).GetValue(trkView, Nothing), ContextMenuStrip).Close()
+        Return trkView
+    End Function
+
+    ''' <summary>
     ''' Clicks the menu item of the owner, choosing the file in the file dialog it opens; gives
     ''' the file's bytes then, and deletes it.
     ''' </summary>
@@ -287,9 +300,7 @@ Public Class ProgramJobTests
         Dim p As New Project
         p.Tracks.Add(New AudioTrack)
         mf.Project = p
-        Dim trkView = CType(Member(mf, "trkView"), TrackView)
-        GetType(TrackView).GetMethod("OnMouseDown", BindingFlags.Instance Or BindingFlags.NonPublic).Invoke(trkView, New Object() {New MouseEventArgs(MouseButtons.Right, 1, CInt(trkView.MeasureSize * 2), 5, 0)})
-        CType(trkView.GetType.GetProperty("TrackMenu", BindingFlags.Instance Or BindingFlags.NonPublic).GetValue(trkView, Nothing), ContextMenuStrip).Close()
+        Dim trkView = RightClick(mf, Function(tv) New Point(CInt(tv.MeasureSize * 2), 5), "TrackMenu")
         Dim file = WavFile()
         Chosen(trkView, "ImportAudioFileToolStripMenuItem", file)
         Dim part = CType(p.Tracks(0).Parts.Single(), AudioPart)
@@ -314,7 +325,7 @@ Public Class ProgramJobTests
         p.Tracks.Add(New AudioTrack)
         p.Tracks(0).Parts.Add(part)
         mf.Project = p
-        Dim bytes = Chosen(CType(Member(mf, "trkView"), TrackView), "ExportToAudioFileToolStripMenuItem", TempFile(".wav"))
+        Dim bytes = Chosen(RightClick(mf, Function(tv) Middle(tv, part), "PartMenu"), "ExportToAudioFileToolStripMenuItem", TempFile(".wav"))
         Dim samples(5) As Short
         Buffer.BlockCopy(bytes, bytes.Length - 12, samples, 0, 12)
         Assert.Equal(New Short() {100, -5, -200, 6, 300, -7}, samples)
@@ -335,7 +346,7 @@ Public Class ProgramJobTests
         part.Notes.Add(New Note(0.5, 0.25, 69, 100))
         part.Selection.IsSelected = True
         mf.Project = p
-        Dim bytes = Chosen(CType(Member(mf, "trkView"), TrackView), "ExportToMIDIFileToolStripMenuItem", TempFile(".mid"))
+        Dim bytes = Chosen(RightClick(mf, Function(tv) Middle(tv, part), "PartMenu"), "ExportToMIDIFileToolStripMenuItem", TempFile(".mid"))
         Dim read = CType(MIDIReader.MIDIToProject(New MemoryStream(bytes)).Tracks.Single().Parts.Single(), MIDIPart)
         Assert.Equal(0.0, read.Start)
         Assert.Equal({62, 69}, read.Notes.Select(Function(n) n.Pitch).ToArray)

@@ -1,5 +1,6 @@
 Imports System.Reflection
 Imports ZMaestroApp
+Imports ZMaestro.DOM
 
 ''' <summary>
 ''' What the test classes share: the program's main form and its hidden members, dialogs driven
@@ -92,6 +93,8 @@ Friend Module TestHelpers
                                        If Not f.Visible Then Continue For
                                        Dim owner = f.GetType.GetField("owner", BindingFlags.Instance Or BindingFlags.NonPublic)
                                        If f.GetType.FullName.Contains("MessageBox") Then
+                                           ' A box whose buttons are not made yet is answered at the next tick.
+                                           If Not f.Controls.OfType(Of Button).Any() Then Exit For
                                            count += 1
                                            Dim pressed = f.Controls.OfType(Of Button).FirstOrDefault(Function(b) b.Text.Replace("&", "") = answer(count))
                                            If pressed Is Nothing Then f.Close() Else pressed.PerformClick()
@@ -163,6 +166,23 @@ Friend Module TestHelpers
                    field("fileNameComboBox").Text = file
                    CType(field("openSaveButton"), Button).PerformClick()
                End Sub
+    End Function
+
+    ''' <summary>
+    ''' Paints the control once, which lays out the rectangles its mouse handling tests.
+    ''' </summary>
+    Sub PaintNow(ByVal c As Control, Optional ByVal method As String = "OnPaint")
+        Using b As New Bitmap(Math.Max(1, c.Width), Math.Max(1, c.Height)), g As Graphics = Graphics.FromImage(b)
+            c.GetType().GetMethod(method, BindingFlags.Instance Or BindingFlags.NonPublic Or BindingFlags.Public).Invoke(c, New Object() {New PaintEventArgs(g, New Rectangle(0, 0, b.Width, b.Height))})
+        End Using
+    End Sub
+
+    ''' <summary>
+    ''' The middle of the part in the arrangement, in the view's coordinates.
+    ''' </summary>
+    Function Middle(ByVal tv As TrackView, ByVal p As Part) As Point
+        Dim r As Rectangle = p.Selection.Rect
+        Return New Point(r.X + r.Width \ 2 + tv.AutoScrollPosition.X, r.Y + r.Height \ 2 + tv.AutoScrollPosition.Y)
     End Function
 
 End Module
