@@ -27,14 +27,6 @@ Public Class AppFaultTests
     End Function
 
     ''' <summary>
-    ''' The program's default instance of a form (My.Forms), which the handlers show.
-    ''' </summary>
-    Private Shared Function DefaultForm(ByVal name As String) As Form
-        Dim forms As Object = GetType(MainForm).Assembly.GetType("ZMaestroApp.My.MyProject").GetProperty("Forms", BindingFlags.Static Or BindingFlags.NonPublic).GetValue(Nothing, Nothing)
-        Return CType(forms.GetType().GetProperty(name).GetValue(forms, Nothing), Form)
-    End Function
-
-    ''' <summary>
     ''' Once a handler shows the dialog, runs the user's steps, each on a tick of a timer, so that
     ''' the dialog's message loop turns between them, and only while it is still open; gives how
     ''' many steps ran.

@@ -64,49 +64,6 @@ Public Class ArrangementJobTests
     End Sub
 
     ''' <summary>
-    ''' Runs the handler; when it shows the dialog, runs what the user does in it. A failed
-    ''' assertion closes the dialog and is thrown from here.
-    ''' </summary>
-    Private Shared Sub WhileShown(ByVal dlg As Form, ByVal user As Action, ByVal handler As Action)
-        Dim failure As Exception = Nothing
-        Dim onShow As EventHandler = Nothing
-        onShow = Sub(s, e)
-                     If Not dlg.Visible Then Exit Sub
-                     RemoveHandler dlg.VisibleChanged, onShow
-                     dlg.BeginInvoke(New MethodInvoker(Sub()
-                                                           Try
-                                                               user()
-                                                           Catch ex As Exception
-                                                               failure = ex
-                                                               dlg.Close()
-                                                           End Try
-                                                       End Sub))
-                 End Sub
-        AddHandler dlg.VisibleChanged, onShow
-        Try
-            handler()
-        Finally
-            RemoveHandler dlg.VisibleChanged, onShow
-        End Try
-        If failure IsNot Nothing Then Runtime.ExceptionServices.ExceptionDispatchInfo.Capture(failure).Throw()
-    End Sub
-
-    ''' <summary>
-    ''' The program's My.Application.
-    ''' </summary>
-    Private Shared Function TheApplication() As Object
-        Return GetType(MainForm).Assembly.GetType("ZMaestroApp.My.MyProject").GetProperty("Application", BindingFlags.Static Or BindingFlags.NonPublic).GetValue(Nothing, Nothing)
-    End Function
-
-    ''' <summary>
-    ''' A default instance of the program's My.Forms.
-    ''' </summary>
-    Private Shared Function DefaultForm(Of T As Form)() As T
-        Dim forms As Object = GetType(MainForm).Assembly.GetType("ZMaestroApp.My.MyProject").GetProperty("Forms", BindingFlags.Static Or BindingFlags.NonPublic).GetValue(Nothing, Nothing)
-        Return CType(forms.GetType().GetProperty(GetType(T).Name).GetValue(forms, Nothing), T)
-    End Function
-
-    ''' <summary>
     ''' The main form with a fresh project of one instrument track holding the given parts, its
     ''' arrangement painted.
     ''' </summary>
@@ -334,7 +291,7 @@ Public Class ArrangementJobTests
         Dim file = ZMaestro.SoundFonts.GetUserFolderPath() & name
         Directory.CreateDirectory(ZMaestro.SoundFonts.GetUserFolderPath())
         IO.File.Copy(SoundFontFile, file)
-        Dim dlg = DefaultForm(Of SoundFontForm)()
+        Dim dlg = CType(DefaultForm("SoundFontForm"), SoundFontForm)
         Try
             WhileShown(dlg, Sub()
                                 Dim tree = Item(Of TreeView)(dlg, "trvAvailable")
@@ -412,7 +369,7 @@ Public Class ArrangementJobTests
     Public Sub TransposeMovesThePartsNotes()
         Dim a = Riff("A", 0, 60, 64)
         Dim mf = FormWithParts(a)
-        Dim dlg = DefaultForm(Of TransposeForm)()
+        Dim dlg = CType(DefaultForm("TransposeForm"), TransposeForm)
         WhileShown(dlg, Sub()
                             Item(Of NumericUpDown)(dlg, "numChange").Value = 5
                             Item(Of Button)(dlg, "btnOK").PerformClick()

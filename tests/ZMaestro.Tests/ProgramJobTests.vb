@@ -83,15 +83,6 @@ Public Class ProgramJobTests
     End Function
 
     ''' <summary>
-    ''' The program's My.Application, with the command line given.
-    ''' </summary>
-    Private Shared Function TheApplication(ByVal ParamArray commandLine As String()) As Object
-        Dim app = GetType(MainForm).Assembly.GetType("ZMaestroApp.My.MyProject").GetProperty("Application", BindingFlags.Static Or BindingFlags.NonPublic).GetValue(Nothing, Nothing)
-        app.GetType.GetProperty("InternalCommandLine", BindingFlags.Instance Or BindingFlags.NonPublic).SetValue(app, New ReadOnlyCollection(Of String)(commandLine), Nothing)
-        Return app
-    End Function
-
-    ''' <summary>
     ''' The main window coming on screen with the command line given, as MainForm.Shown takes it.
     ''' </summary>
     Private Shared Sub ShownWith(ByVal mf As MainForm, ByVal arg As String)

@@ -14,10 +14,26 @@ Friend Module TestHelpers
     ''' </summary>
     Function TheMainForm() As MainForm
         Threading.SynchronizationContext.SetSynchronizationContext(New WindowsFormsSynchronizationContext())
-        Dim forms As Object = GetType(MainForm).Assembly.GetType("ZMaestroApp.My.MyProject").GetProperty("Forms", BindingFlags.Static Or BindingFlags.NonPublic).GetValue(Nothing, Nothing)
-        Dim mf = CType(forms.GetType().GetProperty("MainForm").GetValue(forms, Nothing), MainForm)
+        Dim mf = CType(DefaultForm("MainForm"), MainForm)
         mf.CreateControl()
         Return mf
+    End Function
+
+    ''' <summary>
+    ''' The program's My.Application, with the command line given.
+    ''' </summary>
+    Function TheApplication(ByVal ParamArray commandLine As String()) As Object
+        Dim app = GetType(MainForm).Assembly.GetType("ZMaestroApp.My.MyProject").GetProperty("Application", BindingFlags.Static Or BindingFlags.NonPublic).GetValue(Nothing, Nothing)
+        app.GetType.GetProperty("InternalCommandLine", BindingFlags.Instance Or BindingFlags.NonPublic).SetValue(app, New ObjectModel.ReadOnlyCollection(Of String)(commandLine), Nothing)
+        Return app
+    End Function
+
+    ''' <summary>
+    ''' The program's default instance of a form (My.Forms), which the handlers show.
+    ''' </summary>
+    Function DefaultForm(ByVal name As String) As Form
+        Dim forms As Object = GetType(MainForm).Assembly.GetType("ZMaestroApp.My.MyProject").GetProperty("Forms", BindingFlags.Static Or BindingFlags.NonPublic).GetValue(Nothing, Nothing)
+        Return CType(forms.GetType().GetProperty(name).GetValue(forms, Nothing), Form)
     End Function
 
     ''' <summary>
@@ -28,10 +44,20 @@ Friend Module TestHelpers
     End Function
 
     ''' <summary>
-    ''' Shows the dialog modally; each time it comes on screen, runs what the user does in it. A
-    ''' failed assertion closes the dialog and is thrown from here.
+    ''' Shows the dialog modally; when it comes on screen, runs what the user does in it. A failed
+    ''' assertion closes the dialog and is thrown from here.
     ''' </summary>
     Function ShowAndDo(ByVal dlg As Form, ByVal user As Action, Optional ByVal owner As Form = Nothing) As DialogResult
+        Dim res As DialogResult
+        WhileShown(dlg, user, Sub() res = dlg.ShowDialog(owner))
+        Return res
+    End Function
+
+    ''' <summary>
+    ''' Runs the handler; when it shows the dialog, runs what the user does in it. A failed
+    ''' assertion closes the dialog and is thrown from here.
+    ''' </summary>
+    Sub WhileShown(ByVal dlg As Form, ByVal user As Action, ByVal handler As Action)
         Dim failure As Exception = Nothing
         Dim onShow As EventHandler = Nothing
         onShow = Sub(s, e)
@@ -47,10 +73,13 @@ Friend Module TestHelpers
                                                        End Sub))
                  End Sub
         AddHandler dlg.VisibleChanged, onShow
-        Dim res = dlg.ShowDialog(owner)
+        Try
+            handler()
+        Finally
+            RemoveHandler dlg.VisibleChanged, onShow
+        End Try
         If failure IsNot Nothing Then Runtime.ExceptionServices.ExceptionDispatchInfo.Capture(failure).Throw()
-        Return res
-    End Function
+    End Sub
 
     ''' <summary>
     ''' Lets the message loop run until the condition holds, for at most 10 seconds.
