@@ -13,20 +13,6 @@ Imports ZMaestroApp
 Public Class AppFaultTests
 
     ''' <summary>
-    ''' Runs a Private or Protected method of a control, as its menu, key or mouse event does.
-    ''' </summary>
-    Private Shared Function Run(ByVal target As Object, ByVal method As String, ByVal ParamArray args As Object()) As Object
-        Return target.GetType().GetMethod(method, BindingFlags.Instance Or BindingFlags.NonPublic).Invoke(target, args)
-    End Function
-
-    ''' <summary>
-    ''' A control that is Friend to the program, such as a designer field.
-    ''' </summary>
-    Private Shared Function Inner(ByVal owner As Object, ByVal name As String) As Object
-        Return owner.GetType().GetProperty(name, BindingFlags.Instance Or BindingFlags.NonPublic).GetValue(owner, Nothing)
-    End Function
-
-    ''' <summary>
     ''' Once a handler shows the dialog, runs the user's steps, each on a tick of a timer, so that
     ''' the dialog's message loop turns between them, and only while it is still open; gives how
     ''' many steps ran.
@@ -204,8 +190,8 @@ Public Class AppFaultTests
             Dim menu = CType(Member(mf, item), ToolStripMenuItem)
             If Not menu.Checked Then Run(mf, item & "_Click", Nothing, EventArgs.Empty)
             Run(mf, item & "_Click", Nothing, EventArgs.Empty)
-            Assert.False(CType(Inner(strip, "EditButton"), ControlButton).Checked, item)
-            Assert.False(CType(Inner(strip, "LibraryButton"), ControlButton).Checked, item)
+            Assert.False(CType(Member(strip, "EditButton"), ControlButton).Checked, item)
+            Assert.False(CType(Member(strip, "LibraryButton"), ControlButton).Checked, item)
         Next
         Run(mf, "EditorToolStripMenuItem_Click", Nothing, EventArgs.Empty)
     End Sub
@@ -224,7 +210,7 @@ Public Class AppFaultTests
         p.Tracks.Add(New AudioTrack)
         p.Tracks(1).Parts.Add(part)
         mf.Project = p
-        Dim ed = CType(Inner(Member(mf, "audEditor"), "audEdit"), AudioEditor)
+        Dim ed = CType(Member(Member(mf, "audEditor"), "audEdit"), AudioEditor)
         ed.Part = part
         GetType(AudioEditor).GetField("_channelSelected", BindingFlags.Instance Or BindingFlags.NonPublic).SetValue(ed, New Boolean() {False, True})
         ed.Selection = New AudioEditor.Range With {.Start = 1, .Length = 2}

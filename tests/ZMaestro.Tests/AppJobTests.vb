@@ -15,7 +15,7 @@ Public Class AppJobTests
     Private Const SoundFontFile As String = "/usr/share/sounds/sf2/TimGM6mb.sf2"
 
     Private Shared Sub Run(ByVal mf As MainForm, ByVal menuHandler As String)
-        GetType(MainForm).GetMethod(menuHandler, BindingFlags.Instance Or BindingFlags.NonPublic).Invoke(mf, New Object() {Nothing, EventArgs.Empty})
+        TestHelpers.Run(mf, menuHandler, Nothing, EventArgs.Empty)
     End Sub
 
     ''' <summary>

@@ -31,23 +31,10 @@ Public Class ArrangementJobTests
 
 #Region "Helpers"
     ''' <summary>
-    ''' Runs a Private or Protected method of the control, its form or its base classes.
-    ''' </summary>
-    Private Shared Function Run(ByVal target As Object, ByVal method As String, ByVal ParamArray args As Object()) As Object
-        Dim t As Type = target.GetType()
-        Dim m As MethodInfo = Nothing
-        While m Is Nothing AndAlso t IsNot Nothing
-            m = t.GetMethods(BindingFlags.Instance Or BindingFlags.NonPublic Or BindingFlags.Public Or BindingFlags.DeclaredOnly).FirstOrDefault(Function(x) x.Name = method AndAlso x.GetParameters().Length = args.Length)
-            t = t.BaseType
-        End While
-        Return m.Invoke(target, args)
-    End Function
-
-    ''' <summary>
     ''' A designer item or control of the owner, which is Friend to the program.
     ''' </summary>
     Private Shared Function Item(Of T)(ByVal owner As Object, ByVal name As String) As T
-        Return CType(owner.GetType().GetProperty(name, BindingFlags.NonPublic Or BindingFlags.Public Or BindingFlags.Instance).GetValue(owner, Nothing), T)
+        Return CType(Member(owner, name), T)
     End Function
 
     ''' <summary>
@@ -77,10 +64,6 @@ Public Class ArrangementJobTests
         UndoRedo.ClearUndos()
         PaintNow(Arrangement(mf), "OnFullPaint")
         Return mf
-    End Function
-
-    Private Shared Function Arrangement(ByVal mf As MainForm) As TrackView
-        Return CType(Member(mf, "trkView"), TrackView)
     End Function
 
     ''' <summary>

@@ -70,40 +70,21 @@ Public Class AudioEditorJobTests
     ''' A designer member of a control, which is Friend to the program.
     ''' </summary>
     Private Shared Function Designed(Of T)(ByVal owner As Object, ByVal name As String) As T
-        Return CType(owner.GetType().GetProperty(name, BindingFlags.Instance Or BindingFlags.NonPublic).GetValue(owner, Nothing), T)
+        Return CType(Member(owner, name), T)
     End Function
 
     ''' <summary>
     ''' Runs a private handler of the control (sender, e).
     ''' </summary>
     Private Shared Sub Run(ByVal owner As Object, ByVal handler As String, Optional ByVal sender As Object = Nothing)
-        owner.GetType().GetMethod(handler, BindingFlags.Instance Or BindingFlags.NonPublic).Invoke(owner, New Object() {sender, Nothing})
-    End Sub
-
-    ''' <summary>
-    ''' Runs the action, answering the file dialog (Mono's) that it opens by typing the file name and
-    ''' pressing Save.
-    ''' </summary>
-    Private Shared Sub SavingAs(ByVal file As String, ByVal action As Action)
-        Dim hidden = Function(owner As Object, type As Type, name As String) type.GetField(name, BindingFlags.Instance Or BindingFlags.NonPublic).GetValue(owner)
-        Using t As New Timer With {.Interval = 50}
-            AddHandler t.Tick, Sub()
-                                   Dim shown = Application.OpenForms.Cast(Of Form).FirstOrDefault(Function(f) f.Visible AndAlso f.GetType().Name = "DialogForm")
-                                   If shown Is Nothing Then Exit Sub
-                                   Dim dlg = hidden(shown, shown.GetType(), "owner")
-                                   CType(hidden(dlg, GetType(FileDialog), "fileNameComboBox"), ComboBox).Text = file
-                                   CType(hidden(dlg, GetType(FileDialog), "openSaveButton"), Button).PerformClick()
-                               End Sub
-            t.Start()
-            action()
-        End Using
+        TestHelpers.Run(owner, handler, sender, Nothing)
     End Sub
 
     ''' <summary>
     ''' Runs the editor's mouse handler OnMouseDown, OnMouseMove or OnMouseUp at (x, y).
     ''' </summary>
     Private Sub Mouse(ByVal what As String, ByVal x As Integer, ByVal y As Integer, Optional ByVal b As MouseButtons = MouseButtons.Left)
-        GetType(AudioEditor).GetMethod("OnMouse" & what, BindingFlags.Instance Or BindingFlags.NonPublic).Invoke(Editor(), New Object() {New MouseEventArgs(b, 1, x, y, 0)})
+        TestHelpers.Run(Editor(), "OnMouse" & what, New MouseEventArgs(b, 1, x, y, 0))
     End Sub
 
     Private Sub Drag(ByVal x1 As Integer, ByVal y1 As Integer, ByVal x2 As Integer, ByVal y2 As Integer)
@@ -302,7 +283,7 @@ Public Class AudioEditorJobTests
         Dim file = Path.Combine(Path.GetTempPath, Guid.NewGuid.ToString & ".wav")
         Try
             SelectBothChannels()
-            SavingAs(file, Sub() Run(Container(), "lnkExportFile_LinkClicked"))
+            Answering(Sub() Run(Container(), "lnkExportFile_LinkClicked"), DialogResult.OK, file)
             Dim written As AudioPart
             Using s = IO.File.OpenRead(file)
                 written = AudioPart.FromAudioFile(New ZMaestro.Codecs.WAV.WaveStream(s))

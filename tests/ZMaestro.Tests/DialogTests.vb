@@ -19,17 +19,6 @@ Public Class DialogTests
     End Sub
 
     ''' <summary>
-    ''' Runs a handler of a form or control that the program keeps to itself.
-    ''' </summary>
-    Private Shared Sub Run(ByVal target As Object, ByVal method As String, ByVal ParamArray args As Object())
-        target.GetType().GetMethod(method, BindingFlags.Instance Or BindingFlags.NonPublic).Invoke(target, args)
-    End Sub
-
-    Private Shared Function Arrangement(ByVal mf As MainForm) As TrackView
-        Return CType(Member(mf, "trkView"), TrackView)
-    End Function
-
-    ''' <summary>
     ''' Puts the part on an audio track added to a fresh project in the main window and
     ''' right-clicks it in the arrangement, as laid out when painted, which selects it for the
     ''' part menu.

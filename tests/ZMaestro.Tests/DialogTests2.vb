@@ -54,13 +54,6 @@ Public Class DialogTests2
     End Sub
 
     ''' <summary>
-    ''' Runs a handler of a form or control that the program keeps to itself.
-    ''' </summary>
-    Private Shared Sub Run(ByVal target As Object, ByVal method As String, ByVal ParamArray args As Object())
-        target.GetType().GetMethod(method, BindingFlags.Instance Or BindingFlags.NonPublic).Invoke(target, args)
-    End Sub
-
-    ''' <summary>
     ''' The main window, with a fresh project to which the track and the SoundFonts are added.
     ''' </summary>
     Private Shared Function WithTrack(ByVal t As Track, ByVal ParamArray soundFonts As String()) As MainForm

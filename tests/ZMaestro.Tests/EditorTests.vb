@@ -75,7 +75,7 @@ Public Class EditorTests
     ''' A designer item of a control, which is Friend to the program.
     ''' </summary>
     Private Shared Function Item(ByVal owner As Control, ByVal name As String) As ToolStripItem
-        Return CType(owner.GetType().GetProperty(name, BindingFlags.NonPublic Or BindingFlags.Public Or BindingFlags.Instance).GetValue(owner, Nothing), ToolStripItem)
+        Return CType(Member(owner, name), ToolStripItem)
     End Function
 
     Private Shared Function FindAll(Of T As Control)(ByVal root As Control) As List(Of T)

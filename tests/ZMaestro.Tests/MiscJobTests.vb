@@ -11,10 +11,6 @@ Imports ZMaestroApp
 ''' </summary>
 Public Class MiscJobTests
 
-    Private Shared Sub Run(ByVal mf As MainForm, ByVal method As String, ByVal ParamArray args As Object())
-        GetType(MainForm).GetMethod(method, BindingFlags.Instance Or BindingFlags.NonPublic).Invoke(mf, args)
-    End Sub
-
     ''' <summary>
     ''' A WAV file of 3 s of a 440 Hz tone at amplitude 8000, 44.1 kHz 16-bit stereo.
     ''' </summary>

@@ -25,7 +25,7 @@ Public Class ProgramJobTests
     ''' A designer item of the main form or of one of its controls, Friend to the program.
     ''' </summary>
     Private Shared Function Item(ByVal owner As Control, ByVal name As String) As ToolStripItem
-        Return CType(owner.GetType.GetProperty(name, BindingFlags.Instance Or BindingFlags.NonPublic).GetValue(owner, Nothing), ToolStripItem)
+        Return CType(Member(owner, name), ToolStripItem)
     End Function
 
     Private Shared Function TempFile(ByVal ext As String) As String
@@ -61,11 +61,11 @@ Public Class ProgramJobTests
     ''' menu of that name as for the user (closed again here); gives the arrangement.
     ''' </summary>
     Private Shared Function RightClick(ByVal mf As MainForm, ByVal at As Func(Of TrackView, Point), ByVal menu As String) As TrackView
-        Dim trkView = CType(Member(mf, "trkView"), TrackView)
+        Dim trkView = Arrangement(mf)
         PaintNow(trkView, "OnFullPaint")
         Dim p = at(trkView)
-        GetType(TrackView).GetMethod("OnMouseDown", BindingFlags.Instance Or BindingFlags.NonPublic).Invoke(trkView, New Object() {New MouseEventArgs(MouseButtons.Right, 1, p.X, p.Y, 0)})
-        CType(trkView.GetType.GetProperty(menu, BindingFlags.Instance Or BindingFlags.NonPublic).GetValue(trkView, Nothing), ContextMenuStrip).Close()
+        Run(trkView, "OnMouseDown", New MouseEventArgs(MouseButtons.Right, 1, p.X, p.Y, 0))
+        CType(Member(trkView, menu), ContextMenuStrip).Close()
         Return trkView
     End Function
 
@@ -87,7 +87,7 @@ Public Class ProgramJobTests
     ''' </summary>
     Private Shared Sub ShownWith(ByVal mf As MainForm, ByVal arg As String)
         TheApplication(arg)
-        AwaitingAudio(mf, Sub() GetType(MainForm).GetMethod("MainForm_Shown", BindingFlags.Instance Or BindingFlags.NonPublic).Invoke(mf, New Object() {mf, EventArgs.Empty}))
+        AwaitingAudio(mf, Sub() Run(mf, "MainForm_Shown", mf, EventArgs.Empty))
     End Sub
 
     ''' <summary>
@@ -171,13 +171,13 @@ Public Class ProgramJobTests
         AudioEffectManager.Effects.Clear()
         codecsInited.SetValue(Nothing, False)
         effectsInited.SetValue(Nothing, False)
-        app.GetType.GetMethod("OnStartup", BindingFlags.Instance Or BindingFlags.NonPublic).Invoke(app, New Object() {New StartupEventArgs(New ReadOnlyCollection(Of String)(New String() {}))})
+        Run(app, "OnStartup", New StartupEventArgs(New ReadOnlyCollection(Of String)(New String() {})))
         Assert.True(CBool(codecsInited.GetValue(Nothing)))
         Assert.True(CBool(effectsInited.GetValue(Nothing)))
         Assert.NotNull(CodecManager.DecoderFromFilename("a.wav"))
         Assert.NotEmpty(AudioEffectManager.Effects)
         Assert.Equal(128, Instruments.Instruments.Count)
-        app.GetType.GetMethod("OnCreateMainForm", BindingFlags.Instance Or BindingFlags.NonPublic).Invoke(app, Nothing)
+        Run(app, "OnCreateMainForm")
         Dim mf = CType(app.GetType.GetProperty("MainForm", BindingFlags.Instance Or BindingFlags.NonPublic).GetValue(app, Nothing), MainForm)
         Assert.Same(TheMainForm(), mf)
         Assert.IsType(Of MIDITrack)(mf.Project.Tracks.Single())
@@ -455,7 +455,7 @@ Public Class ProgramJobTests
         mf.Project = ProjectOfTracks(3)
         Clipboard.SetData("Z-MaestroTrack", New MIDITrack With {.Name = "Copied"})
         Try
-            GetType(MainForm).GetMethod("ProjectMenu_Opening", BindingFlags.Instance Or BindingFlags.NonPublic).Invoke(mf, New Object() {Nothing, New CancelEventArgs})
+            Run(mf, "ProjectMenu_Opening", Nothing, New CancelEventArgs)
             Assert.Equal(1, CountMessageBoxes(Sub() Item(mf, "PasteTrackToolStripMenuItem").PerformClick()))
             Assert.Equal(3, mf.Project.Tracks.Count)
         Finally

@@ -37,10 +37,27 @@ Friend Module TestHelpers
     End Function
 
     ''' <summary>
-    ''' A member of MainForm that is Private or Friend to the program.
+    ''' A property of the program's object that is Private or Friend to it, such as a designer field.
     ''' </summary>
-    Function Member(ByVal mf As MainForm, ByVal name As String) As Object
-        Return GetType(MainForm).GetProperty(name, BindingFlags.Instance Or BindingFlags.NonPublic).GetValue(mf, Nothing)
+    Function Member(ByVal owner As Object, ByVal name As String) As Object
+        Return owner.GetType().GetProperty(name, BindingFlags.Instance Or BindingFlags.NonPublic Or BindingFlags.Public).GetValue(owner, Nothing)
+    End Function
+
+    ''' <summary>
+    ''' Runs a Private or Protected method of the control, its form or its base classes.
+    ''' </summary>
+    Function Run(ByVal target As Object, ByVal method As String, ByVal ParamArray args As Object()) As Object
+        Dim t As Type = target.GetType()
+        Dim m As MethodInfo = Nothing
+        While m Is Nothing AndAlso t IsNot Nothing
+            m = t.GetMethods(BindingFlags.Instance Or BindingFlags.NonPublic Or BindingFlags.Public Or BindingFlags.DeclaredOnly).FirstOrDefault(Function(x) x.Name = method AndAlso x.GetParameters().Length = args.Length)
+            t = t.BaseType
+        End While
+        Return m.Invoke(target, args)
+    End Function
+
+    Function Arrangement(ByVal mf As MainForm) As TrackView
+        Return CType(Member(mf, "trkView"), TrackView)
     End Function
 
     ''' <summary>
@@ -202,7 +219,7 @@ Friend Module TestHelpers
     ''' </summary>
     Sub PaintNow(ByVal c As Control, Optional ByVal method As String = "OnPaint")
         Using b As New Bitmap(Math.Max(1, c.Width), Math.Max(1, c.Height)), g As Graphics = Graphics.FromImage(b)
-            c.GetType().GetMethod(method, BindingFlags.Instance Or BindingFlags.NonPublic Or BindingFlags.Public).Invoke(c, New Object() {New PaintEventArgs(g, New Rectangle(0, 0, b.Width, b.Height))})
+            Run(c, method, New PaintEventArgs(g, New Rectangle(0, 0, b.Width, b.Height)))
         End Using
     End Sub
 
