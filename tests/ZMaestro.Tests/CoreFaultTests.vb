@@ -13,31 +13,20 @@ Public Class CoreFaultTests
 
     <Fact>
     Public Sub ANoteEndingAtThePlayStartIsNotStruckAgain()
-        ' Measures 2-3 hold no notes; the note of measure 1 ends where playback (or a loop) starts.
-        Dim p As New Project
-        p.Tempo = 120
-        Dim mt As New MIDITrack
-        Dim mp As New MIDIPart("A", 0, 1)
-        mp.Notes.Add(New Note(0, 1, 60, 100))
-        mt.Parts.Add(mp)
-        p.Tracks.Add(mt)
-        Using player As New Playback.ProjectPlayer
-            player.DefaultSoundFont = "/usr/share/sounds/sf2/TimGM6mb.sf2"
-            player.SampleRate = 44100
-            player.Project = p
-            player.PlayPosition = 1
-            player.InitForRender()
-            Dim format As New WaveFormat(44100, 16, 2)
+        ' Playback (or a loop) starts at measure 2. A note of measure 1 that ends there is not heard;
+        ' one that sounds across the start (0.5 to 1.5) is.
+        For Each noteStart In {0.0, 0.5}
+            Dim p As New Project
+            p.Tempo = 120
+            Dim mt As New MIDITrack
+            Dim mp As New MIDIPart("A", 0, 2)
+            mp.Notes.Add(New Note(noteStart, 1, 60, 100))
+            mt.Parts.Add(mp)
+            p.Tracks.Add(mt)
             ' One measure, two seconds.
-            Dim buff(2 * 44100 * format.nBlockAlign - 1) As Byte
-            player.RenderSegment(buff, 0, buff.Length, format, Nothing)
-            player.UninitForRender()
-            Dim peak = 0
-            For i = buff.Length \ 2 To buff.Length - 2 Step 2
-                peak = Math.Max(peak, Math.Abs(CInt(BitConverter.ToInt16(buff, i))))
-            Next
-            Assert.True(peak < 100, "peak " & peak)
-        End Using
+            Dim peak = RenderedPeak(p, 1, 2)
+            Assert.True((peak < 100) = (noteStart = 0), "note at " & noteStart & ", peak " & peak)
+        Next
     End Sub
 
     <Fact>

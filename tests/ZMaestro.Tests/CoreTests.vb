@@ -12,8 +12,6 @@ Imports ZMaestro.Core
 ''' </summary>
 Public Class CoreTests
 
-    Private Const SoundFontFile As String = "/usr/share/sounds/sf2/TimGM6mb.sf2"
-
     ''' <summary>
     ''' A project with a MIDI track (C-E-G), a drum track (bass drum, snare) and a stereo audio track.
     ''' </summary>
@@ -111,23 +109,9 @@ Public Class CoreTests
     Public Sub RendersASegmentThroughTheSoundFontSynthesizer()
         Dim p = NewProject()
         p.Tracks.RemoveAt(2)
-        Using player As New Playback.ProjectPlayer
-            player.DefaultSoundFont = SoundFontFile
-            player.SampleRate = 44100
-            player.Project = p
-            player.PlayPosition = 0
-            player.InitForRender()
-            Dim format As New WaveFormat(44100, 16, 2)
-            ' Half a second: the first note and the bass drum.
-            Dim buff(44100 * format.nBlockAlign \ 2 - 1) As Byte
-            player.RenderSegment(buff, 0, buff.Length, format, Nothing)
-            player.UninitForRender()
-            Dim peak = 0
-            For i = 0 To buff.Length - 2 Step 2
-                peak = Math.Max(peak, Math.Abs(CInt(BitConverter.ToInt16(buff, i))))
-            Next
-            Assert.True(peak > 1000, "peak " & peak)
-        End Using
+        ' Half a second: the first note and the bass drum.
+        Dim peak = RenderedPeak(p, 0, 0.5)
+        Assert.True(peak > 1000, "peak " & peak)
     End Sub
 
     <Fact>

@@ -589,9 +589,9 @@ Namespace Playback
                     ' The note-off is clamped to the part's end, so notes in the last repetition
                     ' are cut off there.
                     Dim pos3 As Double = IIf(pos2 >= p.Start + p.Length + p.Repeats, p.Start + p.Length + p.Repeats, pos2)
-                    ' Notes that end before the playback start are dropped. Notes that are still
-                    ' sounding at the start are kept.
-                    If pos3 < playStart Then
+                    ' Notes that end at or before the playback start are dropped. Notes that are
+                    ' still sounding at the start are kept.
+                    If pos3 <= playStart Then
                         Continue For
                     End If
                     Dim ev As New MIDIEvent
