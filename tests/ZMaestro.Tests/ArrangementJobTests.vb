@@ -370,12 +370,7 @@ Public Class ArrangementJobTests
         Dim take = AudioTake({0, 0, 0, 0}, {0, 0, 0, 0})
         Dim mf = TheMainForm()
         Dim file = Path.Combine(Path.GetTempPath, Guid.NewGuid.ToString & ".wav")
-        Using w = ZMaestro.Codecs.CodecManager.EncoderFromFilename(file).GetWriter(New FileStream(file, FileMode.Create), New ZMaestro.Codecs.WaveFormat(take.Format.nSamplesPerSec, 16, 2))
-            Dim samples As Short() = {100, -100, 200, -200, 300, -300}
-            Dim b(samples.Length * 2 - 1) As Byte
-            Buffer.BlockCopy(samples, 0, b, 0, b.Length)
-            w.Write(b)
-        End Using
+        WriteWav(file, New ZMaestro.Codecs.WaveFormat(take.Format.nSamplesPerSec, 16, 2), {100, -100, 200, -200, 300, -300})
         take.OriginalFile = file
         Try
             PartMenu(Arrangement(mf), take, "UpdateToolStripMenuItem")

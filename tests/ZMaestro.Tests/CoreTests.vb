@@ -52,17 +52,6 @@ Public Class CoreTests
         Return Path.Combine(Path.GetTempPath, Guid.NewGuid.ToString & ext)
     End Function
 
-    ''' <summary>
-    ''' Writes 16-bit samples (interleaved) through the WAV encoder that CodecManager finds for the name.
-    ''' </summary>
-    Private Shared Sub WriteWav(ByVal file As String, ByVal format As WaveFormat, ByVal samples As Short())
-        Using w = CodecManager.EncoderFromFilename(file).GetWriter(New FileStream(file, FileMode.Create), format)
-            Dim b(samples.Length * 2 - 1) As Byte
-            Buffer.BlockCopy(samples, 0, b, 0, b.Length)
-            w.Write(b)
-        End Using
-    End Sub
-
 #Region "Jobs"
 
     <Fact>

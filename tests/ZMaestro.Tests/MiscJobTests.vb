@@ -16,16 +16,8 @@ Public Class MiscJobTests
     ''' </summary>
     Private Shared Function ToneFile() As String
         Dim file = Path.Combine(Path.GetTempPath, Guid.NewGuid.ToString & ".wav")
-        Dim frames = 44100 * 3
-        Using w As New BinaryWriter(IO.File.Create(file))
-            w.Write(Text.Encoding.ASCII.GetBytes("RIFF")) : w.Write(36 + frames * 4) : w.Write(Text.Encoding.ASCII.GetBytes("WAVEfmt "))
-            w.Write(16) : w.Write(CShort(1)) : w.Write(CShort(2)) : w.Write(44100) : w.Write(44100 * 4) : w.Write(CShort(4)) : w.Write(CShort(16))
-            w.Write(Text.Encoding.ASCII.GetBytes("data")) : w.Write(frames * 4)
-            For i = 0 To frames - 1
-                Dim s = CShort(8000 * Math.Sin(2 * Math.PI * 440 * i / 44100))
-                w.Write(s) : w.Write(s)
-            Next
-        End Using
+        ' Interleaved: value i belongs to frame i \ 2, the same in both channels.
+        WriteWav(file, New ZMaestro.Codecs.WaveFormat(44100, 16, 2), Enumerable.Range(0, 44100 * 3 * 2).Select(Function(i) CShort(8000 * Math.Sin(2 * Math.PI * 440 * (i \ 2) / 44100))).ToArray)
         Return file
     End Function
 

@@ -48,11 +48,7 @@ Public Class ProgramJobTests
     Private Shared Function WavFile() As String
         Dim file = TempFile(".wav")
         Dim frames = Enumerable.Range(0, 22050 * 2).Select(Function(i) CShort(If((i \ 2 \ 100) Mod 2 = 0, 6000, -6000))).ToArray
-        Dim data(frames.Length * 2 - 1) As Byte
-        Buffer.BlockCopy(frames, 0, data, 0, data.Length)
-        Using w = CodecManager.EncoderFromFilename(file).GetWriter(IO.File.Create(file), New WaveFormat(22050, 16, 2))
-            w.Write(data)
-        End Using
+        WriteWav(file, New WaveFormat(22050, 16, 2), frames)
         Return file
     End Function
 

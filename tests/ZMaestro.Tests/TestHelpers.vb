@@ -60,6 +60,17 @@ Friend Module TestHelpers
     End Function
 
     ''' <summary>
+    ''' Writes 16-bit samples (interleaved) through the WAV encoder that CodecManager finds for the name.
+    ''' </summary>
+    Sub WriteWav(ByVal file As String, ByVal format As ZMaestro.Codecs.WaveFormat, ByVal samples As Short())
+        Using w = ZMaestro.Codecs.CodecManager.EncoderFromFilename(file).GetWriter(IO.File.Create(file), format)
+            Dim b(samples.Length * 2 - 1) As Byte
+            Buffer.BlockCopy(samples, 0, b, 0, b.Length)
+            w.Write(b)
+        End Using
+    End Sub
+
+    ''' <summary>
     ''' A property of the program's object that is Private or Friend to it, such as a designer field.
     ''' </summary>
     Function Member(ByVal owner As Object, ByVal name As String) As Object
