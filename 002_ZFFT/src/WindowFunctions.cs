@@ -46,8 +46,9 @@ namespace ZFFT {
         public static double Lanczos(int n, int j)
         {
             // x runs from -pi to pi over j = 0..n-1; at the exact centre (odd n) x is 0 and the
-            // result is NaN instead of 1.
+            // result is the limit value 1.
             var x = (j * 2 / (double)(n - 1) - 1) * Math.PI;
+            if (x == 0) return 1;
             return Math.Sin(x) / x;
         }
 
