@@ -272,19 +272,19 @@ Partial Public Class MainForm
         SpectrumColorsForm.ShowDialog(Me)
     End Sub
 
-    Private Sub ToolStripButton5_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles TimeSelectToolStripButton.Click
+    Private Sub TimeSelectToolStripButton_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles TimeSelectToolStripButton.Click
         audEditor.audEdit.ToolType = AudioEditor.ToolTypeEnum.TimeSelect
     End Sub
 
-    Private Sub ToolStripButton6_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles FreqSelectToolStripButton.Click
+    Private Sub FreqSelectToolStripButton_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles FreqSelectToolStripButton.Click
         audEditor.audEdit.ToolType = AudioEditor.ToolTypeEnum.FrequencySelect
     End Sub
 
-    Private Sub ToolStripButton7_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles RectSelectToolStripButton.Click
+    Private Sub RectSelectToolStripButton_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles RectSelectToolStripButton.Click
         audEditor.audEdit.ToolType = AudioEditor.ToolTypeEnum.RectangleFrequencySelect
     End Sub
 
-    Private Sub ToolStripButton8_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles LassoSelectToolStripButton.Click
+    Private Sub LassoSelectToolStripButton_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles LassoSelectToolStripButton.Click
         audEditor.audEdit.ToolType = AudioEditor.ToolTypeEnum.LassoFrequencySelect
     End Sub
 

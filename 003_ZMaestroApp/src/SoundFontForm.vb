@@ -311,14 +311,12 @@ Public Class SoundFontForm
 
     Private Sub btnAdd_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles btnAdd.Click
         If IsAvailSelected() = True Then
-            Dim asdf As String = trvAvailable.SelectedNode.Text
-            lstProject.Items.Add(asdf, 0)
+            lstProject.Items.Add(trvAvailable.SelectedNode.Text, 0)
         End If
     End Sub
 
     Private Sub btnRemove_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles btnRemove.Click
         If lstProject.SelectedItems.Count > 0 Then
-            Dim asdf As String = lstProject.SelectedItems(0).Text
             lstProject.Items.Remove(lstProject.SelectedItems(0))
         End If
     End Sub

@@ -311,17 +311,17 @@ Partial Public Class TrackView
     End Sub
 
     Private Function ExportSpectrogramWork(arg As Object, bw As BackgroundWorker) As Object
-        Dim rwca As ExportSpectrogramArgs = CType(arg, ExportSpectrogramArgs)
-        Dim bmp As New Bitmap(rwca.Width, rwca.Height)
+        Dim args As ExportSpectrogramArgs = CType(arg, ExportSpectrogramArgs)
+        Dim bmp As New Bitmap(args.Width, args.Height)
         ' The spectrum is rendered at the requested size and then drawn onto a fresh bitmap with
         ' bicubic interpolation before it is saved.
-        Dim spec As Bitmap = AudioVisualization.GetSpectrum(rwca.Audio, 0, rwca.Audio.Count, rwca.Width, rwca.Height, rwca.Blend, AudioVisualization.SpectrumType.Magnitude)
+        Dim spec As Bitmap = AudioVisualization.GetSpectrum(args.Audio, 0, args.Audio.Count, args.Width, args.Height, args.Blend, AudioVisualization.SpectrumType.Magnitude)
         Dim g As Graphics = Graphics.FromImage(bmp)
         g.InterpolationMode = Drawing2D.InterpolationMode.HighQualityBicubic
         g.DrawImage(spec, 0, 0, bmp.Width, bmp.Height)
         g.Dispose()
         spec.Dispose()
-        bmp.Save(rwca.Filename)
+        bmp.Save(args.Filename)
         Return Nothing
     End Function
 

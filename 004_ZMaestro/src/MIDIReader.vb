@@ -345,9 +345,9 @@ Public Module MIDIReader
                                 Dim controller As Byte = data1
                                 Dim value As Byte = data2
                             Case ChannelCommand.ProgramChange
-                                Dim prorgram As Byte = data1 And &H7F
+                                Dim program As Byte = data1 And &H7F
                                 ' The last program change in the track wins.
-                                track.InstrumentCode = prorgram
+                                track.InstrumentCode = program
                             Case ChannelCommand.ChannelPressure
                                 Dim pressure As Byte = data1
                             Case ChannelCommand.PitchWheel
