@@ -6,7 +6,7 @@ Imports ZMaestro.DOM
 Imports ZMaestroApp
 
 ''' <summary>
-''' Faults of the program's jobs (issue 10), each through the job's own handler: dialogs that
+''' Faults of the program's jobs, each through the job's own handler: dialogs that
 ''' refuse input, the undo steps option, the save question, the bottom panel buttons, Trim to
 ''' Selection, Delete of timeline points and Merge Parts.
 ''' </summary>

@@ -11,7 +11,7 @@ Imports ZMaestroApp
 ''' handler that the program joins to them, the licence and update dialogs against the server
 ''' stand-ins (stubs/) on this machine; then the error paths that their callers check.
 ''' </summary>
-Public Class DialogTests2
+Public Class ToolAndHelpDialogTests
 
     Private Const LicencePort As String = "8581"
     Private Const UpdatePort As String = "8582"
