@@ -9,7 +9,7 @@ if [ -n "${ZMAESTRO_UPDATE_REPLY:-}" ]; then
   mono stubs/UpdateServer/bin/Debug/UpdateServer.exe "$ZMAESTRO_UPDATE_REPLY" 8572 >/dev/null 2>&1 &
   servers="$servers $!"
 fi
-xvfb-run -a -s "-screen 0 1280x1024x24" mono 003_ZMaestroApp/src/bin/Debug/ZMaestroApp.exe "$@"
+xvfb-run -a -s "-screen 0 1280x1024x24" mono ZMaestroApp/src/bin/Debug/ZMaestroApp.exe "$@"
 rc=$?
 kill $servers 2>/dev/null
 exit $rc
