@@ -65,7 +65,9 @@ Public Class GraphiteGroupBox
 		' The frame is drawn before this fill and the title text after it. The fill blanks the
 		' frame line behind the title, padded 2 px each side. For a title 40 px wide it covers
 		' x = 3 to 47.
-		e.Graphics.FillRectangle(New SolidBrush(BackColor), titleRect)
+		Using titleBrush As New SolidBrush(BackColor)
+			e.Graphics.FillRectangle(titleBrush, titleRect)
+		End Using
 
 		Dim titleFormat As StringFormat = New StringFormat()
 		titleFormat.Alignment = StringAlignment.Center
