@@ -41,6 +41,15 @@ Public Class GraphiteLabel
 				format.LineAlignment = StringAlignment.Near
 		End Select
 
+		Select Case TextAlign
+			Case ContentAlignment.BottomCenter, ContentAlignment.MiddleCenter, ContentAlignment.TopCenter
+				format.Alignment = StringAlignment.Center
+			Case ContentAlignment.BottomRight, ContentAlignment.MiddleRight, ContentAlignment.TopRight
+				format.Alignment = StringAlignment.Far
+			Case ContentAlignment.BottomLeft, ContentAlignment.MiddleLeft, ContentAlignment.TopLeft
+				format.Alignment = StringAlignment.Near
+		End Select
+
 		' The text box is the client area minus Padding. AutoEllipsis trims overflowing text
 		' with "..." at the end of what fits.
 		ralign = New Rectangle(Padding.Left, Padding.Top, Width - Padding.Horizontal, Height - Padding.Vertical)
