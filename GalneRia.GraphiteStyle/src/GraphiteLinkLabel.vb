@@ -54,7 +54,9 @@ Public Class GraphiteLinkLabel
 		' side, it is x = 3 to 97.
 		ralign = New Rectangle(Padding.Left, Padding.Top, Width - Padding.Horizontal, Height - Padding.Vertical)
 		' The text is always drawn underlined, whatever the link state.
-		DrawText(e.Graphics, Text, New Font(Font, FontStyle.Underline), ralign, format, Enabled, UseCompatibleTextRendering)
+		Using underlineFont As New Font(Font, FontStyle.Underline)
+			DrawText(e.Graphics, Text, underlineFont, ralign, format, Enabled, UseCompatibleTextRendering)
+		End Using
 	End Sub
 #End Region
 End Class
