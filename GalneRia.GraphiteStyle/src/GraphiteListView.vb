@@ -29,7 +29,11 @@ Public Class GraphiteListView
 		MyBase.OnDrawItem(e)
 
 		' Odd rows (1, 3, 5 and so on) get the lighter band.
-		If e.ItemIndex Mod 2 = 1 Then e.Graphics.FillRectangle(New SolidBrush(GetColor(0.1)), e.Bounds)
+		If e.ItemIndex Mod 2 = 1 Then
+			Using bandBrush As New SolidBrush(GetColor(0.1))
+				e.Graphics.FillRectangle(bandBrush, e.Bounds)
+			End Using
+		End If
 
 		' In Details view, OnDrawSubItem draws every column, the first one included. Drawing
 		' here as well would paint the first column twice.
@@ -44,7 +48,9 @@ Public Class GraphiteListView
 
 			Dim outerPath As GraphicsPath = GetRoundedRect(outline, 2)
 
-			e.Graphics.DrawPath(New Pen(LineColor), outerPath)
+			Using outlinePen As New Pen(LineColor)
+				e.Graphics.DrawPath(outlinePen, outerPath)
+			End Using
 		End If
 	End Sub
 
