@@ -66,8 +66,11 @@ Public Class GraphitePanel
 					' LineColor edge stands out against the fill.
 					e.Graphics.Clear(GetColor(-0.1))
 
-					e.Graphics.DrawRectangle(New Pen(LineColor), OuterRect)
-					e.Graphics.DrawRectangle(New Pen(BrushF), InnerRect)
+					Using OuterPen As New Pen(LineColor), InnerPen As New Pen(BrushF)
+						e.Graphics.DrawRectangle(OuterPen, OuterRect)
+						e.Graphics.DrawRectangle(InnerPen, InnerRect)
+					End Using
+					BrushF.Dispose()
 				ElseIf DisplayMode = GraphiteBorderStyle.Panel Then
 					DrawSquaredButton(e.Graphics, ClientRectangle, ButtonState.Normal)
 				ElseIf DisplayMode = GraphiteBorderStyle.WorkspaceInactive Then
