@@ -107,6 +107,8 @@ Public Class GraphiteRenderer
 				e.Graphics.DrawLine(p2, x + 1, imgRect.Y + 1, x + 1, imgRect.Bottom + 1)
 				e.Graphics.DrawLine(p1, x, imgRect.Y, x, imgRect.Bottom)
 			Next
+			p1.Dispose()
+			p2.Dispose()
 		End If
 	End Sub
 
