@@ -30,9 +30,8 @@ Public Module GraphiteStyle
             Return cachedVar
         End Get
         Set(ByVal value As Double)
-            ' A Provider must be assigned first. Otherwise this line throws
-            ' NullReferenceException, and neither the cache nor the event is updated.
-            _provider.UIColor = value
+            ' The Provider, when one is assigned, receives the value as well.
+            If _provider IsNot Nothing Then _provider.UIColor = value
             cachedVar = value
             ' Raised on every assignment, even when the value is unchanged.
             RaiseEvent StyleChanged()
@@ -116,9 +115,18 @@ Public Module GraphiteStyle
 
         ' The fill goes first so that the three outlines are drawn on top of it.
         gr.FillPath(middleBrush, pathMiddle)
-        gr.DrawPath(New Pen(outsetBrush), pathOutset)
-        gr.DrawPath(New Pen(outlineBrush), pathMiddle)
-        gr.DrawPath(New Pen(insetBrush), pathInset)
+        Using outsetPen As New Pen(outsetBrush), outlinePen As New Pen(outlineBrush), insetPen As New Pen(insetBrush)
+            gr.DrawPath(outsetPen, pathOutset)
+            gr.DrawPath(outlinePen, pathMiddle)
+            gr.DrawPath(insetPen, pathInset)
+        End Using
+        outsetBrush.Dispose()
+        outlineBrush.Dispose()
+        insetBrush.Dispose()
+        middleBrush.Dispose()
+        pathOutset.Dispose()
+        pathMiddle.Dispose()
+        pathInset.Dispose()
     End Sub
 
     ''' <summary>
@@ -136,7 +144,8 @@ Public Module GraphiteStyle
         Dim insetBrush As Brush = Nothing
         Dim middleBrush As Brush = Nothing
 
-        ' Checked is not handled here, so it leaves the brushes Nothing and FillRectangle throws.
+        ' Only Inactive, Normal, Checked, Pushed and Flat assign brushes; other values leave them
+        ' Nothing and FillRectangle throws.
         Select Case state
             Case ButtonState.Inactive
                 outsetBrush = New LinearGradientBrush(r.Location + New Size(0, -1), New Point(r.X, r.Bottom), Color.Transparent, GetColor(0.1))
@@ -146,7 +155,7 @@ Public Module GraphiteStyle
                 outsetBrush = New LinearGradientBrush(r.Location, New Point(r.X, r.Bottom), Color.Transparent, GetColor(0.1))
                 insetBrush = New LinearGradientBrush(r.Location, New Point(r.X, r.Bottom), GetColor(0.2), Color.Transparent)
                 middleBrush = New LinearGradientBrush(r.Location, New Point(r.X, r.Bottom), GetColor(0.1), GetColor(-0.05))
-            Case ButtonState.Pushed
+            Case ButtonState.Checked, ButtonState.Pushed
                 outsetBrush = New LinearGradientBrush(r.Location, New Point(r.X, r.Bottom), Color.Transparent, GetColor(0.1))
                 insetBrush = New LinearGradientBrush(r.Location, New Point(r.X, r.Bottom), GetColor(-0.1), Color.Transparent)
                 middleBrush = New LinearGradientBrush(r.Location, New Point(r.X, r.Bottom), GetColor(0), GetColor(-0.05))
@@ -157,9 +166,15 @@ Public Module GraphiteStyle
         End Select
 
         gr.FillRectangle(middleBrush, middleRect)
-        gr.DrawRectangle(New Pen(outsetBrush), outsetRect)
-        gr.DrawRectangle(New Pen(outlineBrush), middleRect)
-        gr.DrawRectangle(New Pen(insetBrush), insetRect)
+        Using outsetPen As New Pen(outsetBrush), outlinePen As New Pen(outlineBrush), insetPen As New Pen(insetBrush)
+            gr.DrawRectangle(outsetPen, outsetRect)
+            gr.DrawRectangle(outlinePen, middleRect)
+            gr.DrawRectangle(insetPen, insetRect)
+        End Using
+        outsetBrush.Dispose()
+        outlineBrush.Dispose()
+        insetBrush.Dispose()
+        middleBrush.Dispose()
     End Sub
 
     ''' <summary>
@@ -171,9 +186,13 @@ Public Module GraphiteStyle
             ' The shadow goes first at the offset, then the text goes on top at the original
             ' position. r is ByVal, so the caller's rectangle is untouched.
             r.Location += TextShadowOffset
-            gr.DrawString(text, f, New SolidBrush(TextShadow), CType(r, RectangleF), sf)
+            Using shadowBrush As New SolidBrush(TextShadow)
+                gr.DrawString(text, f, shadowBrush, CType(r, RectangleF), sf)
+            End Using
             r.Location -= TextShadowOffset
-            gr.DrawString(text, f, New SolidBrush(If(enabled, TextColor, TextDisabled)), CType(r, RectangleF), sf)
+            Using textBrush As New SolidBrush(If(enabled, TextColor, TextDisabled))
+                gr.DrawString(text, f, textBrush, CType(r, RectangleF), sf)
+            End Using
         Else
             ' sf must not be Nothing on this path, because its properties are read directly.
             Dim flags As TextFormatFlags
@@ -223,9 +242,11 @@ Public Module GraphiteStyle
     End Sub
 
     Public Sub DrawLine(ByVal gr As Graphics, ByVal p1 As Point, ByVal p2 As Point)
-        gr.DrawLine(New Pen(LineColor, 1), p1, p2)
-        ' The LineShadow copy is drawn second, one pixel right and one pixel down.
-        gr.DrawLine(New Pen(LineShadow, 1), New Point(p1.X + 1, p1.Y + 1), New Point(p2.X + 1, p2.Y + 1))
+        Using linePen As New Pen(LineColor, 1), shadowPen As New Pen(LineShadow, 1)
+            gr.DrawLine(linePen, p1, p2)
+            ' The LineShadow copy is drawn second, one pixel right and one pixel down.
+            gr.DrawLine(shadowPen, New Point(p1.X + 1, p1.Y + 1), New Point(p2.X + 1, p2.Y + 1))
+        End Using
     End Sub
     Public Sub DrawLine(ByVal gr As Graphics, ByVal x1 As Integer, ByVal y1 As Integer, ByVal x2 As Integer, ByVal y2 As Integer)
         DrawLine(gr, New Point(x1, y1), New Point(x2, y2))
@@ -239,7 +260,7 @@ Public Module GraphiteStyle
             gr.DrawImageColorized(img, TextShadow, New Rectangle(r.X + TextShadowOffset.Width, r.Y + TextShadowOffset.Height, r.Width, r.Height), New Rectangle(Point.Empty, img.Size), GraphicsUnit.Pixel)
         End If
         ' Render the image
-        gr.DrawImageColorized(img, TextColor, r, New Rectangle(Point.Empty, img.Size), GraphicsUnit.Pixel)
+        gr.DrawImageColorized(img, If(enabled, TextColor, TextDisabled), r, New Rectangle(Point.Empty, img.Size), GraphicsUnit.Pixel)
     End Sub
 
     Public Sub DrawSlider(ByVal gr As Graphics, ByVal r As Rectangle, ByVal filled As Double, ByVal enabled As Boolean)
@@ -257,8 +278,11 @@ Public Module GraphiteStyle
         Dim pathRegion As GraphicsPath = GraphicsUtils.GetRoundedRect(drawRect, 2)
 
         ' Draw the region
-        gr.FillPath(New SolidBrush(LineShadow), pathRegion)
-        gr.DrawPath(New Pen(LineColor), pathRegion)
+        Using regionBrush As New SolidBrush(LineShadow), regionPen As New Pen(LineColor)
+            gr.FillPath(regionBrush, pathRegion)
+            gr.DrawPath(regionPen, pathRegion)
+        End Using
+        pathRegion.Dispose()
 
         ' Shrinks r by 5 px on each side so a 10 px thumb at filled 0 or 1 stays inside the
         ' original bounds.
@@ -269,11 +293,16 @@ Public Module GraphiteStyle
         Dim rect = New RectangleF(r.X + filled * r.Width - 5, r.Y + r.Height / 2 - 5, 10, 10)
         Dim btnBrush As Brush = New LinearGradientBrush(rect.Location, rect.Location + New SizeF(0, rect.Height), Color.FromArgb(alpha, GetColor(0.1)), Color.FromArgb(alpha, GetColor(-0.05)))
         gr.FillEllipse(btnBrush, rect)
-        gr.DrawEllipse(New Pen(LineColor), rect)
+        Using thumbPen As New Pen(LineColor)
+            gr.DrawEllipse(thumbPen, rect)
+        End Using
         Dim innerBrush As Brush = New LinearGradientBrush(rect.Location, rect.Location + New SizeF(0, rect.Height), Color.FromArgb(alpha, GetColor(-0.05)), Color.FromArgb(alpha, GetColor(0.1)))
         rect.Inflate(-8, -8)
 
         gr.FillEllipse(innerBrush, rect)
+        btnBrush.Dispose()
+        innerBrush.Dispose()
+        fillPen.Dispose()
     End Sub
 
     Public Sub DrawKnob(ByVal gr As Graphics, ByVal r As Rectangle, ByVal pos As Double, ByVal enabled As Boolean)
@@ -290,7 +319,11 @@ Public Module GraphiteStyle
         Dim ang As Double = (pos * 2) * Math.PI + Math.PI / 2
         ' The indicator runs from radius-10 to the edge. r.Height is used for both axes, so r is
         ' assumed square.
-        gr.DrawLine(New Pen(If(enabled, Color.DimGray, Color.Black), 2), New Point(CInt((r.Height \ 2 - 10) * Math.Cos(ang)), CInt(((r.Height \ 2 - 10) * Math.Sin(ang)))) + New Size(center), New Point(CInt(((r.Height \ 2) * Math.Cos(ang))), CInt(((r.Height \ 2) * Math.Sin(ang)))) + New Size(center))
+        Using indicatorPen As New Pen(If(enabled, Color.DimGray, Color.Black), 2)
+            gr.DrawLine(indicatorPen, New Point(CInt((r.Height \ 2 - 10) * Math.Cos(ang)), CInt(((r.Height \ 2 - 10) * Math.Sin(ang)))) + New Size(center), New Point(CInt(((r.Height \ 2) * Math.Cos(ang))), CInt(((r.Height \ 2) * Math.Sin(ang)))) + New Size(center))
+        End Using
+        outer.Dispose()
+        inner.Dispose()
     End Sub
 
     ''' <summary>
@@ -307,6 +340,7 @@ Public Module GraphiteStyle
             ' taller, the image starts at y 1 and the shadow starts at y 0.
             DrawImage(g, img, New Rectangle(If(shadow AndAlso TextShadowOffset.Width < 0, -TextShadowOffset.Width, 0), If(shadow AndAlso TextShadowOffset.Height < 0, -TextShadowOffset.Height, 0), img.Width, img.Height), shadow)
 
+            g.Dispose()
             Return genImage
         End With
     End Function
