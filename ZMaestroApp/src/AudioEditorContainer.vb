@@ -464,6 +464,10 @@ Public Class AudioEditorContainer
             Next
             audEdit.RefreshBitmaps()
             audEdit.Part.Selection.NeedsRefresh = True
+
+            If Not audEdit.Part.OneShot Then
+                audEdit.Part.ReRenderAudio()
+            End If
         End If
     End Sub
 
