@@ -57,6 +57,8 @@ Public Class AudioMeter
             ' The bar just below the top is never drawn, leaving a gap under the red bar.
             If i <> itemHei - 2 Then gr.FillRectangle(bst, rct)
         Next
+        lgr.Dispose()
+        lgrt.Dispose()
     End Sub
 
 End Class
