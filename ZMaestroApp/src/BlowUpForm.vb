@@ -55,10 +55,13 @@ Public Class BlowUpForm
             gr.Dispose()
             st.Dispose()
             If rot Then
-                SetImage(GraphicsUtils.Rotate(bitm, CInt(currentFrame / 100 * 180)))
+                Dim rotated As Bitmap = GraphicsUtils.Rotate(bitm, CInt(currentFrame / 100 * 180))
+                SetImage(rotated)
+                rotated.Dispose()
             Else
                 SetImage(bitm)
             End If
+            bitm.Dispose()
             Opacity = (100 - currentFrame) / 100
             currentFrame += 10
         End If
