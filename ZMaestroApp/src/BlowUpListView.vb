@@ -68,8 +68,9 @@ Public Class BlowUpListView
                 ' Any non-zero state draws the gradient behind the icon, sized from
                 ' LargeImageList.
                 If e.State <> 0 Then
-                    Dim lgr As New Drawing2D.LinearGradientBrush(New Point(0, e.Item.Position.Y - 1), New Point(0, e.Item.Position.Y + LargeImageList.ImageSize.Height), SystemColors.GradientActiveCaption, SystemColors.ActiveCaption)
-                    e.Graphics.FillPath(lgr, GetRoundedRect(New Rectangle(e.Item.Position, New Size(LargeImageList.ImageSize.Width, LargeImageList.ImageSize.Height)), 10))
+                    Using lgr As New Drawing2D.LinearGradientBrush(New Point(0, e.Item.Position.Y - 1), New Point(0, e.Item.Position.Y + LargeImageList.ImageSize.Height), SystemColors.GradientActiveCaption, SystemColors.ActiveCaption), rrPath As Drawing2D.GraphicsPath = GetRoundedRect(New Rectangle(e.Item.Position, New Size(LargeImageList.ImageSize.Width, LargeImageList.ImageSize.Height)), 10)
+                        e.Graphics.FillPath(lgr, rrPath)
+                    End Using
                 End If
                 ' An empty key means the picture is looked up by index.
                 If e.Item.ImageKey = "" Then
