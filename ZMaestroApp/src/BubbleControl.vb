@@ -66,10 +66,14 @@ Public Class BubbleControl
 
     Protected Overrides Sub OnPaint(e As PaintEventArgs)
         e.Graphics.SmoothingMode = Drawing2D.SmoothingMode.HighQuality
-        e.Graphics.FillEllipse(New SolidBrush(Color.FromArgb(127, Color.Red)), e.ClipRectangle)
+        Using ellipseBrush As New SolidBrush(Color.FromArgb(127, Color.Red))
+            e.Graphics.FillEllipse(ellipseBrush, e.ClipRectangle)
+        End Using
 
         e.Graphics.TextRenderingHint = Drawing.Text.TextRenderingHint.AntiAliasGridFit
-        e.Graphics.DrawString("This is a big test string that is meant to fill the entire bubble's width and wrap at least once. If only all of the strings I used were this big...", SystemFonts.DefaultFont, New SolidBrush(TextColor), e.ClipRectangle, New StringFormat With {.LineAlignment = StringAlignment.Near})
+        Using textBrush As New SolidBrush(TextColor), textFormat As New StringFormat With {.LineAlignment = StringAlignment.Near}
+            e.Graphics.DrawString("This is a big test string that is meant to fill the entire bubble's width and wrap at least once. If only all of the strings I used were this big...", SystemFonts.DefaultFont, textBrush, e.ClipRectangle, textFormat)
+        End Using
     End Sub
 
     Protected Overridable ReadOnly Property ContentSize As Size
@@ -81,8 +85,8 @@ Public Class BubbleControl
     Protected ReadOnly Property MainBounds As Rectangle
         Get
             Dim content As Size = ContentSize
-            Dim bubbleWidth As Integer = content.Height
-            Dim bubbleHeight As Integer = content.Width
+            Dim bubbleWidth As Integer = content.Width
+            Dim bubbleHeight As Integer = content.Height
             Dim bubbleLeft As Integer = 0
             Dim bubbleTop As Integer = 0
             Select Case BubbleOriginY
@@ -113,8 +117,10 @@ Public Class BubbleControl
             bubbleBounds.Inflate(-6, -6)
             Dim gp As Drawing2D.GraphicsPath = GraphicsUtils.GetRoundedRect(bubbleBounds, 10.0F)
             Dim borderBrush As New SolidBrush(GetColor(-0.2))
-            g.FillPath(New SolidBrush(Color.FromArgb(200, GetColor(0.0))), gp)
-            g.DrawPath(New Pen(borderBrush, 5), gp)
+            Using fillBrush As New SolidBrush(Color.FromArgb(200, GetColor(0.0))), borderPen As New Pen(borderBrush, 5)
+                g.FillPath(fillBrush, gp)
+                g.DrawPath(borderPen, gp)
+            End Using
 
             Dim originPoint As Point
             ' HORIZONTAL ORIGIN POINT
@@ -139,6 +145,8 @@ Public Class BubbleControl
                     originPoint.Y = bubbleBounds.Bottom
                     g.FillPolygon(borderBrush, {originPoint + New Size(10, 0), originPoint + New Size(-10, 0), originPoint + New Size(0, 10)})
             End Select
+            borderBrush.Dispose()
+            gp.Dispose()
 
             bubbleBounds.Inflate(-20, -20)
             Using contentImage As Bitmap = New Bitmap(bubbleBounds.Width, bubbleBounds.Height)
