@@ -16,8 +16,12 @@ Public Class ColorChooser
 
     Public Sub OpenStyle(s As IO.Stream, Optional closeStream As Boolean = True)
         Dim formatter As System.Runtime.Serialization.IFormatter = New System.Runtime.Serialization.Formatters.Binary.BinaryFormatter()
-        Dim temp As OpenProfessionalColorTable = CType(formatter.Deserialize(s), OpenProfessionalColorTable)
-        If closeStream Then s.Close()
+        Dim temp As OpenProfessionalColorTable = Nothing
+        Try
+            temp = CType(formatter.Deserialize(s), OpenProfessionalColorTable)
+        Finally
+            If closeStream Then s.Close()
+        End Try
         opct = temp
     End Sub
 
