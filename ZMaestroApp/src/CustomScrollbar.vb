@@ -219,6 +219,7 @@ Public Class CustomScrollbar
             Case Direction.Right
                 gr.DrawLines(p, {New Point(cx - 1, cy - 3), New Point(cx + 2, cy), New Point(cx - 1, cy + 3)})
         End Select
+        p.Dispose()
     End Sub
 
     Private Sub DrawThumb(ByVal gr As Graphics, ByVal r As Rectangle, ByVal thumbOrientation As System.Windows.Forms.Orientation, ByVal state As ButtonState)
@@ -250,6 +251,9 @@ Public Class CustomScrollbar
     End Function
 
     Private Function PartFromPoint(ByVal p As Point) As ScrollBarPart
+        If ScrollTotal = 0 Then
+            Return ScrollBarPart.None
+        End If
         If DecrementButton.Contains(p) Then
             Return ScrollBarPart.DecrementButton
         ElseIf ThumbRectangle.Contains(p) Then
@@ -278,7 +282,7 @@ Public Class CustomScrollbar
                 DrawArrowButton(e.Graphics, DecrementButton, Direction.Up, PartState(ScrollBarPart.DecrementButton))
                 DrawArrowButton(e.Graphics, IncrementButton, Direction.Down, PartState(ScrollBarPart.IncrementButton))
             End If
-            If ThumbRectangle.Height > 0 Then
+            If ThumbRectangle.Width > 0 AndAlso ThumbRectangle.Height > 0 Then
                 DrawThumb(e.Graphics, ThumbRectangle, CType(Orientation, System.Windows.Forms.Orientation), PartState(ScrollBarPart.Thumb))
             End If
         End If
@@ -399,11 +403,13 @@ Public Class CustomScrollbar
 
     ''' <summary>
     ''' Resumes and re-runs the parent's layout so the AutoSize row or column collapses or regains
-    ''' the bar. This requires a parent.
+    ''' the bar. This is skipped without a parent.
     ''' </summary>
     Protected Overrides Sub OnVisibleChanged(ByVal e As System.EventArgs)
         MyBase.OnVisibleChanged(e)
-        Me.Parent.ResumeLayout()
-        Me.Parent.PerformLayout()
+        If Me.Parent IsNot Nothing Then
+            Me.Parent.ResumeLayout()
+            Me.Parent.PerformLayout()
+        End If
     End Sub
 End Class
