@@ -122,7 +122,7 @@ Public Class EditorBase
             Me.FastMode = True
             ' A redraw happens when either the new cursor or the old cursor is on screen, so the
             ' old line gets erased.
-            If Me.TransformCursor(Me.CurrentPosition) >= 0 OrElse preferredPrevious > 0 Then
+            If Me.TransformCursor(Me.CurrentPosition) >= 0 OrElse preferredPrevious >= 0 Then
                 If Me._deferredFullRefresh Then
                     Me.FullRefresh()
                 Else
