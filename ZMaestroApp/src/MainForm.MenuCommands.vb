@@ -279,34 +279,35 @@ Partial Public Class MainForm
         Dim meArgs As MIDIExportArgs = DirectCast(args, MIDIExportArgs)
         Dim fi As New System.IO.FileInfo(meArgs.Filename)
         ' FileMode.Create truncates an existing file.
-        Dim fs As System.IO.FileStream = fi.Open(IO.FileMode.Create)
-        Dim mw As New MIDIWriter()
-        mw.MIDIStream = fs
-        mw.Project = meArgs.Project
-        mw.WriteHeader()
-        Dim curMIDITrack As Byte = 0
-        For Each t As Track In Project.Tracks
-            If bw.CancellationPending Then
-                ' On cancel the stream is closed and whatever was written so far stays in the
-                ' file.
-                fs.Close()
-                Return Nothing
-            ElseIf t.Type = TrackPartType.MIDI Then
-                mw.WriteMIDITrack(t, curMIDITrack)
-                curMIDITrack += 1
-                ' Channel 9 is kept for drum tracks, so instrument tracks skip it. Every drum
-                ' track writes to channel 9.
-                If curMIDITrack = 9 Then curMIDITrack += 1
-            ElseIf t.Type = TrackPartType.MIDIDrum Then
-                mw.WriteMIDITrack(t, 9)
-            Else
-                MessageBox.Show("The track " & t.Name & " is an audio track and therefore cannot be exported to a MIDI file.", "Audio Export", MessageBoxButtons.OK, MessageBoxIcon.Information)
-            End If
-            ' Progress counts tracks, including skipped ones. For example, the third of four
-            ' tracks reports 75.
-            bw.ReportProgress((Project.Tracks.IndexOf(t) + 1) / Project.Tracks.Count * 100)
-        Next
-        fs.Close()
+        Using fs As System.IO.FileStream = fi.Open(IO.FileMode.Create)
+            Dim mw As New MIDIWriter()
+            mw.MIDIStream = fs
+            mw.Project = meArgs.Project
+            mw.WriteHeader()
+            Dim curMIDITrack As Byte = 0
+            For Each t As Track In Project.Tracks
+                If bw.CancellationPending Then
+                    ' On cancel the stream is closed and whatever was written so far stays in the
+                    ' file.
+                    fs.Close()
+                    Return Nothing
+                ElseIf t.Type = TrackPartType.MIDI Then
+                    mw.WriteMIDITrack(t, curMIDITrack)
+                    curMIDITrack += 1
+                    ' Channel 9 is kept for drum tracks, so instrument tracks skip it. Every drum
+                    ' track writes to channel 9.
+                    If curMIDITrack = 9 Then curMIDITrack += 1
+                ElseIf t.Type = TrackPartType.MIDIDrum Then
+                    mw.WriteMIDITrack(t, 9)
+                Else
+                    MessageBox.Show("The track " & t.Name & " is an audio track and therefore cannot be exported to a MIDI file.", "Audio Export", MessageBoxButtons.OK, MessageBoxIcon.Information)
+                End If
+                ' Progress counts tracks, including skipped ones. For example, the third of four
+                ' tracks reports 75.
+                bw.ReportProgress((Project.Tracks.IndexOf(t) + 1) / Project.Tracks.Count * 100)
+            Next
+            fs.Close()
+        End Using
         Return Nothing
     End Function
 
@@ -378,7 +379,7 @@ Partial Public Class MainForm
                     ' chunk's share of the total. For 70 s this gives three entries: 30/70, 30/70
                     ' and 10/70.
                     Dim cycleProgs(CInt(Math.Ceiling(samplesTotal / 30) - 1)) As Double
-                    cycleProgs(cycleProgs.Length - 1) = (samplesTotal Mod 30) / samplesTotal
+                    cycleProgs(cycleProgs.Length - 1) = (samplesTotal - 30 * (cycleProgs.Length - 1)) / samplesTotal
                     For curCycle As Integer = 0 To cycleProgs.Length - 2
                         cycleProgs(curCycle) = 30 / samplesTotal
                     Next
@@ -527,14 +528,15 @@ Partial Public Class MainForm
 
     Friend Function ImportMIDIProjectWork(ByVal obj As Object, bw As System.ComponentModel.BackgroundWorker) As Object
         Dim importPath As String = CStr(obj)
-        Dim fs = New System.IO.FileStream(importPath, IO.FileMode.Open, IO.FileAccess.Read)
-        ' Reading through ProgressStream lets progress follow the bytes read from the file.
-        Dim ps = New ProgressStream(fs)
-        Dim progRep = New BackgroundWorkerProgress(bw, ps)
-        Dim imported = MIDIReader.MIDIToProject(ps)
-        fs.Close()
-        ' The project is named after the file, so "song.mid" becomes "song".
-        imported.Name = IO.Path.GetFileNameWithoutExtension(importPath)
-        Return imported
+        Using fs = New System.IO.FileStream(importPath, IO.FileMode.Open, IO.FileAccess.Read)
+            ' Reading through ProgressStream lets progress follow the bytes read from the file.
+            Dim ps = New ProgressStream(fs)
+            Dim progRep = New BackgroundWorkerProgress(bw, ps)
+            Dim imported = MIDIReader.MIDIToProject(ps)
+            fs.Close()
+            ' The project is named after the file, so "song.mid" becomes "song".
+            imported.Name = IO.Path.GetFileNameWithoutExtension(importPath)
+            Return imported
+        End Using
     End Function
 End Class
