@@ -121,6 +121,7 @@ Public Class Piano
                 e.Graphics.FillPath(grad, rect)
             End If
             e.Graphics.DrawPath(Pens.LightGray, rect)
+            rect.Dispose()
 
             If ShowNames AndAlso (i Mod 7 = 0) Then
                 Dim key As StringFormat
@@ -128,7 +129,10 @@ Public Class Piano
                 key.Alignment = StringAlignment.Center
                 key.LineAlignment = StringAlignment.Far
                 ' The octave label counts from zero, so white key 14 reads "C2".
-                e.Graphics.DrawString("C" & whitenum.ToString, New Font("Tahoma", 8, FontStyle.Regular, GraphicsUnit.Pixel), Brushes.Black, New Rectangle(keyWidth * i, Me.Height - 18, keyWidth, 16), key)
+                Using f As New Font("Tahoma", 8, FontStyle.Regular, GraphicsUnit.Pixel)
+                    e.Graphics.DrawString("C" & whitenum.ToString, f, Brushes.Black, New Rectangle(keyWidth * i, Me.Height - 18, keyWidth, 16), key)
+                End Using
+                key.Dispose()
                 whitenum += 1
             End If
         Next
@@ -156,11 +160,20 @@ Public Class Piano
                         e.Graphics.FillPath(k, rect2)
                     End If
                     e.Graphics.DrawPath(Pens.DarkGray, rect2)
+                    rect2.Dispose()
 
             End Select
         Next
 
-        If previous < 0 And kk < 0 Then Exit Sub
+        grad.Dispose()
+        b.Dispose()
+        k.Dispose()
+        blackgrad.Dispose()
+
+        If previous < 0 And kk < 0 Then
+            previousKey = -1
+            Exit Sub
+        End If
 
         ' A black key wins over the white key it overlaps. Black index 7 gives 1 * 12 + 6 = 18.
         If kk > -1 Then
