@@ -77,6 +77,8 @@ Public Class RecordingContainer
                 Catch
                 End Try
             Next
+            _isRecording = False
+            Return
         End Try
 
         Dim t As New Threading.Thread(AddressOf PlayheadThread)
