@@ -470,9 +470,9 @@ Public Class SoundFontForm
     Private Sub PropertiesToolStripMenuItem_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles PropertiesToolStripMenuItem.Click
         If trvAvailable.SelectedNode IsNot Nothing AndAlso trvAvailable.SelectedNode.Tag IsNot Nothing Then
             Dim sfName As String = trvAvailable.SelectedNode.Text
-            ' Node text is relative. The all-users folder is tried first, and the user folder is
-            ' used if the file is not there.
-            If IO.File.Exists(IO.Path.Combine(SoundFonts.GetAllUsersFolderPath, trvAvailable.SelectedNode.Text)) = True Then
+            ' Node text is relative. A node under My SoundFonts uses the user folder. Otherwise the
+            ' all-users folder is tried first, and the user folder is used if the file is not there.
+            If trvAvailable.SelectedNode.Parent IsNot trvAvailable.Nodes("nodCurrUser") AndAlso IO.File.Exists(IO.Path.Combine(SoundFonts.GetAllUsersFolderPath, trvAvailable.SelectedNode.Text)) = True Then
                 sfName = IO.Path.Combine(SoundFonts.GetAllUsersFolderPath, trvAvailable.SelectedNode.Text)
             Else
                 sfName = IO.Path.Combine(SoundFonts.GetUserFolderPath, trvAvailable.SelectedNode.Text)
@@ -488,6 +488,7 @@ Public Class SoundFontForm
             ' The shell call runs on its own thread, so the click handler returns without waiting
             ' for it.
             Dim tmpThread As New Threading.Thread(AddressOf ShellExecuteExProc)
+            tmpThread.SetApartmentState(Threading.ApartmentState.STA)
             tmpThread.Start(info)
         End If
     End Sub
@@ -495,7 +496,7 @@ Public Class SoundFontForm
     Private Sub OpenContainingFolderToolStripMenuItem_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles OpenContainingFolderToolStripMenuItem.Click
         If trvAvailable.SelectedNode IsNot Nothing AndAlso trvAvailable.SelectedNode.Tag IsNot Nothing Then
             Dim sfName As String = trvAvailable.SelectedNode.Text
-            If IO.File.Exists(IO.Path.Combine(SoundFonts.GetAllUsersFolderPath, trvAvailable.SelectedNode.Text)) = True Then
+            If trvAvailable.SelectedNode.Parent IsNot trvAvailable.Nodes("nodCurrUser") AndAlso IO.File.Exists(IO.Path.Combine(SoundFonts.GetAllUsersFolderPath, trvAvailable.SelectedNode.Text)) = True Then
                 sfName = IO.Path.Combine(SoundFonts.GetAllUsersFolderPath, trvAvailable.SelectedNode.Text)
             Else
                 sfName = IO.Path.Combine(SoundFonts.GetUserFolderPath, trvAvailable.SelectedNode.Text)
