@@ -70,7 +70,9 @@ Public Class SpectrumGradientEditor
         Dim bottomgradientbrush As LinearGradientBrush
         Dim outlinepen As New Pen(LineColor)
         ' The checkerboard goes down first so that transparent blend colors show it through.
-        gr.FillRectangle(New HatchBrush(HatchStyle.LargeCheckerBoard, Color.White, Color.Gray), New Rectangle(MarginThickness, MarginThickness, Width - 2 * MarginThickness - 1, Height - 2 * MarginThickness - 1))
+        Using checkerbrush As New HatchBrush(HatchStyle.LargeCheckerBoard, Color.White, Color.Gray)
+            gr.FillRectangle(checkerbrush, New Rectangle(MarginThickness, MarginThickness, Width - 2 * MarginThickness - 1, Height - 2 * MarginThickness - 1))
+        End Using
         bottomgradientbrush = New LinearGradientBrush(New Point(MarginThickness, 0), New Point(Width - MarginThickness, 0), Color.White, Color.Black)
         bottomgradientbrush.InterpolationColors = Blend
         gr.FillRectangle(bottomgradientbrush, New Rectangle(MarginThickness, MarginThickness, Width - (2 * MarginThickness), Height - (2 * MarginThickness)))
@@ -90,6 +92,8 @@ Public Class SpectrumGradientEditor
                        New PointF(Blend.Positions(i) * (Width - (2 * MarginThickness)) + 2 * MarginThickness, MarginThickness), _
                        New PointF(Blend.Positions(i) * (Width - (2 * MarginThickness)) + MarginThickness, 2.1 * MarginThickness)})
         Next
+        bottomgradientbrush.Dispose()
+        outlinepen.Dispose()
     End Sub
 
     Protected Overrides Sub OnMouseDown(ByVal e As MouseEventArgs)
