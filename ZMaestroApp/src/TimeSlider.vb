@@ -204,7 +204,9 @@ Public Class TimeSlider
     Protected Overrides Sub OnPaint(ByVal e As System.Windows.Forms.PaintEventArgs)
         MyBase.OnPaint(e)
         ' Drawn before the clip so the border also covers the blank margins.
-        e.Graphics.DrawRectangle(New Drawing.Pen(GraphiteStyle.LineColor), 0, 0, Width - 1, Height - 1)
+        Using borderPen As New Drawing.Pen(GraphiteStyle.LineColor)
+            e.Graphics.DrawRectangle(borderPen, 0, 0, Width - 1, Height - 1)
+        End Using
 
         e.Graphics.SetClip(New Drawing.Rectangle(_leftBlank, 0, Width - _leftBlank - _rightBlank, Height))
         e.Graphics.TranslateTransform(_leftBlank, 0)
@@ -255,6 +257,7 @@ Public Class TimeSlider
 
             val += u
         Loop
+        f.Dispose()
         If Project IsNot Nothing AndAlso Project.LoopEnabled Then
             'Schleifenkörper
             If Project.LoopLength < (1 / 16) Then
@@ -267,6 +270,7 @@ Public Class TimeSlider
             Dim clr As Drawing.Drawing2D.LinearGradientBrush = New Drawing.Drawing2D.LinearGradientBrush(New Drawing.Point(loopRectStart + 1, 0), New Drawing.Point(CInt(loopRectStart + Math.Min(50, (loopRectEnd - loopRectStart) / 2)), 0), Drawing.Color.FromArgb(200, GraphiteStyle.TextColor), Drawing.Color.FromArgb(0, GraphiteStyle.TextColor))
             clr.WrapMode = Drawing.Drawing2D.WrapMode.TileFlipX
             e.Graphics.FillRectangle(clr, loopRectStart + 1, 1, loopRectEnd - loopRectStart - 2, 3)
+            clr.Dispose()
             GraphiteStyle.DrawImage(e.Graphics, leftLoopEdge, New Drawing.Rectangle(loopRectStart, 0, leftLoopEdge.Width, leftLoopEdge.Height), False, True)
             ' Aligned by its right side so the image sits inside the loop.
             GraphiteStyle.DrawImage(e.Graphics, rightLoopEdge, New Drawing.Rectangle(loopRectEnd - rightLoopEdge.Width, 0, rightLoopEdge.Width, rightLoopEdge.Height), False, True)
