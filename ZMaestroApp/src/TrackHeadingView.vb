@@ -169,6 +169,8 @@ Partial Public Class TrackHeadingView
             Exit Sub
         End If
 
+        If Project Is Nothing Then Exit Sub
+
         If e.Button = Windows.Forms.MouseButtons.Left Then
             ' An open master timeline takes the first 50 px from TrackStart, and every track row
             ' shifts down by 50, as in OnPaint.
@@ -234,7 +236,6 @@ Partial Public Class TrackHeadingView
                     If Not Me.ReadOnly AndAlso (New Rectangle(tkBounds.X + 1, tkBounds.Y + 1, 64 - 16, 48)).Contains(e.Location) Then
                         'We've changed its icon.
                         PopupTrack = tk
-                        UndoRedo.SaveUndo(Project, "Change Track Icon")
                         Me.IconMenu.Show(Me, New Point(tkBounds.X + 1, tkBounds.Y + 1 + 48))
                     ElseIf Not Me.ReadOnly AndAlso rectTitle.Contains(e.Location) Then
                         'We've clicked on the title to edit it.
@@ -298,7 +299,7 @@ Partial Public Class TrackHeadingView
                                 tk.Headphones = Not tk.Headphones
                             Else
                                 'Rectangle for record button
-                                If Not Me.ReadOnly AndAlso (New Rectangle(rectInstX + rectInstH * 2, rectInstY, rectInstH, rectInstH)).Contains(e.Location) Then
+                                If Not Me.ReadOnly AndAlso (tk.Type = TrackPartType.MIDI OrElse tk.Type = TrackPartType.Audio) AndAlso (New Rectangle(rectInstX + rectInstH * 2, rectInstY, rectInstH, rectInstH)).Contains(e.Location) Then
                                     'We've clicked the record button.
                                     UndoRedo.SaveUndo(Project, "Record Part")
                                     ' Recording makes this the only selected track.
@@ -671,10 +672,17 @@ Redraw:
             gr.FillRectangle(gradOpen, tkFilledBounds)
         End If
 
-        gr.DrawLine(New Pen(GraphiteStyle.LineColor, 1), tkBounds.X, tkBounds.Bottom - 1, Me.Width - 2, tkBounds.Bottom - 1)
-        gr.DrawLine(New Pen(Graphite.GetColor(0.3), 1), tkBounds.X, tkBounds.Y, Me.Width - 3, tkBounds.Y)
-        gr.DrawLine(New Pen(Graphite.GetColor(-0.05), 1), tkBounds.X, tkBounds.Bottom - 2, Me.Width - 2, tkBounds.Bottom - 2)
-        gr.DrawLine(New Pen(Graphite.GetColor(0.2), 1), Me.Width - 2, tkBounds.Y, Me.Width - 2, tkBounds.Bottom)
+        gradOpen.Dispose()
+        gradInstrument.Dispose()
+        gradDrum.Dispose()
+        gradAudio.Dispose()
+        gradVideo.Dispose()
+        gradPicture.Dispose()
+
+        DrawEdgeLine(gr, GraphiteStyle.LineColor, tkBounds.X, tkBounds.Bottom - 1, Me.Width - 2, tkBounds.Bottom - 1)
+        DrawEdgeLine(gr, Graphite.GetColor(0.3), tkBounds.X, tkBounds.Y, Me.Width - 3, tkBounds.Y)
+        DrawEdgeLine(gr, Graphite.GetColor(-0.05), tkBounds.X, tkBounds.Bottom - 2, Me.Width - 2, tkBounds.Bottom - 2)
+        DrawEdgeLine(gr, Graphite.GetColor(0.2), Me.Width - 2, tkBounds.Y, Me.Width - 2, tkBounds.Bottom)
 
         Dim b As Bitmap = Bitmap48FromIcon(t.Icon)
 
@@ -764,8 +772,10 @@ Redraw:
     ''' </summary>
     Protected Sub DrawMiniToolbarButton(ByVal gr As Graphics, ByVal icon As Bitmap, ByVal r As Rectangle, ByVal tooltip As String, Optional ByVal enabled As Boolean = True, Optional ByVal monochrome As Boolean = False, Optional ByVal checked As Boolean = False)
         'Check to see if mouse is on the button and adjust appropriately.
+        Dim faded As Bitmap = Nothing
         If Not enabled Then
-            icon = ZPixel.GraphicsUtils.MultiplyAlpha(icon, 0.5F)
+            faded = ZPixel.GraphicsUtils.MultiplyAlpha(icon, 0.5F)
+            icon = faded
         End If
         If enabled AndAlso Me.RectangleToScreen(r).Contains(MousePosition) Then
             If Me.ttpTracks.GetToolTip(Me) <> tooltip Then Me.ttpTracks.SetToolTip(Me, tooltip)
@@ -798,6 +808,8 @@ Redraw:
                 gr.DrawImage(icon, r.X + r.Width \ 2 - icon.Width \ 2, r.Y + r.Height \ 2 - icon.Height \ 2, icon.Width, icon.Height)
             End If
         End If
+
+        If faded IsNot Nothing Then faded.Dispose()
 
     End Sub
 
@@ -903,6 +915,12 @@ Redraw:
     Public Function RectAdd(ByVal rect1 As Rectangle, ByVal rect2 As Rectangle) As Rectangle
         Return New Rectangle(rect1.X + rect2.X, rect1.Y + rect2.Y, rect1.Width + rect2.Width, rect1.Height + rect2.Height)
     End Function
+
+    Private Sub DrawEdgeLine(ByVal gr As Graphics, ByVal c As Color, ByVal x1 As Integer, ByVal y1 As Integer, ByVal x2 As Integer, ByVal y2 As Integer)
+        Using p As New Pen(c, 1)
+            gr.DrawLine(p, x1, y1, x2, y2)
+        End Using
+    End Sub
 
     Public Sub SelectAll()
         If Project Is Nothing = False Then
