@@ -116,6 +116,8 @@ Partial Public Class TrackView
                         t.Icon = InstrumentIcon.Drum
                 End Select
 
+                UndoRedo.SaveUndo(Project, "Insert Part from Part Library")
+
                 UnselectAll()
                 l.Part.Selection.IsSelected = True
                 ' Snap to the grid. Example: MeasureSize 100, increment 0.25, x = 130 gives
@@ -187,9 +189,9 @@ Partial Public Class TrackView
                 ScrollWithMouse(p)
             End If
 
-            If drgevent.AllowedEffect Or DragDropEffects.Copy = DragDropEffects.Copy Then
+            If (drgevent.AllowedEffect And DragDropEffects.Copy) = DragDropEffects.Copy Then
                 drgevent.Effect = DragDropEffects.Copy
-            ElseIf drgevent.AllowedEffect Or DragDropEffects.Move = DragDropEffects.Move Then
+            ElseIf (drgevent.AllowedEffect And DragDropEffects.Move) = DragDropEffects.Move Then
                 drgevent.Effect = DragDropEffects.Move
             Else
                 drgevent.Effect = DragDropEffects.None
