@@ -14,7 +14,7 @@ Partial Public Class TrackView
                 If p.Selection.Rect.Contains(e.Location) Then
                     If _mergePart1 Is Nothing Then
                         _mergePart1 = p
-                    Else
+                    ElseIf p IsNot _mergePart1 Then
                         If _mergePart1.Type = p.Type Then
                             If p.Type = TrackPartType.Audio Then
                                 ' A channel mismatch returns without leaving merge mode, so the
@@ -165,7 +165,9 @@ Partial Public Class TrackView
         ' MeasureSize must be positive here, because in VB a step of zero never ends the loop.
         For i As Integer = MeasureSize To Math.Max(Width, AutoScrollMinSize.Width) Step MeasureSize
             If i >= e.ClipRectangle.X AndAlso i <= e.ClipRectangle.Right Then
-                e.Graphics.DrawLine(New Pen(linecolor, 1), i, 0, i, Math.Max(Height, AutoScrollMinSize.Height))
+                Using linePen As New Pen(linecolor, 1)
+                    e.Graphics.DrawLine(linePen, i, 0, i, Math.Max(Height, AutoScrollMinSize.Height))
+                End Using
             End If
         Next
 
@@ -227,7 +229,7 @@ Partial Public Class TrackView
                     e.Graphics.DrawString("Right-click to add an empty part or click record.", Me.Font, New SolidBrush(TextColor), New RectangleF(20, offset - TrackHeight, 0, TrackHeight), New StringFormat() With {.LineAlignment = StringAlignment.Center})
                 End If
 
-                If SpecialMode = SpecialModeEnum.None AndAlso DragPart IsNot Nothing AndAlso New Rectangle(0, offset - TrackHeight - AutoScrollPosition.Y, Width, TrackHeight).Contains(PointToClient(MousePosition)) Then
+                If SpecialMode = SpecialModeEnum.None AndAlso DragPart IsNot Nothing AndAlso New Rectangle(0, offset - TrackHeight + AutoScrollPosition.Y, Width, TrackHeight).Contains(PointToClient(MousePosition)) Then
                     ' The preview is marked valid only when the track type matches and
                     ' PartPositionPoss allows the position.
                     PaintDragPart(e, offset - TrackHeight, trk.Type = DragPart.Type AndAlso PartPositionPoss(DragPart.Start, DragPart.Length, DragPart.Repeats, trk, Nothing), linecolor)
@@ -259,7 +261,7 @@ Partial Public Class TrackView
 
         ' With the pointer below the last track, the drop preview shows as a new row and is always
         ' drawn as valid.
-        If DragPart IsNot Nothing AndAlso PointToClient(MousePosition).Y > offset - TrackHeight Then
+        If DragPart IsNot Nothing AndAlso PointToClient(MousePosition).Y - AutoScrollPosition.Y > offset - TrackHeight Then
             e.Graphics.SmoothingMode = SmoothingMode.None
             Dim highline As New Pen(linecolor, 4)
             highline.DashStyle = Drawing2D.DashStyle.Dash
