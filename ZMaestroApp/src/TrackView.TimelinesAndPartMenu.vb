@@ -53,7 +53,9 @@ Partial Public Class TrackView
         gr.InterpolationMode = Drawing2D.InterpolationMode.NearestNeighbor
         ' The hint is shown only when the timeline holds just the single starting event.
         If timelineEnabled AndAlso t.Count = 1 AndAlso t(0).Position = 0 Then
-            gr.DrawString("Right-click to create and delete control points.", Me.Font, New SolidBrush(GraphiteStyle.TextColor), New RectangleF(50, y, 0, 50), New StringFormat() With {.LineAlignment = StringAlignment.Center})
+            Using hintBrush As New SolidBrush(GraphiteStyle.TextColor)
+                gr.DrawString("Right-click to create and delete control points.", Me.Font, hintBrush, New RectangleF(50, y, 0, 50), New StringFormat() With {.LineAlignment = StringAlignment.Center})
+            End Using
         End If
         mousePos = Me.PointToClient(MousePosition)
         Dim i As Integer
@@ -128,11 +130,14 @@ Partial Public Class TrackView
                                 ' For rising segments the icon is flipped. It is cloned first so
                                 ' the rotation does not alter the bitmap the resource returned.
                                 If nextEvent.Value > .Value Then
+                                    Dim original As Bitmap = fadeImage
                                     fadeImage = fadeImage.Clone
+                                    original.Dispose()
                                     fadeImage.RotateFlip(RotateFlipType.Rotate180FlipX)
                                 End If
 
                                 GraphiteStyle.DrawImage(gr, fadeImage, New Rectangle(clickRect.X + 2, clickRect.Y + 2, 12, 12), True, True)
+                                If fadeImage IsNot Nothing Then fadeImage.Dispose()
                             End If
 
                         End If
@@ -196,6 +201,8 @@ Partial Public Class TrackView
             gr.DrawRectangle(New Pen(GraphiteStyle.TextColor), drgSelectTimeline.dragRectangle)
 
         End If
+        pen.Dispose()
+        b.Dispose()
 
 
     End Sub
