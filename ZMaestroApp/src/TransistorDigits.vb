@@ -21,8 +21,8 @@ Partial Module TransistorDigits
     End Function
 
     Public Function DisplayNumber(ByVal g As Graphics, ByVal number As String, ByVal drect As RectangleF) As Single
+        Dim offset As Single = 0
         Try
-            Dim offset As Single = 0
             Dim hasDot As Boolean = False
             Dim chars() As Char = number.ToCharArray
             For i As Integer = 0 To chars.Length - 1
@@ -39,7 +39,7 @@ Partial Module TransistorDigits
                         DrawDigit(g, -1, New Point(CInt(drect.X + offset), CInt(drect.Y)), hasDot, drect.Height)
                     Else
                         ' Any character other than a digit, "-" or "." makes Short.Parse throw;
-                        ' the catch stops drawing and the function returns 0.
+                        ' the catch stops drawing and the function returns the width drawn so far.
                         DrawDigit(g, Short.Parse(c.ToString), New Point(CInt(drect.X + offset), CInt(drect.Y)), hasDot, drect.Height)
                     End If
                     ' Each digit advances 15 whatever the height, so "-1.5" returns 15+15+2+15 =
@@ -52,6 +52,7 @@ Partial Module TransistorDigits
             Return offset
         Catch ex As Exception
         End Try
+        Return offset
     End Function
 
 End Module
