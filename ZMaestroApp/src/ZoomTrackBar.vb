@@ -80,7 +80,7 @@ Public Class ZoomTrackBar
 
         Dim r As Drawing.Rectangle = New Drawing.Rectangle(_minX, 0, Width - _rightX, Height)
 
-        Dim newRect = New Drawing.Rectangle((CInt((r.Width / (Maximum - Minimum)) * Value) + r.X - 5), 2, 10, Height - 4)
+        Dim newRect = New Drawing.Rectangle((CInt((r.Width / (Maximum - Minimum)) * (Value - Minimum)) + r.X - 5), 2, 10, Height - 4)
         Dim st As Windows.Forms.VisualStyles.TrackBarThumbState = New Windows.Forms.VisualStyles.TrackBarThumbState
         If Control.MouseButtons = Windows.Forms.MouseButtons.Left AndAlso Capture Then
             st = Windows.Forms.VisualStyles.TrackBarThumbState.Pressed
@@ -90,11 +90,13 @@ Public Class ZoomTrackBar
             st = Windows.Forms.VisualStyles.TrackBarThumbState.Normal
         End If
 
-        GraphiteStyle.DrawImage(e.Graphics, My.Resources.Zoom, New Drawing.Rectangle(4, CInt((Height / 2) - 6), My.Resources.Zoom.Width, My.Resources.Zoom.Height), True, True)
+        Using zoom As Drawing.Bitmap = My.Resources.Zoom
+            GraphiteStyle.DrawImage(e.Graphics, zoom, New Drawing.Rectangle(4, CInt((Height / 2) - 6), zoom.Width, zoom.Height), True, True)
+        End Using
 
         If DrawLines Then
             For Each p As Double In New Double() {20, 40, 150, 250} 'the ticks that should be drawn as tho ther are important to the user
-                Dim x As Integer = CInt(r.Width / (Maximum - Minimum) * p + r.X)
+                Dim x As Integer = CInt(r.Width / (Maximum - Minimum) * (p - Minimum) + r.X)
                 GraphiteStyle.DrawLine(e.Graphics, New Drawing.Point(x, 0), New Drawing.Point(x, Height))
             Next
         End If
