@@ -147,6 +147,7 @@ Public Class Compressor
 			sum -= buffer(currInd)
 			buffer(currInd) = newSample * newSample
 			sum += buffer(currInd)
+			If sum < 0 Then sum = 0.0
 			Return Math.Sqrt(sum / buffer.Length)
 		End Function
 
