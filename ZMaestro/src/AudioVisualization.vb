@@ -52,7 +52,9 @@ Public Class AudioVisualization
         ' neighbouring pixels.
         g.InterpolationMode = InterpolationMode.NearestNeighbor
         For x As Integer = 0 To buffers.Count - 1
-            g.DrawImage(GetWaveBitmap(buffers(x), p, width, height \ buffers.Count, 0, buffers(x).Count), New Point(0, x * (height \ buffers.Count)))
+            Using strip As Bitmap = GetWaveBitmap(buffers(x), p, width, height \ buffers.Count, 0, buffers(x).Count)
+                g.DrawImage(strip, New Point(0, x * (height \ buffers.Count)))
+            End Using
         Next
         g.Dispose()
         Return bmp
@@ -87,7 +89,9 @@ Public Class AudioVisualization
         ' strip reads only its own channel from the interleaved stream. With chans 0 the loop is
         ' skipped and a blank bitmap results.
         For x As Integer = 0 To chans - 1
-            g.DrawImage(GetWaveBitmap(buffer, p, width, height \ chans, start, length, chans, x), New Point(0, x * (height \ chans)))
+            Using strip As Bitmap = GetWaveBitmap(buffer, p, width, height \ chans, start, length, chans, x)
+                g.DrawImage(strip, New Point(0, x * (height \ chans)))
+            End Using
         Next
         g.Dispose()
         Return bmp
@@ -133,7 +137,7 @@ Public Class AudioVisualization
                 ' column holds only positive or only negative samples.
                 Dim MaxSample As Short = 0
                 Dim MinSample As Short = 0
-                For i As Integer = 0 To CInt(Math.Floor(PixelSamples)) - 1
+                For i As Integer = 0 To Math.Max(1, CInt(Math.Floor(PixelSamples))) - 1
                     MaxSample = Math.Max(MaxSample, buffer(i + SampleIndex))
                     MinSample = Math.Min(MinSample, buffer(i + SampleIndex))
                 Next
@@ -219,6 +223,7 @@ Public Class AudioVisualization
             ' Checked after each block so a long analysis can stop early; callers must accept
             ' Nothing.
             If Not bw Is Nothing AndAlso bw.CancellationPending Then
+                fft.Dispose()
                 Return Nothing
             End If
         Next
@@ -226,7 +231,7 @@ Public Class AudioVisualization
         Dim ret As New Bitmap(output.GetUpperBound(1) + 1, output.GetUpperBound(0) + 1, PixelFormat.Format32bppPArgb)
         ' UnlockBits in the Finally writes the buffer back into the bitmap and releases the lock
         ' even if a write throws.
-        Dim data As BitmapData = ret.LockBits(New Rectangle(0, 0, ret.Width, ret.Height), ImageLockMode.WriteOnly, PixelFormat.Format32bppArgb)
+        Dim data As BitmapData = ret.LockBits(New Rectangle(0, 0, ret.Width, ret.Height), ImageLockMode.WriteOnly, PixelFormat.Format32bppPArgb)
         Try
             Dim bdata As New FastBufferInt32(data.Scan0)
             For y As Integer = 0 To output.GetUpperBound(0)
@@ -450,6 +455,7 @@ Public Class AudioVisualization
             ' positions to start at 0 and end at 1.
             lg.InterpolationColors = Blend
             g.FillRectangle(lg, 0, 0, 256, 1)
+            lg.Dispose()
             g.Dispose()
 
             ' 32bpp pixels lie in memory as blue, green, red, alpha bytes, which GetColor reads
