@@ -99,6 +99,7 @@ Public Class BlockingQueue(Of T)
         If Not _semaphore Is Nothing Then
             _semaphore.Close()
             _semaphore = Nothing
+            _cancel.Close()
         End If
     End Sub
 
