@@ -14,7 +14,7 @@ Public Class CaptureSound
     Private CaptureBufferSize As Integer = 0
     Private NextCaptureOffset As Integer = 0
     Private inputFormat As WaveFormat
-    Private pos As Integer = 0
+    Private pos As Long = 0
     Dim MaxVolumes() As Double
 
     Public Sub New(ByVal s As IO.Stream, ByVal format As WaveFormat)
@@ -41,9 +41,9 @@ Public Class CaptureSound
         pos += e.BytesRecorded
         Dim channels = Format.Channels
         If CaptureVolume Then
-            ' Sized for two channels. Peaks restart at zero for every callback, so they describe
+            ' Sized for the device's channel count. Peaks restart at zero for every callback, so they describe
             ' the latest buffer only.
-            Dim tempBuffer(1) As Double 'stereo
+            Dim tempBuffer(channels - 1) As Double 'one per channel
 
             ' Assumes interleaved 16-bit samples: every 2 bytes is one sample, and the channel is
             ' the sample index mod channels.
