@@ -21,7 +21,15 @@ Public Module CodecManager
         If _inited Then Return
         Dim streamType As Type = GetType(AudioStream)
         For Each asm As Assembly In AppDomain.CurrentDomain.GetAssemblies
-            For Each typ As Type In asm.GetTypes
+            Dim asmTypes As Type()
+            Try
+                asmTypes = asm.GetTypes
+            Catch ex As ReflectionTypeLoadException
+                ' Only the types that loaded are kept; the others are Nothing.
+                asmTypes = ex.Types
+            End Try
+            For Each typ As Type In asmTypes
+                If typ Is Nothing Then Continue For
                 Try
                     ' Abstract types are skipped because they cannot be constructed later.
                     If typ.Name = "AiffStream" OrElse typ.IsAbstract Then Continue For
