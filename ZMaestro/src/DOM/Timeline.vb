@@ -84,7 +84,7 @@ Namespace DOM
                         End If
                         'we found the timeline events before and after this section, interpolate
                         Return InterpolateValue(evtPrev, curEvt, pos)
-                    ElseIf curEvt.Position = pos Then
+                    ElseIf curEvt.Position = pos OrElse (evtPrev Is Nothing AndAlso curEvt.Position > pos) Then
                         Return curEvt.Value
                     End If
                     evtPrev = curEvt
