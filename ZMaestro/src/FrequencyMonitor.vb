@@ -156,6 +156,10 @@ Public Class FrequencyMonitor
 					_waveIn.Dispose()
 					_waveIn = Nothing
 				End If
+				If fft IsNot Nothing Then
+					fft.Dispose()
+					fft = Nothing
+				End If
 			End If
 		End If
 		Me.disposedValue = True
