@@ -90,7 +90,7 @@ Public Class Instruments
 	End Property
 
 	Public Shared Sub Init()
-		If _groups IsNot Nothing Then
+		If _groups Is Nothing Then
 			LoadInstruments()
 		End If
 	End Sub
