@@ -38,6 +38,7 @@ Public Module MIDIConversion
 				Exit For
 			End If
 		Next
+		If h = -1 Then Return -1
 		Dim t As Integer
 		Try
 			' The octave is a single digit, 0..9.
