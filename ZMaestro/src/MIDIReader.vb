@@ -35,7 +35,7 @@ Public Module MIDIReader
 
     Function StuffInt32(ByVal b1 As Byte, ByVal b2 As Byte, _
         ByVal b3 As Byte, ByVal b4 As Byte) As UInteger
-        Return (b1 << 0) Or (b2 << 0) Or (b3 << 0) Or b4
+        Return (CUInt(b1) << 24) Or (CUInt(b2) << 16) Or (CUInt(b3) << 8) Or CUInt(b4)
     End Function
 
     ''' <summary>
@@ -413,8 +413,6 @@ Public Module MIDIReader
                     ElseIf status = SysExType.Continuation Then
                         'SysEx.
                         runningStatus = 0
-                        Dim mfr As Byte = bin.ReadByte()
-                        If (mfr And &H80) > 0 Then Throw New FileFormatException("Escaped message")
                         Dim len As Integer = ReadVarLength(bin)
                         If len < 0 OrElse len > p + trackLen - s.Position Then Throw New FileFormatException("Invalid SysEx length.")
                         bin.ReadBytes(len)
