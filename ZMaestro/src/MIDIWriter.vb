@@ -146,7 +146,7 @@ Public Class MIDIWriter
                 e.Data2 = 127
                 e.Position = p.Start + i * p.Length + n.Start
                 If i = Math.Ceiling(p.Repeats / p.Length) Then
-                    If e.Position < p.Start + p.Length + p.Repeats Then mc.Events.Add(e)
+                    If e.Position < p.Start + p.Length + p.Repeats Then mc.Events.Add(e) Else Continue For
                 Else
                     mc.Events.Add(e)
                 End If
