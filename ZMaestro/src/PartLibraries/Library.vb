@@ -145,8 +145,9 @@ Public Class Library
         l._fileName = fileName
         Return l
     End Function
+    Private Shared ReadOnly _loadSerializer As New Xml.Serialization.XmlSerializer(GetType(Library), New Type() {GetType(DOM.AudioPart), GetType(DOM.MIDIPart), GetType(DOM.MIDIDrumPart), GetType(Codecs.WaveFormat), GetType(ZAudio.Wave.WaveFormat)})
     Public Shared Function LoadXML(ByVal stream As IO.Stream) As Library
-        Dim X As New Xml.Serialization.XmlSerializer(GetType(Library), New Type() {GetType(ZAudio.Wave.WaveFormat)})
+        Dim X As Xml.Serialization.XmlSerializer = _loadSerializer
         Dim settings As New Xml.XmlReaderSettings()
         ' A document with a DOCTYPE is rejected, and with no resolver no external resource is
         ' fetched.
@@ -192,7 +193,7 @@ Public Class Library
 
     Public Sub FinishLoad()
         If _deferredLoad = True Then
-            Using pkg As Package = System.IO.Packaging.Package.Open(Me.FileName, FileMode.Open)
+            Using pkg As Package = System.IO.Packaging.Package.Open(Me.FileName, FileMode.Open, FileAccess.Read)
                 LoadFromPackage(pkg)
             End Using
             ' Cleared only after LoadFromPackage succeeds. A failed load stays deferred and can be
