@@ -64,7 +64,7 @@ Namespace Playback.LowLevel
 
                 'Unload all SoundFonts 
                 Dim i As UInteger
-                For i = 0 To CUInt(Synthesizer.SoundFontCount)
+                For i = 1 To CUInt(Synthesizer.SoundFontCount)
                     Call Synthesizer.SFontUnload(i, False)
                 Next
 
