@@ -6,17 +6,17 @@ Namespace Playback.LowLevel
 ''' CloseMIDI after the last one.
 ''' </summary>
 Public Class LowLevelMIDI
-	Private hmidi As Integer
+	Private hmidi As IntPtr
 
 	<DllImport("winmm.dll", SetLastError:=True, ExactSpelling:=True, CharSet:=CharSet.Ansi)> _
 	Private Shared Function midiOutClose( _
-	  ByVal hMidiOut As Integer _
+	  ByVal hMidiOut As IntPtr _
 	  ) As Integer
 	End Function
 
 	<DllImport("winmm.dll", SetLastError:=True, ExactSpelling:=True, CharSet:=CharSet.Ansi)> _
 	Private Shared Function midiOutOpen( _
-	  ByRef lphMidiOut As Integer, _
+	  ByRef lphMidiOut As IntPtr, _
 	  ByVal uDeviceID As Integer, _
 	  ByVal dwCallback As Integer, _
 	  ByVal dwInstance As Integer, _
@@ -26,7 +26,7 @@ Public Class LowLevelMIDI
 
 	<DllImport("winmm.dll", SetLastError:=True, ExactSpelling:=True, CharSet:=CharSet.Ansi)> _
 	Private Shared Function midiOutShortMsg( _
-	  ByVal hMidiOut As Integer, _
+	  ByVal hMidiOut As IntPtr, _
 	  ByVal dwMsg As Integer _
 	  ) As Integer
 	End Function
@@ -37,12 +37,15 @@ Public Class LowLevelMIDI
 
 	Public Sub OpenMIDI()
 		' &HFFFFFFFF is -1, the MIDI mapper device. Flags 0 means no callback.
-		midiOutOpen(hmidi, &HFFFFFFFF, &H0, &H0, &H0)
+		Dim result As Integer = midiOutOpen(hmidi, &HFFFFFFFF, &H0, &H0, &H0)
+		If result <> 0 Then
+			Throw New InvalidOperationException("midiOutOpen failed with error code " & result.ToString() & ".")
+		End If
 	End Sub
 
 	Public Sub SetChannelInstrument(ByVal channel As Integer, ByVal instrument As Integer)
-		If channel > 16 Or channel < 0 Then
-			Throw New ArgumentException("Channel number must be from 0 to 16.", "channel")
+		If channel > 15 Or channel < 0 Then
+			Throw New ArgumentException("Channel number must be from 0 to 15.", "channel")
 		End If
 		If instrument > &H7F Or instrument < &H0 Then
 			Throw New ArgumentException("Instrument number must be from 0 to 127.", "instrument")
