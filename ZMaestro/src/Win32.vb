@@ -25,6 +25,10 @@ Friend Module Win32
     Private Function GetCurrentProcess() As IntPtr
     End Function
 
+    <DllImport("kernel32.dll", SetLastError:=True)>
+    Private Function CloseHandle(ByVal hObject As IntPtr) As Boolean
+    End Function
+
     ' <summary>Retreives the access token associated with the specified process</summary>
     ' <param name="phtok">The access token returned by the `OpenProcessToken` function</param>
     ' <remarks>Found here: http://msdn.microsoft.com/en-us/library/ms724228(VS.85).aspx</remarks>
@@ -336,7 +340,11 @@ Friend Module Win32
         Dim ProcessToken As IntPtr = win32.GetProcessTokenHandle(Process.GetCurrentProcess)
         ' The type value goes in the dwFlags position, and the process token selects whose folder
         ' is resolved.
-        win32.SHGetFolderPath(IntPtr.Zero, folder, ProcessToken, type, s)
+        Try
+            win32.SHGetFolderPath(IntPtr.Zero, folder, ProcessToken, type, s)
+        Finally
+            CloseHandle(ProcessToken)
+        End Try
         Return s.ToString
     End Function
 #End Region
