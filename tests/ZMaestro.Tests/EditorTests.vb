@@ -364,7 +364,8 @@ Public Class EditorTests
 #Region "Part browser"
     ''' <summary>
     ''' F11: a part library entry dragged from the browser and dropped below the tracks becomes a
-    ''' new track of the part's kind holding a copy of the part on the grid.
+    ''' new track of the part's kind holding a copy of the part on the grid, which one undo takes
+    ''' away.
     ''' </summary>
     <Fact>
     Public Sub LibraryPartDroppedBelowTheTracksMakesATrack()
@@ -380,6 +381,9 @@ Public Class EditorTests
             Assert.Equal("Groove", t.Parts(0).Name)
             Assert.NotSame(groove.Part, t.Parts(0))
             Assert.Equal(2.25, t.Parts(0).Start)
+            Assert.Equal("Insert Part from Part Library", UndoRedo.Undos(UndoRedo.currentUndo).Name)
+            Assert.Single(UndoRedo.Undo(tv.Project).Tracks)
+            UndoRedo.Redo(tv.Project)
         Finally
             f.Close()
         End Try

@@ -33,12 +33,13 @@ Public Class ProgramJobTests
     End Function
 
     ''' <summary>
-    ''' A standard MIDI file of one track, 96 ticks to the quarter: C4, then E4, a quarter each.
+    ''' A standard MIDI file of one track, 96 ticks to the quarter: a one-byte SysEx escape packet
+    ''' (F7, its length, its data), then C4 and E4, a quarter each.
     ''' </summary>
     Private Shared Function MidiFile() As String
         Dim file = TempFile(".mid")
-        IO.File.WriteAllBytes(file, New Byte() {&H4D, &H54, &H68, &H64, 0, 0, 0, 6, 0, 0, 0, 1, 0, 96, &H4D, &H54, &H72, &H6B, 0, 0, 0, 20,
-                                                 0, &H90, 60, 100, 96, &H80, 60, 0, 0, &H90, 64, 100, 96, &H80, 64, 0, 0, &HFF, &H2F, 0})
+        IO.File.WriteAllBytes(file, New Byte() {&H4D, &H54, &H68, &H64, 0, 0, 0, 6, 0, 0, 0, 1, 0, 96, &H4D, &H54, &H72, &H6B, 0, 0, 0, 24,
+                                                 0, &HF7, 1, &HF7, 0, &H90, 60, 100, 96, &H80, 60, 0, 0, &H90, 64, 100, 96, &H80, 64, 0, 0, &HFF, &H2F, 0})
         Return file
     End Function
 
