@@ -402,17 +402,12 @@ Public Module MIDIReader
                                 'ignore time stamps.
                                 If len <> 5 Then Throw New FileFormatException("Invalid SMPTE offset length.")
                         End Select
-                    ElseIf status = SysExType.Start Then
-                        'SysEx.
+                    ElseIf status = SysExType.Start OrElse status = SysExType.Continuation Then
+                        'SysEx. A start (F0) and a continuation or escape (F7) are both a length and
+                        'that many data bytes.
                         runningStatus = 0
                         ' Running status was cleared above, so a data byte after a SysEx throws
                         ' instead of reusing the last channel status.
-                        Dim len As Integer = ReadVarLength(bin)
-                        If len < 0 OrElse len > p + trackLen - s.Position Then Throw New FileFormatException("Invalid SysEx length.")
-                        bin.ReadBytes(len)
-                    ElseIf status = SysExType.Continuation Then
-                        'SysEx.
-                        runningStatus = 0
                         Dim len As Integer = ReadVarLength(bin)
                         If len < 0 OrElse len > p + trackLen - s.Position Then Throw New FileFormatException("Invalid SysEx length.")
                         bin.ReadBytes(len)
