@@ -104,9 +104,13 @@ Public Class Library
         End Using
     End Sub
 
+    ''' <summary>
+    ''' Saving and loading use this one serializer, so both know the same part and format types.
+    ''' </summary>
+    Private Shared ReadOnly _serializer As New Xml.Serialization.XmlSerializer(GetType(Library), New Type() {GetType(DOM.AudioPart), GetType(DOM.MIDIPart), GetType(DOM.MIDIDrumPart), GetType(Codecs.WaveFormat), GetType(ZAudio.Wave.WaveFormat)})
+
     Public Sub SaveXML(s As Stream)
-        Dim X As New Xml.Serialization.XmlSerializer(GetType(Library), New Type() {GetType(DOM.AudioPart), GetType(DOM.MIDIPart), GetType(DOM.MIDIDrumPart), GetType(Codecs.WaveFormat), GetType(ZAudio.Wave.WaveFormat)})
-        X.Serialize(s, Me)
+        _serializer.Serialize(s, Me)
     End Sub
 
     Public Sub SavePackage(s As Stream)
@@ -145,16 +149,14 @@ Public Class Library
         l._fileName = fileName
         Return l
     End Function
-    Private Shared ReadOnly _loadSerializer As New Xml.Serialization.XmlSerializer(GetType(Library), New Type() {GetType(DOM.AudioPart), GetType(DOM.MIDIPart), GetType(DOM.MIDIDrumPart), GetType(Codecs.WaveFormat), GetType(ZAudio.Wave.WaveFormat)})
     Public Shared Function LoadXML(ByVal stream As IO.Stream) As Library
-        Dim X As Xml.Serialization.XmlSerializer = _loadSerializer
         Dim settings As New Xml.XmlReaderSettings()
         ' A document with a DOCTYPE is rejected, and with no resolver no external resource is
         ' fetched.
         settings.DtdProcessing = Xml.DtdProcessing.Prohibit
         settings.XmlResolver = Nothing
         Using reader As Xml.XmlReader = Xml.XmlReader.Create(stream, settings)
-            Return CType(X.Deserialize(reader), Library)
+            Return CType(_serializer.Deserialize(reader), Library)
         End Using
     End Function
     Public Shared Function LoadPackage(fileName As String, deferred As Boolean) As Library
