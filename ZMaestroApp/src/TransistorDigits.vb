@@ -49,7 +49,6 @@ Partial Module TransistorDigits
                     offset += 2
                 End If
             Next
-            Return offset
         Catch ex As Exception
         End Try
         Return offset
