@@ -41,8 +41,8 @@ Public Class CaptureSound
         pos += e.BytesRecorded
         Dim channels = Format.Channels
         If CaptureVolume Then
-            ' Sized for the device's channel count. Peaks restart at zero for every callback, so they describe
-            ' the latest buffer only.
+            ' Sized for the device's channel count. Peaks restart at zero for every callback, so
+            ' they describe the latest buffer only.
             Dim tempBuffer(channels - 1) As Double 'one per channel
 
             ' Assumes interleaved 16-bit samples: every 2 bytes is one sample, and the channel is
