@@ -32,23 +32,7 @@ Public Class GraphiteLabel
 
 		If AutoEllipsis Then format.Trimming = StringTrimming.EllipsisCharacter
 
-		Select Case TextAlign
-			Case ContentAlignment.BottomCenter, ContentAlignment.BottomLeft, ContentAlignment.BottomRight
-				format.LineAlignment = StringAlignment.Far
-			Case ContentAlignment.MiddleCenter, ContentAlignment.MiddleLeft, ContentAlignment.MiddleRight
-				format.LineAlignment = StringAlignment.Center
-			Case ContentAlignment.TopCenter, ContentAlignment.TopLeft, ContentAlignment.TopRight
-				format.LineAlignment = StringAlignment.Near
-		End Select
-
-		Select Case TextAlign
-			Case ContentAlignment.BottomCenter, ContentAlignment.MiddleCenter, ContentAlignment.TopCenter
-				format.Alignment = StringAlignment.Center
-			Case ContentAlignment.BottomRight, ContentAlignment.MiddleRight, ContentAlignment.TopRight
-				format.Alignment = StringAlignment.Far
-			Case ContentAlignment.BottomLeft, ContentAlignment.MiddleLeft, ContentAlignment.TopLeft
-				format.Alignment = StringAlignment.Near
-		End Select
+		SetAlignment(format, TextAlign)
 
 		' The text box is the client area minus Padding. AutoEllipsis trims overflowing text
 		' with "..." at the end of what fits.

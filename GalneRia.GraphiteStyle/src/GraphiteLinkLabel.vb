@@ -25,30 +25,9 @@ Public Class GraphiteLinkLabel
 		Dim format As StringFormat = New StringFormat()
 		Dim ralign As Rectangle
 
-		' In the first Select, TextAlign's row (Top, Middle or Bottom) sets the vertical
-		' alignment. In the second, its column (Left, Center or Right) sets the horizontal
-		' alignment.
 		If AutoEllipsis Then format.Trimming = StringTrimming.EllipsisCharacter
 
-		Select Case TextAlign
-			Case ContentAlignment.BottomCenter, ContentAlignment.BottomLeft, ContentAlignment.BottomRight
-				format.LineAlignment = StringAlignment.Far
-			Case ContentAlignment.MiddleCenter, ContentAlignment.MiddleLeft, ContentAlignment.MiddleRight
-				format.LineAlignment = StringAlignment.Center
-			Case ContentAlignment.TopCenter, ContentAlignment.TopLeft, ContentAlignment.TopRight
-				format.LineAlignment = StringAlignment.Near
-		End Select
-
-		Select Case TextAlign
-			Case ContentAlignment.BottomCenter, ContentAlignment.MiddleCenter, ContentAlignment.TopCenter
-				format.Alignment = StringAlignment.Center
-
-			Case ContentAlignment.BottomLeft, ContentAlignment.MiddleLeft, ContentAlignment.TopLeft
-				format.Alignment = StringAlignment.Near
-
-			Case ContentAlignment.BottomRight, ContentAlignment.MiddleRight, ContentAlignment.TopRight
-				format.Alignment = StringAlignment.Far
-		End Select
+		SetAlignment(format, TextAlign)
 
 		' The text box is the control minus its Padding. With Width 100 and Padding 3 on every
 		' side, it is x = 3 to 97.

@@ -178,6 +178,30 @@ Public Module GraphiteStyle
     End Sub
 
     ''' <summary>
+    ''' Aligns sf as a label's TextAlign says: the row (Top, Middle or Bottom) sets the vertical
+    ''' alignment, and the column (Left, Center or Right) the horizontal.
+    ''' </summary>
+    Friend Sub SetAlignment(ByVal sf As StringFormat, ByVal align As ContentAlignment)
+        Select Case align
+            Case ContentAlignment.BottomCenter, ContentAlignment.BottomLeft, ContentAlignment.BottomRight
+                sf.LineAlignment = StringAlignment.Far
+            Case ContentAlignment.MiddleCenter, ContentAlignment.MiddleLeft, ContentAlignment.MiddleRight
+                sf.LineAlignment = StringAlignment.Center
+            Case ContentAlignment.TopCenter, ContentAlignment.TopLeft, ContentAlignment.TopRight
+                sf.LineAlignment = StringAlignment.Near
+        End Select
+
+        Select Case align
+            Case ContentAlignment.BottomCenter, ContentAlignment.MiddleCenter, ContentAlignment.TopCenter
+                sf.Alignment = StringAlignment.Center
+            Case ContentAlignment.BottomLeft, ContentAlignment.MiddleLeft, ContentAlignment.TopLeft
+                sf.Alignment = StringAlignment.Near
+            Case ContentAlignment.BottomRight, ContentAlignment.MiddleRight, ContentAlignment.TopRight
+                sf.Alignment = StringAlignment.Far
+        End Select
+    End Sub
+
+    ''' <summary>
     ''' compatible selects GDI+ DrawString. Otherwise the StringFormat is translated into
     ''' TextRenderer flags.
     ''' </summary>
