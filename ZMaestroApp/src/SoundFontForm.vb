@@ -467,16 +467,20 @@ Public Class SoundFontForm
         ShellExecuteEx(args)
     End Sub
 
+    ''' <summary>
+    ''' Node text is relative. A node under My SoundFonts uses the user folder. Otherwise the
+    ''' all-users folder is tried first, and the user folder is used if the file is not there.
+    ''' </summary>
+    Private Function SelectedSoundFontPath() As String
+        If trvAvailable.SelectedNode.Parent IsNot trvAvailable.Nodes("nodCurrUser") AndAlso IO.File.Exists(IO.Path.Combine(SoundFonts.GetAllUsersFolderPath, trvAvailable.SelectedNode.Text)) = True Then
+            Return IO.Path.Combine(SoundFonts.GetAllUsersFolderPath, trvAvailable.SelectedNode.Text)
+        End If
+        Return IO.Path.Combine(SoundFonts.GetUserFolderPath, trvAvailable.SelectedNode.Text)
+    End Function
+
     Private Sub PropertiesToolStripMenuItem_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles PropertiesToolStripMenuItem.Click
         If trvAvailable.SelectedNode IsNot Nothing AndAlso trvAvailable.SelectedNode.Tag IsNot Nothing Then
-            Dim sfName As String = trvAvailable.SelectedNode.Text
-            ' Node text is relative. A node under My SoundFonts uses the user folder. Otherwise the
-            ' all-users folder is tried first, and the user folder is used if the file is not there.
-            If trvAvailable.SelectedNode.Parent IsNot trvAvailable.Nodes("nodCurrUser") AndAlso IO.File.Exists(IO.Path.Combine(SoundFonts.GetAllUsersFolderPath, trvAvailable.SelectedNode.Text)) = True Then
-                sfName = IO.Path.Combine(SoundFonts.GetAllUsersFolderPath, trvAvailable.SelectedNode.Text)
-            Else
-                sfName = IO.Path.Combine(SoundFonts.GetUserFolderPath, trvAvailable.SelectedNode.Text)
-            End If
+            Dim sfName As String = SelectedSoundFontPath()
             Dim info As New SHELLEXECUTEINFO
             ' The shell checks cbSize, so it must be set to the size of the marshalled structure.
             info.cbSize = Runtime.InteropServices.Marshal.SizeOf(CObj(info))
@@ -495,12 +499,7 @@ Public Class SoundFontForm
 
     Private Sub OpenContainingFolderToolStripMenuItem_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles OpenContainingFolderToolStripMenuItem.Click
         If trvAvailable.SelectedNode IsNot Nothing AndAlso trvAvailable.SelectedNode.Tag IsNot Nothing Then
-            Dim sfName As String = trvAvailable.SelectedNode.Text
-            If trvAvailable.SelectedNode.Parent IsNot trvAvailable.Nodes("nodCurrUser") AndAlso IO.File.Exists(IO.Path.Combine(SoundFonts.GetAllUsersFolderPath, trvAvailable.SelectedNode.Text)) = True Then
-                sfName = IO.Path.Combine(SoundFonts.GetAllUsersFolderPath, trvAvailable.SelectedNode.Text)
-            Else
-                sfName = IO.Path.Combine(SoundFonts.GetUserFolderPath, trvAvailable.SelectedNode.Text)
-            End If
+            Dim sfName As String = SelectedSoundFontPath()
             ' The path is quoted so that paths containing spaces reach /select in one piece.
             Dim psi As New ProcessStartInfo("explorer.exe", "/select,""" & sfName & """")
             psi.UseShellExecute = True
