@@ -163,13 +163,13 @@ Partial Public Class TrackView
 
         Dim linecolor As Color = System.Drawing.Color.FromArgb(128, GraphiteStyle.GetColor(0.3))
         ' MeasureSize must be positive here, because in VB a step of zero never ends the loop.
-        For i As Integer = MeasureSize To Math.Max(Width, AutoScrollMinSize.Width) Step MeasureSize
-            If i >= e.ClipRectangle.X AndAlso i <= e.ClipRectangle.Right Then
-                Using linePen As New Pen(linecolor, 1)
+        Using linePen As New Pen(linecolor, 1)
+            For i As Integer = MeasureSize To Math.Max(Width, AutoScrollMinSize.Width) Step MeasureSize
+                If i >= e.ClipRectangle.X AndAlso i <= e.ClipRectangle.Right Then
                     e.Graphics.DrawLine(linePen, i, 0, i, Math.Max(Height, AutoScrollMinSize.Height))
-                End Using
-            End If
-        Next
+                End If
+            Next
+        End Using
 
         e.Graphics.SmoothingMode = SmoothingMode.HighQuality
 
