@@ -127,12 +127,9 @@ Partial Public Class TrackView
                                         fadeImage = My.Resources.EdgeFade
                                 End Select
 
-                                ' For rising segments the icon is flipped. It is cloned first so
-                                ' the rotation does not alter the bitmap the resource returned.
+                                ' For rising segments the icon is flipped. Each read of a resource
+                                ' gives a new bitmap, so it is flipped in place and disposed here.
                                 If nextEvent.Value > .Value Then
-                                    Dim original As Bitmap = fadeImage
-                                    fadeImage = fadeImage.Clone
-                                    original.Dispose()
                                     fadeImage.RotateFlip(RotateFlipType.Rotate180FlipX)
                                 End If
 
