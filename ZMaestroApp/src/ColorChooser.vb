@@ -17,6 +17,8 @@ Public Class ColorChooser
     Public Sub OpenStyle(s As IO.Stream, Optional closeStream As Boolean = True)
         Dim formatter As System.Runtime.Serialization.IFormatter = New System.Runtime.Serialization.Formatters.Binary.BinaryFormatter()
         Dim temp As OpenProfessionalColorTable = Nothing
+        ' Only a colour table and its colours are read. A file naming any other type is refused.
+        formatter.Binder = New ZMaestro.Core.KnownTypesBinder(GetType(OpenProfessionalColorTable).Assembly, GetType(Color))
         Try
             temp = CType(formatter.Deserialize(s), OpenProfessionalColorTable)
         Finally

@@ -278,4 +278,27 @@ Public Class AppFaultTests
         mf.Project = mf.GetDefaultProject()
     End Sub
 
+    ''' <summary>
+    ''' A colour style and an undo snapshot read back what was saved; a file of the same kind that
+    ''' holds some other type is refused before that type is made.
+    ''' </summary>
+    <Fact>
+    Public Sub StyleAndProjectFilesReadOnlyTheirOwnTypes()
+        Dim style As New ColorChooser With {.ButtonCheckedGradientBegin = Color.FromArgb(255, 10, 20, 30)}
+        Dim m As New MemoryStream
+        style.SaveStyle(m, False)
+        m.Position = 0
+        Dim read As New ColorChooser
+        read.OpenStyle(m)
+        Assert.Equal(Color.FromArgb(255, 10, 20, 30), read.ButtonCheckedGradientBegin)
+        Dim other = Function()
+                        Dim s As New MemoryStream
+                        Call New Runtime.Serialization.Formatters.Binary.BinaryFormatter().Serialize(s, New Hashtable From {{"a", 1}})
+                        s.Position = 0
+                        Return s
+                    End Function
+        Assert.Throws(Of Runtime.Serialization.SerializationException)(Sub() read.OpenStyle(other()))
+        Assert.Throws(Of Runtime.Serialization.SerializationException)(Function() Project.OpenBinary(other()))
+    End Sub
+
 End Class

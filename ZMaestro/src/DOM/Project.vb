@@ -363,6 +363,8 @@ Namespace DOM
         ''' <remarks></remarks>
         Public Overloads Shared Function OpenBinary(ByVal s As Stream) As Project
             Dim f As IFormatter = New System.Runtime.Serialization.Formatters.Binary.BinaryFormatter
+            ' Only the types a project is made of are read. A file naming any other is refused.
+            f.Binder = New Core.KnownTypesBinder(GetType(Project).Assembly, GetType(ArrayList), GetType(List(Of )), GetType(Queue(Of )), GetType(System.Collections.ObjectModel.Collection(Of )), GetType(System.Collections.Specialized.StringCollection), GetType(Drawing.Rectangle), GetType(Guid), GetType(Nullable(Of )), GetType(WeakReference))
             OpenBinary = DirectCast(f.Deserialize(s), Project)
         End Function
 
