@@ -104,4 +104,55 @@ Public Class CoreFaultTests
         Assert.Equal({36}, CType(q.Tracks(0).Parts(0), MIDIPart).Notes.Select(Function(x) x.Pitch).ToArray)
     End Sub
 
+    ''' <summary>
+    ''' A stereo audio part played into three output channels fills the first two, and the
+    ''' project's pan, turned fully right, moves each frame's left into its right.
+    ''' </summary>
+    <Fact>
+    Public Sub AudioIsMixedAndPannedIntoEachFrameOfAThreeChannelOutput()
+        Dim p As New Project
+        Dim t As New AudioTrack With {.Volume = 100}
+        Dim take As New AudioPart("Take", 0, 1) With {.OneShot = True}
+        take.EditableChannel(0) = Enumerable.Repeat(1000S, 4410).ToArray
+        take.EditableChannel(1) = Enumerable.Repeat(2000S, 4410).ToArray
+        t.Parts.Add(take)
+        p.Tracks.Add(t)
+        p.PanTimeline.Add(New TimelineEvent(0, 100))
+        p.UsePanTimeline = True
+        Using player As New ZMaestro.Playback.ProjectPlayer
+            player.DefaultSoundFont = "/usr/share/sounds/sf2/TimGM6mb.sf2"
+            player.SampleRate = 44100
+            player.Project = p
+            player.InitForRender()
+            Dim format As New WaveFormat(44100, 16, 3)
+            Dim buff(100 * format.nBlockAlign - 1) As Byte
+            player.RenderSegment(buff, 0, buff.Length, format, Nothing)
+            player.UninitForRender()
+            Dim frame = Function(i As Integer) Enumerable.Range(0, 3).Select(Function(c) CInt(BitConverter.ToInt16(buff, i * 6 + c * 2))).ToArray
+            ' The synthesizer's dither may add a step to the first two channels.
+            For Each i In {50, 99}
+                Assert.Equal({0, 0}, {frame(i)(0), frame(i)(2)})
+                Assert.InRange(frame(i)(1), 2998, 3002)
+            Next
+        End Using
+    End Sub
+
+    ''' <summary>
+    ''' A clone of a project has its own copy of the project's volume and pan timelines, in use as
+    ''' in the original.
+    ''' </summary>
+    <Fact>
+    Public Sub ACloneOfAProjectKeepsItsTimelines()
+        Dim p As New Project
+        p.VolumeTimeline.Add(New TimelineEvent(1, 40))
+        p.UseVolumeTimeline = True
+        p.PanTimeline.Add(New TimelineEvent(2, 70))
+        Dim q = CType(p.Clone(), Project)
+        Assert.True(q.UseVolumeTimeline)
+        Assert.False(q.UsePanTimeline)
+        Assert.Equal(40.0, q.VolumeTimeline.GetInterpolatedValue(1))
+        Assert.Equal(70.0, q.PanTimeline.GetInterpolatedValue(2))
+        Assert.NotSame(p.VolumeTimeline, q.VolumeTimeline)
+    End Sub
+
 End Class

@@ -314,6 +314,10 @@ Namespace DOM
             p.SoundFonts.AddRange(sf)
             p.Tempo = Tempo
             p.Version = Version
+            p._volTimeline = DirectCast(_volTimeline.Clone(), Timeline)
+            p._panTimeline = DirectCast(_panTimeline.Clone(), Timeline)
+            p.UseVolumeTimeline = UseVolumeTimeline
+            p.UsePanTimeline = UsePanTimeline
             For Each tr In Tracks
                 p.Tracks.Add(DirectCast(tr.Clone, Track))
             Next

@@ -878,10 +878,10 @@ Namespace Playback
                     End If
                     If Project.UsePanTimeline Then
                         Dim panLv As Double = Project.PanTimeline.GetInterpolatedValue((_currentSamplePos + i) / _samplesPerMeasure) / 100
-                        Dim ch1 As Integer = _projMix(i * 2)
-                        Dim ch2 As Integer = _projMix(i * 2 + 1)
-                        _projMix(i * 2) = ch1 * (Math.Min(1 - panLv, 0.5) / 0.5) + ch2 * (Math.Max(1 - panLv - 0.5, 0) / 0.5)
-                        _projMix(i * 2 + 1) = ch2 * (Math.Min(panLv, 0.5) / 0.5) + ch1 * (Math.Max(panLv - 0.5, 0) / 0.5)
+                        Dim ch1 As Integer = _projMix(i * chans)
+                        Dim ch2 As Integer = _projMix(i * chans + 1)
+                        _projMix(i * chans) = ch1 * (Math.Min(1 - panLv, 0.5) / 0.5) + ch2 * (Math.Max(1 - panLv - 0.5, 0) / 0.5)
+                        _projMix(i * chans + 1) = ch2 * (Math.Min(panLv, 0.5) / 0.5) + ch1 * (Math.Max(panLv - 0.5, 0) / 0.5)
                     End If
                 Next
             Finally
@@ -951,7 +951,7 @@ Namespace Playback
                     ' A mono source feeds every destination channel.
                     If chans.Length = 1 Then
                         chanIndex = 0
-                    ElseIf j > chans.Length Then ' If there are no audio data present for a certain channel, don't go any further in this sample
+                    ElseIf j >= chans.Length Then ' If there are no audio data present for a certain channel, don't go any further in this sample
                         Exit For
                     End If
 
