@@ -105,9 +105,9 @@ Public Class TempoControl
             ' for the ValueChanged handler: it saves no undo entry.
             _proj = Nothing
 
-            ' NumericUpDown rejects values outside Minimum..Maximum, so a tempo below 50 is not
-            ' copied.
-            If Not value Is Nothing AndAlso (value.Tempo >= numTempo.Minimum) Then
+            ' NumericUpDown rejects values outside Minimum..Maximum, so a tempo below 50 or above
+            ' 300 is not copied.
+            If Not value Is Nothing AndAlso (value.Tempo >= numTempo.Minimum) AndAlso value.Tempo <= numTempo.Maximum Then
                 numTempo.Value = value.Tempo
             End If
             _proj = value

@@ -34,12 +34,12 @@ Public Class ProgramJobTests
 
     ''' <summary>
     ''' A standard MIDI file of one track, 96 ticks to the quarter: a one-byte SysEx escape packet
-    ''' (F7, its length, its data), then C4 and E4, a quarter each.
+    ''' (F7, its length, its data), a tempo of 400 beats a minute, then C4 and E4, a quarter each.
     ''' </summary>
     Private Shared Function MidiFile() As String
         Dim file = TempFile(".mid")
-        IO.File.WriteAllBytes(file, New Byte() {&H4D, &H54, &H68, &H64, 0, 0, 0, 6, 0, 0, 0, 1, 0, 96, &H4D, &H54, &H72, &H6B, 0, 0, 0, 24,
-                                                 0, &HF7, 1, &HF7, 0, &H90, 60, 100, 96, &H80, 60, 0, 0, &H90, 64, 100, 96, &H80, 64, 0, 0, &HFF, &H2F, 0})
+        IO.File.WriteAllBytes(file, New Byte() {&H4D, &H54, &H68, &H64, 0, 0, 0, 6, 0, 0, 0, 1, 0, 96, &H4D, &H54, &H72, &H6B, 0, 0, 0, 31,
+                                                 0, &HF7, 1, &HF7, 0, &HFF, &H51, 3, &H2, &H49, &HF0, 0, &H90, 60, 100, 96, &H80, 60, 0, 0, &H90, 64, 100, 96, &H80, 64, 0, 0, &HFF, &H2F, 0})
         Return file
     End Function
 
@@ -246,7 +246,7 @@ Public Class ProgramJobTests
 #Region "Imports and exports"
     ''' <summary>
     ''' B1: File › Import › From MIDI makes a new unsaved project of the chosen file, named after
-    ''' it, with its notes.
+    ''' it, with its notes and tempo (faster than the tempo box goes).
     ''' </summary>
     <Fact>
     Public Sub ImportFromMIDIMakesAProjectOfTheFile()
@@ -257,6 +257,7 @@ Public Class ProgramJobTests
         Assert.Equal(Path.GetFileNameWithoutExtension(file), mf.Project.Name)
         Assert.Equal("", mf.Filename)
         Assert.Equal({60, 64}, CType(mf.Project.Tracks.Single().Parts.Single(), MIDIPart).Notes.Select(Function(n) n.Pitch).ToArray)
+        Assert.Equal(400, mf.Project.Tempo)
         Fresh(mf)
     End Sub
 
