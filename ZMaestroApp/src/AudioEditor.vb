@@ -726,7 +726,8 @@ Public Class AudioEditor
                                 _channelSelected(CInt(Math.Floor((e.Y) / ((WaveformHeight) / Part.Format.nChannels)))) = True
                             Else
                                 _selectedSpectrum = True
-                                _channelSelected(((e.Y) - (EditorHeight - SpectrumHeight)) \ (SpectrumHeight \ Part.Format.nChannels)) = True
+                                ' Rows below the last whole lane belong to the last channel.
+                                _channelSelected(Math.Min(Part.Format.nChannels - 1, ((e.Y) - (EditorHeight - SpectrumHeight)) \ (SpectrumHeight \ Part.Format.nChannels))) = True
                             End If
                             _selectedSamples.Length = 0
                         End If
@@ -1133,7 +1134,7 @@ Public Class AudioEditor
     ''' </summary>
     Protected Overrides Sub OnKeyDown(ByVal e As System.Windows.Forms.KeyEventArgs)
         MyBase.OnKeyDown(e)
-        If Not [ReadOnly] AndAlso e.KeyCode = Keys.Delete Then
+        If Not [ReadOnly] AndAlso e.KeyCode = Keys.Delete AndAlso ToolType = ToolTypeEnum.TimeSelect Then
             DeleteSelection()
         ElseIf e.KeyCode = Keys.Escape Then
             Me._isAmplifying = False
@@ -1757,7 +1758,8 @@ Public Class AudioEditor
     End Sub
 
     Private Sub spectrumWorker_DoWork(ByVal sender As System.Object, ByVal e As System.ComponentModel.DoWorkEventArgs) Handles spectrumWorker.DoWork
-        Thread.CurrentThread.Name = "Z-Maestro Spectrum Generator"
+        ' A pooled thread keeps the name a run before gave it, and a name can be set only once.
+        If Thread.CurrentThread.Name Is Nothing Then Thread.CurrentThread.Name = "Z-Maestro Spectrum Generator"
         Dim args As SpectrumWorkerArgs = CType(e.Argument, SpectrumWorkerArgs)
         Dim workRes As New SpectrumWorkerResult
         workRes.SampleStart = args.SamplePosition
@@ -1835,7 +1837,7 @@ Public Class AudioEditor
     End Sub
 
     Private Sub logZoomWorker_DoWork(ByVal sender As Object, ByVal e As System.ComponentModel.DoWorkEventArgs) Handles logZoomWorker.DoWork
-        Thread.CurrentThread.Name = "Z-Maestro Spectrum Zooming"
+        If Thread.CurrentThread.Name Is Nothing Then Thread.CurrentThread.Name = "Z-Maestro Spectrum Zooming"
         Dim args As ZoomWorkerArgs = CType(e.Argument, ZoomWorkerArgs)
         Dim newChans As Bitmap() = New Bitmap(args.Channels.Length - 1) {}
 

@@ -131,6 +131,17 @@ Public Class AudioEditorJobTests
         Assert.True(left.Skip(8820).Take(17640).All(Function(s) s = 0))
         Assert.Equal(1000S, left(26460))
         Assert.True(part.EditableChannel(1).All(Function(s) s = 1001))
+
+        ' A click in the rows below the spectrum's last whole lane selects the last channel.
+        Dim ratio = ed.WaveformSpectrumRatio
+        If ed.SpectrumHeight Mod 2 = 0 Then ed.SpectrumHeight -= 1
+        Try
+            Mouse("Down", 40, ed.Height - 1)
+            Mouse("Up", 40, ed.Height - 1)
+        Finally
+            ed.WaveformSpectrumRatio = ratio
+        End Try
+        Assert.Equal({False, True}, GetType(AudioEditor).GetField("_channelSelected", BindingFlags.Instance Or BindingFlags.NonPublic).GetValue(ed))
     End Sub
 
     ''' <summary>
@@ -155,6 +166,9 @@ Public Class AudioEditorJobTests
 
         Tool("FreqSelect")
         Drag(20, top, 60, middle)
+        ' Delete takes out only a time selection.
+        TestHelpers.Run(ed, "OnKeyDown", New KeyEventArgs(Keys.Delete))
+        Assert.Equal(Rate, part.EditableChannel(0).Length)
         MenuClick(40, middle, "SilenceToolStripMenuItem")
         Assert.True(keepsOnlyLow(0, 35000))
         Assert.True(keepsOnlyLow(1, 35000))
