@@ -204,7 +204,9 @@ Partial Public Class TrackView : Inherits EditorBase
                             gr.DrawImage(p.Selection.Bitmap, CInt(r.X + i * p.Length * MeasureSize), CInt(r.Y), New Rectangle(0, 0, Math.Min(p.Selection.Bitmap.Width, r.Width), r.Height), GraphicsUnit.Pixel)
                         Else
                             ' Unselected waveforms are drawn at half alpha.
-                            gr.DrawImage(GraphicsUtils.MultiplyAlpha(p.Selection.Bitmap, 0.5F), CInt(r.X + i * p.Length * MeasureSize), CInt(r.Y), New Rectangle(0, 0, Math.Min(p.Selection.Bitmap.Width, r.Width), r.Height), GraphicsUnit.Pixel)
+                            Using faded As Bitmap = GraphicsUtils.MultiplyAlpha(p.Selection.Bitmap, 0.5F)
+                                gr.DrawImage(faded, CInt(r.X + i * p.Length * MeasureSize), CInt(r.Y), New Rectangle(0, 0, Math.Min(p.Selection.Bitmap.Width, r.Width), r.Height), GraphicsUnit.Pixel)
+                            End Using
                         End If
                         gr.InterpolationMode = Drawing2D.InterpolationMode.HighQualityBicubic
                     Next
