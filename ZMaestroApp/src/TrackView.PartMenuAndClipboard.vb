@@ -228,7 +228,12 @@ Partial Public Class TrackView
         ' When this check fails, CD import is refused with an upgrade message and no dialog is
         ' opened.
         If AssemblyDigest.DigestMatches Then
-            If CDImportForm.ShowDialog(Me.FindForm) = DialogResult.OK Then
+            ' As for an audio file, the track must take audio and have room for a 1/16 part.
+            If selectedTrack.Type <> TrackPartType.Audio Then
+                MessageBox.Show("You can only import audio into an audio track.", "Can't Import", MessageBoxButtons.OK, MessageBoxIcon.Warning)
+            ElseIf Not PartPositionPoss(selectedPosition, 1.0 / 16.0, 0.0, selectedTrack, Nothing) Then
+                MessageBox.Show("There is not enough room there to create a new part. Try placing it somewhere else.", "Not Enough Room", MessageBoxButtons.OK, MessageBoxIcon.Warning)
+            ElseIf CDImportForm.ShowDialog(Me.FindForm) = DialogResult.OK Then
                 Try
                     Dim rwca As RunWorkerCompletedEventArgs = ProgressForm.DoWork("Importing Audio", Function(obj As Object, bw As BackgroundWorker) ImportCDWork(obj, bw), CDImportForm.GetAudioStream, True, Me.FindForm)
                     If rwca Is Nothing Then Return
