@@ -256,10 +256,10 @@ Public MustInherit Class CustomScrollableControl
         ' width per notch. The AutoScrollPosition setter clamps the result.
         If AutoScrollMinSize.Height > Me.Height Then
             ' Vertical scrolling
-            AutoScrollPosition = New Point(0 - AutoScrollPosition.X, CInt((delta / 120 * (If(SystemInformation.MouseWheelScrollLines < 1, Me.Height, SystemInformation.MouseWheelScrollLines * -10))) + (0 - AutoScrollPosition.Y)))
+            AutoScrollPosition = New Point(0 - AutoScrollPosition.X, CInt((delta / 120 * (If(SystemInformation.MouseWheelScrollLines < 1, -Me.Height, SystemInformation.MouseWheelScrollLines * -10))) + (0 - AutoScrollPosition.Y)))
         ElseIf AutoScrollMinSize.Width > Me.Width Then
             ' Horizontal scrolling
-            AutoScrollPosition = New Point(CInt((delta / 120 * (If(SystemInformation.MouseWheelScrollLines < 1, Me.Width, SystemInformation.MouseWheelScrollLines * -10))) + (0 - AutoScrollPosition.X)), 0 - AutoScrollPosition.Y)
+            AutoScrollPosition = New Point(CInt((delta / 120 * (If(SystemInformation.MouseWheelScrollLines < 1, -Me.Width, SystemInformation.MouseWheelScrollLines * -10))) + (0 - AutoScrollPosition.X)), 0 - AutoScrollPosition.Y)
         End If
 
         AdjustFormScrollbars(True)
