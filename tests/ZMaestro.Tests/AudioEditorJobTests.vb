@@ -196,6 +196,13 @@ Public Class AudioEditorJobTests
         Assert.Equal(cutOut, part.EditableChannel(0))
         MenuClick(0, 10, "PasteToolStripMenuItem")
         Assert.Equal(original.Skip(8820).Take(17640).Concat(cutOut), part.EditableChannel(0))
+
+        ' A copy of one channel is pasted into both.
+        Drag(20, 10, 60, 10)
+        MenuClick(40, 10, "CopyToolStripMenuItem")
+        Assert.Equal(0, CountMessageBoxes(Sub() MenuClick(0, 10, "PasteToolStripMenuItem")))
+        Assert.Equal(part.EditableChannel(0).Length, part.EditableChannel(1).Length)
+        Assert.Equal(part.EditableChannel(0).Take(17640), part.EditableChannel(1).Take(17640))
     End Sub
 
     ''' <summary>
