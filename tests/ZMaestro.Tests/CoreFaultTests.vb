@@ -119,22 +119,13 @@ Public Class CoreFaultTests
         p.Tracks.Add(t)
         p.PanTimeline.Add(New TimelineEvent(0, 100))
         p.UsePanTimeline = True
-        Using player As New ZMaestro.Playback.ProjectPlayer
-            player.DefaultSoundFont = "/usr/share/sounds/sf2/TimGM6mb.sf2"
-            player.SampleRate = 44100
-            player.Project = p
-            player.InitForRender()
-            Dim format As New WaveFormat(44100, 16, 3)
-            Dim buff(100 * format.nBlockAlign - 1) As Byte
-            player.RenderSegment(buff, 0, buff.Length, format, Nothing)
-            player.UninitForRender()
-            Dim frame = Function(i As Integer) Enumerable.Range(0, 3).Select(Function(c) CInt(BitConverter.ToInt16(buff, i * 6 + c * 2))).ToArray
-            ' The synthesizer's dither may add a step to the first two channels.
-            For Each i In {50, 99}
-                Assert.Equal({0, 0}, {frame(i)(0), frame(i)(2)})
-                Assert.InRange(frame(i)(1), 2998, 3002)
-            Next
-        End Using
+        Dim buff = Rendered(p, 0, 100, 3)
+        Dim frame = Function(i As Integer) Enumerable.Range(0, 3).Select(Function(c) CInt(BitConverter.ToInt16(buff, i * 6 + c * 2))).ToArray
+        ' The synthesizer's dither may add a step to the first two channels.
+        For Each i In {50, 99}
+            Assert.Equal({0, 0}, {frame(i)(0), frame(i)(2)})
+            Assert.InRange(frame(i)(1), 2998, 3002)
+        Next
     End Sub
 
     ''' <summary>

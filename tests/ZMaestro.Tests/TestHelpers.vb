@@ -37,26 +37,35 @@ Friend Module TestHelpers
     End Function
 
     ''' <summary>
-    ''' Renders the project through the General MIDI SoundFont from the play position, for the seconds
-    ''' given at 44.1 kHz 16-bit stereo; gives the loudest sample.
+    ''' Renders the project through the General MIDI SoundFont from the play position, for the frames
+    ''' given at 44.1 kHz 16-bit with the channels given; gives the interleaved bytes.
     ''' </summary>
-    Function RenderedPeak(ByVal p As Project, ByVal playPosition As Double, ByVal seconds As Double) As Integer
+    Function Rendered(ByVal p As Project, ByVal playPosition As Double, ByVal frames As Integer, ByVal channels As Integer) As Byte()
         Using player As New ZMaestro.Playback.ProjectPlayer
             player.DefaultSoundFont = "/usr/share/sounds/sf2/TimGM6mb.sf2"
             player.SampleRate = 44100
             player.Project = p
             player.PlayPosition = playPosition
             player.InitForRender()
-            Dim format As New ZMaestro.Codecs.WaveFormat(44100, 16, 2)
-            Dim buff(CInt(seconds * 44100) * format.nBlockAlign - 1) As Byte
+            Dim format As New ZMaestro.Codecs.WaveFormat(44100, 16, channels)
+            Dim buff(frames * format.nBlockAlign - 1) As Byte
             player.RenderSegment(buff, 0, buff.Length, format, Nothing)
             player.UninitForRender()
-            Dim peak = 0
-            For i = 0 To buff.Length - 2 Step 2
-                peak = Math.Max(peak, Math.Abs(CInt(BitConverter.ToInt16(buff, i))))
-            Next
-            Return peak
+            Return buff
         End Using
+    End Function
+
+    ''' <summary>
+    ''' Renders the project from the play position for the seconds given, in stereo; gives the
+    ''' loudest sample.
+    ''' </summary>
+    Function RenderedPeak(ByVal p As Project, ByVal playPosition As Double, ByVal seconds As Double) As Integer
+        Dim buff = Rendered(p, playPosition, CInt(seconds * 44100), 2)
+        Dim peak = 0
+        For i = 0 To buff.Length - 2 Step 2
+            peak = Math.Max(peak, Math.Abs(CInt(BitConverter.ToInt16(buff, i))))
+        Next
+        Return peak
     End Function
 
     ''' <summary>
